@@ -1,0 +1,114 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports System.Text
+Imports DevExpress.XtraReports.UI
+Imports zendaVex.ApLineas
+Imports bdParlamento
+Imports DevExpress.Xpf.Docking
+Imports zendaVex
+Imports System.Data.Objects
+Imports System.Data.Entity.Infrastructure
+Imports DevExpress.Office.Utils
+Imports zendaVex.ApZip
+Imports DevExpress.Xpf.DocumentViewer
+Imports System.Data.OleDb
+Imports System.Data.Objects.SqlClient
+Imports bdReloj
+Imports System.Globalization.DateTimeFormatInfo
+Imports DevExpress.DataAccess.Native.Json
+Imports zendaVex.ucListado
+Imports System.Data.Entity
+Imports DevExpress.Xpf.NavBar
+Imports System.Windows
+Imports System.Windows.Controls
+Imports DevExpress.Xpf.Core
+Imports System.Linq.Expressions
+Imports DevExpress.Xpf.Grid
+Imports DevExpress.Data.Filtering
+Partial Public Class Informes
+
+    Friend Shared Sub ListadoGenerico(Origen As UserControl, Titulo As String, Listado As Object)
+        ' Origen must sit inside a dxwInicio window, or this assignment fails.
+        Dim vPadre As dxwInicio = Window.GetWindow(Origen)
+        MuestraListado(Listado, Titulo, vPadre.grupodoc, dcfg, dcn, Utilidades.dsc, Nothing, Nothing)
+    End Sub
+
+    Shared Sub ListadoRegularizacionIrpf(Ventana As UserControl, IRPFSGenerados As List(Of bdParlamento.HISTORICOIRPF), bd As parlamentoEntities, GrupoDocumentos As DocumentGroup, dc As DockController)
+        Dim Plantilla As New DevExpress.XtraReports.UI.XtraReport
+        Try
+            Dim Plas = bd.PLANTILLAS
+            ' OverwriteChanges makes the template bytes come from the store, not from an entity
+            ' already tracked by this context.
+            Plas.MergeOption = MergeOption.OverwriteChanges
+
+            Dim PrimeroE = (From p In Plas Where p.CODIGO = "CALIRPF16").First
+
+            Dim Texto = Encoding.UTF8.GetString(PrimeroE.FICHEROS.FICHERO)
+
+            Using Pla As New StreamWriter(New MemoryStream())
+                Pla.Write(Texto)
+                Pla.Flush()
+                Plantilla = XtraReport.FromStream(Pla.BaseStream, True)
+            End Using
+
+            MuestraImpresos(bd, PrimeroE.IDPLANTILLA, IRPFSGenerados, GrupoDocumentos, dc, "", Nothing, False)
+
+            Plantilla.DataSource = IRPFSGenerados
+
+
+        Catch ex As Exception
+            Throw New Exception(ex.Message, ex)
+        Finally
+            Try
+                ' Errors from Dispose are swallowed so they do not replace an exception already
+                ' being thrown.
+                Plantilla.Dispose()
+            Catch
+
+            End Try
+        End Try
+
+    End Sub
+    Public Shared Sub ListadoPersonalConHijosMenores25(anos As Integer)
+        ' Zero means the default limit of 25 years.
+        If anos = 0 Then
+            anos = 25
+        End If
+
+        Dim bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Normal, "", "")
+        Dim vPadre As dxwInicio = Window.GetWindow(dwi)
+        ' First throws if either enumeration code is missing, so both must exist.
+        Dim IDTipoDiputado = (From e In bd.ENUMERACIONES Where e.CODIGO = "TIPPER.DIPASIG").First.IDENUMERACION
+        Dim IDTipoPuestoAlto = (From e In bd.ENUMERACIONES Where e.CODIGO = "TIPPER.ALTOCARGO").First.IDENUMERACION
+        ' Ages are measured against the database clock, not the local machine.
+        Dim ahora = Utilidades.AhoraOracle(bd)
+        Dim perss = (From p In bd.PERSONAS Where
+                                (p.IDTIPO <> IDTipoDiputado And p.IDTIPO <> IDTipoPuestoAlto) And
+                                      p.FECHABAJA.HasValue = False).ToList
+
+
+        Dim l As New List(Of PersonasConHijosMenores25)
+
+        For Each p In perss
+            Dim HJ = p.HIJOS.ToList
+
+            ' Age is the difference of calendar years only, ignoring month and day. In March 2024,
+            ' a child born in November 1999 gives 25 and is left out at the default limit, though
+            ' still 24. Every child needs a birth date, or .Value throws.
+            Dim HJM25 = (From h In HJ Where ahora.Year - h.FECHANACIMIENTO.Value.Year < anos).Count
+            If HJM25 > 0 Then
+
+                Dim Fila As New PersonasConHijosMenores25
+                l.Add(Fila)
+                Fila.DNI = p.NIF
+                Fila.Nombre = p.APELLIDOSNOMBRE
+                Fila.NumeroHijos = HJM25
+            End If
+
+        Next
+        MuestraListado(l, "Personal Con Hijos Menores de " & anos.ToString & " años", vPadre.grupodoc, dcfg, dcn, Utilidades.dsc, Nothing, Nothing)
+
+
+    End Sub
+
+End Class

@@ -1,0 +1,157 @@
+Imports zendaVex
+Imports DevExpress.Xpf.Grid
+
+Friend Class Conposi
+    Public Property Concepto As String
+    Public Property Indice As String
+End Class
+
+Public Class ucCrearTipoPuestoTrabajoEnPersona
+    Inherits tsUserControl
+
+    Dim bd As bdParlamento.parlamentoEntities
+
+    Public Overrides Sub Cargado()
+
+    End Sub
+
+    Public Overrides Function EstableceDCPrincipal(Optional Background As Boolean = False, Optional FuerzaNuevo As Boolean = False, Optional Refrescar As Boolean = False) As zendaVex.Comun.EstadosAplicacion
+
+        'Establecemos los DC
+        gcPersonas.ItemsSource = bd.PERSONAS.Where(Function(x) Not x.FECHABAJA.HasValue).OrderBy(Function(x) x.APELLIDOS).ThenBy(Function(x) x.NOMBRE).ToList
+
+        ContenedorAplicacion.btNuevo.IsVisible = False
+
+        ' The action list is filled once, so later calls keep the existing list and selection.
+        If (ContenedorAplicacion.cbAcciones.ItemsSource Is Nothing) Then
+
+            Dim acccList = New List(Of Accion)
+
+            acccList.Add(New Accion With {.idAccion = 1, .Descripcion = "GENERAR PUESTOS"})
+
+            ContenedorAplicacion.cbAcciones.ItemsSource = acccList
+            ContenedorAplicacion.beAcciones.EditValue = acccList.First().idAccion
+        End If
+
+        Return zendaVex.Comun.EstadosAplicacion.PuestoTrabajoEnPersona
+
+    End Function
+
+    Public Overrides Sub EstableceDataContextSecundarios(Optional Background As Boolean = False)
+        cbTiposPuestosTrabajo.ItemsSource = bd.TIPOSPUESTOSTRABAJO.Where(Function(x) x.FECHABAJA Is Nothing).OrderBy(Function(x) x.DESCRIPCION).ToList
+        txtFecha.Text = Today
+    End Sub
+
+    Public Overrides Sub EstableceTitulo()
+        docpanel.Caption = "Crear tipo puesto de trabajo en persona"
+    End Sub
+
+    Public Overrides ReadOnly Property idRegistroAplicacionActual As String
+        Get
+            Return "Crear tipo puesto de trabajo en persona"
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property NombreTablaBase As String
+        Get
+
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property DescripcionRegistro As String
+        Get
+            Return "Crear tipo puesto de trabajo en persona"
+        End Get
+    End Property
+
+    Public Overrides Function ObtieneBD() As Object
+        ' bd is assigned only here, and every other member reads it.
+        bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.BasicoConInserts, "", "")
+        ObtieneBD = bd
+    End Function
+
+    Public Overrides Function ObtienePermisos() As Permisos
+        ObtienePermisos = Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", bdParlamento.Utilidades.dsc.idUsuario)
+        ObtienePermisos.Nuevos = False
+        ObtienePermisos.Modificar = False
+    End Function
+
+    Private Sub ucCrearTipoPuestoTrabajoEnPersona_EjecutarAccion(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idAccion As Integer) Handles Me.EjecutarAccion
+
+        Try
+            Select Case idAccion
+                Case 1
+
+                    Dim fechaalta = CDate(txtFecha.EditValue)
+                    ' The old position ends the day before the new one starts, so the two never
+                    ' overlap: a start on the 10th closes the old one on the 9th.
+                    Dim fechabaja = fechaalta.AddDays(-1)
+
+                    ' With no type chosen, CInt gives 0, and the First below then throws unless a
+                    ' type with id 0 exists.
+                    Dim iTipoPuesto = CInt(cbTiposPuestosTrabajo.EditValue)
+
+                    Dim tp = bd.TIPOSPUESTOSTRABAJO.First(Function(x) x.IDTIPOPUESTO = iTipoPuesto)
+
+                    Dim personas = gcPersonas.ElementosSeleccionados.Cast(Of bdParlamento.PERSONAS).ToList
+
+                    For Each p In personas.ToList()
+                        ' Only the first open position (no FECHAFIN) is closed. If a selected
+                        ' person has none, First throws and the loop stops before SaveChanges, so
+                        ' nothing is stored for anyone.
+                        Dim puestoAnterior = p.PUESTOSTRABAJO.First(Function(x) Not x.FECHAFIN.HasValue)
+
+                        puestoAnterior.FECHAFIN = fechabaja
+
+                        Dim pt = New bdParlamento.PUESTOSTRABAJO
+                        p.PUESTOSTRABAJO.Add(pt)
+
+                        pt.FECHAINICIO = fechaalta
+
+                        pt.NIVEL = tp.NIVEL
+                        pt.EPIGRAFE = tp.EPIGRAFE
+                        pt.GRUPOTARIFA = tp.GRUPOTARIFA
+                        ' The person type comes from the type's IDTIPOPERSONA.
+                        pt.IDTIPO = tp.IDTIPOPERSONA
+                        pt.IDTIPOPUESTOTRABAJO = iTipoPuesto
+                        pt.IDOCUPACION = tp.IDOCUPACION
+                        pt.IDGRUPOFUNCIONARIO = tp.IDGRUPOFUNCIONARIO
+
+                        pt.LIQUIDAPAGA = False
+
+                        ' Concepts are copied into new rows per person, so the new position holds
+                        ' its own amounts rather than pointing at the type's.
+                        For Each cpt In tp.CONCEPTOSTIPOSPUESTOSTRABAJO.ToList
+                            Dim cps As New bdParlamento.CONCEPTOSPUESTOSDETRABAJO
+                            pt.CONCEPTOSPUESTOSDETRABAJO.Add(cps)
+
+                            cps.NOMBRE = cpt.NOMBRE
+                            cps.DESCRIPCION = cpt.DESCRIPCION
+                            cps.IMPORTE = cpt.IMPORTE
+                            cps.CONCEPTOAPLPRES = cpt.CONCEPTOAPLPRES
+
+                            cps.APLICACIONPRESUPUESTARIA = cpt.APLICACIONPRESUPUESTARIA
+
+                            cps.RETRIBUCIONES = cpt.RETRIBUCIONES
+                            cps.DEDUCCIONES = cpt.DEDUCCIONES
+                            cps.COTIZASEGURIDADSOCIAL = cpt.COTIZASEGURIDADSOCIAL
+                            cps.COTIZAIRPF = cpt.COTIZAIRPF
+
+                            cps.EXTRA = cpt.EXTRA
+
+                            cps.IDCONCEPTOGENERAL = cpt.IDCONCEPTOGENERAL
+                        Next
+
+                    Next
+                    ' One SaveChanges after the loop, so every selected person is written in a
+                    ' single call.
+                    bd.SaveChanges()
+
+            End Select
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+End Class

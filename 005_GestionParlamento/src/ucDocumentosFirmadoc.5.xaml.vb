@@ -1,0 +1,75 @@
+Imports System.Data.Objects
+Imports DevExpress.Xpf.Core
+Imports zendaVex
+Imports System.Windows.Media.Animation
+Imports System.Data.Objects.SqlClient.SqlFunctions
+Imports DevExpress.Xpf.Printing
+Imports DevExpress.XtraPrinting
+Imports Renci.SshNet
+Imports DevExpress.Pdf
+Imports System.Windows.Documents
+Imports System.Windows.Ink
+Imports DevExpress.XtraRichEdit
+Imports System.Net.Mail
+Imports DevExpress.XtraRichEdit.API.Native
+Imports DevExpress.Xpf.Grid
+Imports norbeno
+Imports System.Data.Common
+Imports GestionParlamento.Variables
+Imports Microsoft.SqlServer.Server
+Imports System.Data.Entity
+Imports System.Runtime.CompilerServices
+
+Partial Public Class ucDocumentosFirmadoc
+    Inherits System.Windows.Controls.UserControl
+    Implements IApLineas
+
+
+    ''' <summary>
+    ''' Builds a SEPA 34.14 file with exactly one transfer to the judicial mutual fund, taken from
+    ''' the first payroll document.
+    ''' </summary>
+    Friend Shared Sub GeneraSepaMugeju(bd As bdParlamento.parlamentoEntities, ns As List(Of bdParlamento.NOMINATRABAJADORCABECERA), fds As List(Of CabeceraFirmadoc), idCuenta As Integer, FechaEmision As Date, FechaEjecucion As Date, sFicheroXML As String)
+
+        Dim ListaBeneficiarios As New List(Of SEPA3414.Beneficiario)
+        Dim Beneficiario As SEPA3414.Beneficiario
+        Dim Ordenante As New SEPA3414.Ordenante
+
+        With Ordenante
+            ' The IBAN record is looked up by its id, but the other payer fields use codes built
+            ' from that id, e.g. idCuenta 12 gives "12.BIC". First throws if any of these records
+            ' is missing.
+            .IBAN = bd.ENUMERACIONES.First(Function(x) x.IDENUMERACION = idCuenta).VALORALFABETICO1
+            .BIC = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".BIC").VALORALFABETICO1
+            .CIF = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".CIF").VALORALFABETICO1
+            .DOMICILIO = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".DOMICILIO").VALORALFABETICO1
+            .CPO = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".CPO").VALORALFABETICO1
+            .NUMERO = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".NUMDOMICILIO").VALORALFABETICO1
+            .CIUDAD = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".CIUDAD").VALORALFABETICO1
+            .PAIS = "ES"
+            .NOMBRE = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".RAZONSOCIAL").VALORALFABETICO1
+            ' SUFIJO is set only for this BIC. Other payer accounts leave it unassigned.
+            If .BIC = "UCJAES2MXXX" Then .SUFIJO = "000"
+        End With
+
+        Beneficiario = New SEPA3414.Beneficiario
+
+        With Beneficiario
+            .BIC = ""
+            .CIF = ""
+            .NOMBRE = "MUTUALIDAD GENERAL JUDICIAL"
+            ' Only fds(0) is read, however many documents were passed. An empty list throws here.
+            .IBAN = fds(0).CuentaDestinoMugeju
+            .ImporteTransferencia = fds(0).TotalTransferenciaMugeju
+            .IdentificacionPago = fds(0).Nomina.DESCRIPCION
+        End With
+        ListaBeneficiarios.Add(Beneficiario)
+
+        SEPA3414.Utilidades.GeneraXML(Ordenante, ListaBeneficiarios, sFicheroXML, FechaEmision, FechaEjecucion)
+        If sFicheroXML = "" Then
+            DXMessageBox.Show("Se han  generado " & ListaBeneficiarios.Count.ToString & " transferencias de nominas en el fichero: " & sFicheroXML, "Generación Fichero SEPA 34.14")
+        End If
+    End Sub
+
+
+End Class

@@ -1,0 +1,380 @@
+Imports System.Windows.Media.Imaging
+Imports DevExpress.Spreadsheet
+Imports DevExpress.Xpf.Bars
+Imports DevExpress.Xpf.Editors
+Imports GestionParlamento.CombinacionCorrespondencia
+Imports GestionParlamento.RenderizadorComentarios
+Imports Microsoft.Win32
+Imports norbeno.LogicaNegocio
+Imports zendaVex
+
+''' <summary>
+''' This screen turns a spreadsheet of social-fund aid into one PDF letter and one queued email per
+''' valid row.
+''' </summary>
+Public Class ucEnvioFondoProvisional
+    Implements IApCabLin
+
+    Dim bd As bdParlamento.parlamentoEntities
+    Private WithEvents apCL As ApCabLin
+
+    Friend _idNomina As Integer
+    Dim ObtieneDataContextEstablecido As Boolean
+
+    Friend _NominaLiquidacion As String
+
+
+    Dim comparacion As ComparadorNomina
+
+    Public ReadOnly Property Titulo As String Implements zendaVex.IApCabLin.Titulo
+        Get
+            Return "Envío fondo provisional"
+        End Get
+    End Property
+
+    Public ReadOnly Property CampoIndice As String Implements zendaVex.IApCabLin.CampoIndice
+        Get
+            Return ""
+        End Get
+    End Property
+
+    Public ReadOnly Property NombreTablaBase As String Implements zendaVex.IApCabLin.NombreTablaBase
+        Get
+            Return ""
+        End Get
+    End Property
+
+    Public Sub EstableceApCabLin(ApCabLin As ApCabLin) Implements zendaVex.IApCabLin.EstableceApCabLin
+        apCL = ApCabLin
+    End Sub
+
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
+        ' bd is assigned only here, from the first database of the connection data.
+        ' ObtienePermisos and the click handler both read it.
+        bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Consultas, "", "")
+        Return bd
+    End Function
+
+    Public Function ObtienePermisos() As zendaVex.Permisos Implements zendaVex.IApCabLin.ObtienePermisos
+        ' Permissions are taken from the AP.ADMINISTRATIVOS entry for the current user.
+        Return Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", apCL.dsc.idUsuario)
+    End Function
+
+    Public Function ObtieneTituloPestaña() As String Implements zendaVex.IApCabLin.ObtieneTituloPestaña
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' The screen has no record to save, delete or create, so those buttons and the state item are
+    ''' hidden. A single button is added that runs the send.
+    ''' </summary>
+    Private Sub apCL_Cargado() Handles apCL.Cargado
+        apCL.ContenedorCL.btGuardar.IsVisible = False
+        apCL.ContenedorCL.btEliminar.IsVisible = False
+        apCL.ContenedorCL.btNuevo.IsVisible = False
+        apCL.ContenedorCL.siEstado.IsVisible = False
+
+        Dim btEnvioFondoProvisional As New BarButtonItem
+
+        btEnvioFondoProvisional.Name = "btEnvioFondoProvisional"
+        btEnvioFondoProvisional.Glyph = New BitmapImage(New Uri("pack://application:,,,/DevExpress.Images.v23.2;component/GrayScaleImages/Arrows/Next_16x16.png"))
+        btEnvioFondoProvisional.Hint = "Envio Fondo Provisional"
+        btEnvioFondoProvisional.IsEnabled = True
+        apCL.ContenedorCL.BarraBotones.Items.Add(btEnvioFondoProvisional)
+
+        Dim ilEnvioFondoProvisional As New BarButtonItemLink
+        ilEnvioFondoProvisional.Name = "ilEnvioFondoProvisional"
+        ilEnvioFondoProvisional.BarItemName = btEnvioFondoProvisional.Name
+        ' The link is what places the button on the first bar. Adding the item to Items alone does
+        ' not show it.
+        apCL.ContenedorCL.BarraBotones.Bars(0).ItemLinks.Add(ilEnvioFondoProvisional)
+
+        AddHandler btEnvioFondoProvisional.ItemClick, AddressOf EnvioFondoProvisional_ItemClick
+    End Sub
+    Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements zendaVex.IApCabLin.EstableceOrigenDatosAuxiliares
+
+    End Sub
+
+    Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements zendaVex.IApCabLin.ObtieneDataContext
+
+
+    End Function
+
+    Private Sub EnvioFondoProvisional_ItemClick(sender As Object, e As ItemClickEventArgs)
+
+        ' When cbEnvioAdEx is checked, the admitted/excluded branch runs instead. That branch
+        ' ignores cbEnvioDefi and the three day boxes, and reads the days from columns U to W of
+        ' each row.
+        If cbEnvioAdEx.EditValue = False Then
+            Dim dlg As New Microsoft.Win32.OpenFileDialog
+
+
+            Dim result = dlg.ShowDialog()
+            If result = True Then
+                Dim diccionario As System.IO.TextReader = System.IO.File.OpenText(dlg.FileName)
+                Dim casa As String = ""
+                Dim key As String = ""
+                Dim fileData As Byte() = System.IO.File.ReadAllBytes(dlg.FileName)
+
+                Dim workbook As DevExpress.Spreadsheet.Workbook = New DevExpress.Spreadsheet.Workbook()
+
+                workbook.LoadDocument(fileData, DevExpress.Spreadsheet.DocumentFormat.Xlsx)
+
+
+                ' These lookups run once, before any row is read. If a code is missing, First
+                ' throws and nothing is stored.
+                Dim CORFONDEFECTO As String = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CORFON.DEFECTO").DESCRIPCION
+
+                Dim fondoprovisional = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPFIC.FONDOPRO").IDENUMERACION
+                Dim IDCta = bd.CUENTASCORREO.First(Function(x) x.CODIGO = "COMISION").IDCUENTA
+
+
+                ' Row 1 is skipped and the loop runs three rows past the used range. Cells beyond
+                ' the data are empty, so their H value is 0 and the check below skips them. For
+                ' example, with 10 used rows, rows 2 to 13 are visited.
+                For i = 2 To workbook.Worksheets(0).GetUsedRange().RowCount + 3
+
+                    ' A row gets a letter only when its total in column H is non-zero. An empty H
+                    ' cell counts as zero.
+                    If workbook.Worksheets(0).Cells("H" & i.ToString.Trim).Value.NumericValue = 0 Then
+
+                    Else
+                        ' A row with a total but no name in column B is also skipped.
+                        If workbook.Worksheets(0).Cells("B" & i.ToString.Trim).Value.ToString = "" Then
+
+
+                        Else
+                            ' The merge call takes a list, but this list holds only the current
+                            ' row, so each PDF is a letter for one employee.
+                            Dim listadoCertificados As New List(Of CombinacionCorrespondenciaCartaFondoSocial)
+                            Dim ti = New System.Globalization.CultureInfo("es-ES", False).TextInfo
+
+
+                            Dim itemCarta = New CombinacionCorrespondenciaCartaFondoSocial
+
+                            listadoCertificados.Add(itemCarta)
+                            itemCarta.DiaInicio = txtDiaInicio.EditText
+                            itemCarta.DiaFin = txtDiaFin.EditText
+                            itemCarta.DiaEscrito = txtDiaEscrito.EditText
+                            itemCarta.DNI = workbook.Worksheets(0).Cells("A" & i.ToString.Trim).Value.ToString
+
+                            Dim id As String
+                            If itemCarta.DNI = "00000000T" Then id = "parate"
+                            itemCarta.ApellidosNombre = workbook.Worksheets(0).Cells("B" & i.ToString.Trim).Value.ToString
+                            ' Amounts are formatted with "n2" in the current culture. For example,
+                            ' 1234.5 becomes "1.234,50" under es-ES. An empty cell is forced to
+                            ' the formatted zero by the following line.
+                            itemCarta.AyudaCaracterGeneral = workbook.Worksheets(0).Cells("C" & i.ToString.Trim).Value.NumericValue.ToString("n2")
+                            If workbook.Worksheets(0).Cells("C" & i.ToString.Trim).Value.ToString = "" Then itemCarta.AyudaCaracterGeneral = (0).ToString("n2")
+                            itemCarta.AyudaDescendientes = workbook.Worksheets(0).Cells("D" & i.ToString.Trim).Value.NumericValue.ToString("n2")
+                            If workbook.Worksheets(0).Cells("D" & i.ToString.Trim).Value.ToString = "" Then itemCarta.AyudaDescendientes = (0).ToString("n2")
+                            itemCarta.AyudaAtencionPersonasDiscapacitada = workbook.Worksheets(0).Cells("E" & i.ToString.Trim).Value.NumericValue.ToString("n2")
+                            If workbook.Worksheets(0).Cells("E" & i.ToString.Trim).Value.ToString = "" Then itemCarta.AyudaAtencionPersonasDiscapacitada = (0).ToString("n2")
+                            itemCarta.AyudaCaracterExcepcional = workbook.Worksheets(0).Cells("F" & i.ToString.Trim).Value.NumericValue.ToString("n2")
+                            If workbook.Worksheets(0).Cells("F" & i.ToString.Trim).Value.ToString = "" Then itemCarta.AyudaCaracterExcepcional = (0).ToString("n2")
+                            itemCarta.AyudaPersonalDiscapacidad = workbook.Worksheets(0).Cells("G" & i.ToString.Trim).Value.NumericValue.ToString("n2")
+                            If workbook.Worksheets(0).Cells("G" & i.ToString.Trim).Value.ToString = "" Then itemCarta.AyudaPersonalDiscapacidad = (0).ToString("n2")
+                            itemCarta.TotalAyuda = workbook.Worksheets(0).Cells("H" & i.ToString.Trim).Value.NumericValue.ToString("n2")
+                            If workbook.Worksheets(0).Cells("H" & i.ToString.Trim).Value.ToString = "" Then itemCarta.TotalAyuda = (0).ToString("n2")
+                            Dim email As String = workbook.Worksheets(0).Cells("I" & i.ToString.Trim).Value.ToString
+                            ' If the send is not real, the letter goes to the address in column K
+                            ' instead of column I.
+                            If cbEnvioReal.EditValue = False Then email = workbook.Worksheets(0).Cells("K" & i.ToString.Trim).Value.ToString
+
+                            ' The provisional template CARFONDO is the default, and CARFONDODE
+                            ' replaces it for a definitive send. First throws if no template has
+                            ' the code.
+                            Dim Plantilla = bd.PLANTILLAS.Where(Function(x) x.CODIGO = "CARFONDO").First
+                            If cbEnvioDefi.EditValue = True Then
+                                Plantilla = bd.PLANTILLAS.Where(Function(x) x.CODIGO = "CARFONDODE").First
+
+                            End If
+
+
+                            Dim fusion(7) As Byte
+                            fusion = CombinacionCorrespondencia.Utilidades.FusionaPlantillaENPDF(Plantilla.FICHEROS.FICHERO, listadoCertificados)
+
+                            ' The email body is the CUNOMI template decoded as UTF-8, with
+                            ' $CUERPO$ replaced by the text for the chosen mode.
+                            Dim computedHtml = System.Text.Encoding.UTF8.GetString(bd.PLANTILLAS.Where(Function(x) x.CODIGO = "CUNOMI").First.FICHEROS.FICHERO)
+                            Dim Fichero As New bdParlamento.FICHEROS()
+                            Fichero.FICHERO = fusion
+                            ' The file type stays TIPFIC.FONDOPRO in every mode. Only the file
+                            ' name and description change for a definitive send.
+                            Fichero.IDTIPO = fondoprovisional
+                            Fichero.NOMBREFICHERO = "fondo social provisional.pdf"
+                            Fichero.DESCRIPCION = "CARTA FONDO SOCIAL PROVISIONAL"
+                            If cbEnvioDefi.EditValue = True Then
+                                Fichero.NOMBREFICHERO = "fondo social definitivo.pdf"
+                                Fichero.DESCRIPCION = "CARTA FONDO SOCIAL DEFINITIVO"
+                            End If
+                            Fichero.OBSERVACIONES = itemCarta.ApellidosNombre
+                            bd.FICHEROS.AddObject(Fichero)
+                            ' The file is saved before the email is built because the email stores
+                            ' Fichero.IDFICHERO as its attachment. This call also commits the
+                            ' emails queued by earlier rows, so a failure partway through leaves
+                            ' the earlier rows' files and emails stored.
+                            bd.SaveChanges()
+
+                            Dim nuevocorreoENVIOINDIVIDUAL As New bdParlamento.CORREOS
+                            With nuevocorreoENVIOINDIVIDUAL
+
+                                ' The subject and body text follow cbEnvioDefi, matching the
+                                ' template and file name chosen above.
+                                If cbEnvioDefi.EditValue = True Then
+                                    .ASUNTO = "Relación definifiva de ayudas concedidas en cada modalidad (Fondo de Acción Social 2025) "
+                                    .CUERPO = computedHtml.Replace("$CUERPO$", "Adjunto remitimos relación definitiva de ayudas concedidas en cada modalidad (Fondo de Acción Social 2025) ")
+                                Else
+                                    .ASUNTO = " Relación provisional de ayudas concedidas en cada modalidad (Fondo de Acción Social 2025) "
+                                    .CUERPO = computedHtml.Replace("$CUERPO$", "Adjunto remitimos relación provisional de ayudas concedidas en cada modalidad (Fondo de Acción Social 2025) ")
+
+                                End If
+
+
+                                .RUTAFICHEROADJUNTO = ""
+                                .DESTINATARIO = email
+                                .REMITENTE = "comisionfondosocial@camara.example"
+
+                                .CODIGOAPLICACION = "CORREOSFONDOSOCIAL"
+                                .IDFICHEROADJUNTO = Fichero.IDFICHERO
+
+                                .IDCUENTA = IDCta
+                                .FECHACREACION = Now
+
+                            End With
+                            bd.CORREOS.AddObject(nuevocorreoENVIOINDIVIDUAL)
+
+                        End If
+
+
+                    End If
+                Next
+
+
+                ' This commits the email queued for the last processed row; earlier ones were
+                ' committed by the per-row save of the following row.
+                bd.SaveChanges()
+
+            End If
+        Else
+
+            Dim dlg As New Microsoft.Win32.OpenFileDialog
+
+
+            Dim result = dlg.ShowDialog()
+            If result = True Then
+                Dim diccionario As System.IO.TextReader = System.IO.File.OpenText(dlg.FileName)
+                Dim casa As String = ""
+                Dim key As String = ""
+                Dim fileData As Byte() = System.IO.File.ReadAllBytes(dlg.FileName)
+
+                Dim workbook As DevExpress.Spreadsheet.Workbook = New DevExpress.Spreadsheet.Workbook()
+
+                workbook.LoadDocument(fileData, DevExpress.Spreadsheet.DocumentFormat.Xlsx)
+
+
+                Dim CORFONDEFECTO As String = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CORFON.DEFECTO").DESCRIPCION
+
+                Dim fondoprovisional = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPFIC.FONDOPRO").IDENUMERACION
+                Dim IDCta = bd.CUENTASCORREO.First(Function(x) x.CODIGO = "COMISION").IDCUENTA
+
+
+                For i = 2 To workbook.Worksheets(0).GetUsedRange().RowCount + 3
+
+                    ' In this branch a row is skipped only when column A is empty. The amounts are
+                    ' not checked, so rows past the data are skipped because their A cell is
+                    ' empty.
+                    If workbook.Worksheets(0).Cells("A" & i.ToString.Trim).Value.ToString.Trim = "" Then
+
+                    Else
+
+                        Dim listadoCertificados As New List(Of CombinacionCorrespondenciaCartaFondoSocialAdEx)
+                        Dim ti = New System.Globalization.CultureInfo("es-ES", False).TextInfo
+
+
+                        Dim itemCarta = New CombinacionCorrespondenciaCartaFondoSocialAdEx
+
+                        listadoCertificados.Add(itemCarta)
+                        itemCarta.Tratamiento_corto = workbook.Worksheets(0).Cells("A" & i.ToString.Trim).Value.ToString
+                        itemCarta.DNI = workbook.Worksheets(0).Cells("B" & i.ToString.Trim).Value.ToString
+                        itemCarta.NOMBRE_APELLIDOS = workbook.Worksheets(0).Cells("C" & i.ToString.Trim).Value.ToString
+                        ' These cells are copied as displayed text, without the "n2" formatting
+                        ' used by the other branch.
+                        itemCarta.Ayuda_General = workbook.Worksheets(0).Cells("E" & i.ToString.Trim).Value.ToString
+                        itemCarta.Ayuda_Descendientes = workbook.Worksheets(0).Cells("F" & i.ToString.Trim).Value.ToString
+                        itemCarta.Ayuda_Discapacitados = workbook.Worksheets(0).Cells("G" & i.ToString.Trim).Value.ToString
+                        itemCarta.Ayuda_Excepcional = workbook.Worksheets(0).Cells("H" & i.ToString.Trim).Value.ToString
+                        itemCarta.Ayuda_personal_con_discapacidad = workbook.Worksheets(0).Cells("i" & i.ToString.Trim).Value.ToString
+                        itemCarta.Admitido_general = workbook.Worksheets(0).Cells("K" & i.ToString.Trim).Value.ToString
+                        itemCarta.texto_exclusion_general = workbook.Worksheets(0).Cells("L" & i.ToString.Trim).Value.ToString
+                        itemCarta.Admitido_descendientes = workbook.Worksheets(0).Cells("M" & i.ToString.Trim).Value.ToString
+                        itemCarta.texto_exclusion_descendientes = workbook.Worksheets(0).Cells("N" & i.ToString.Trim).Value.ToString
+                        itemCarta.Admitidos_discapacitados = workbook.Worksheets(0).Cells("O" & i.ToString.Trim).Value.ToString
+                        itemCarta.texto_exclusion_discapacitados = workbook.Worksheets(0).Cells("P" & i.ToString.Trim).Value.ToString
+                        itemCarta.admitido_excepcional = workbook.Worksheets(0).Cells("Q" & i.ToString.Trim).Value.ToString
+                        itemCarta.texto_exclusion_excepcional = workbook.Worksheets(0).Cells("R" & i.ToString.Trim).Value.ToString
+                        itemCarta.admitido_personal_con_discapacidad = workbook.Worksheets(0).Cells("S" & i.ToString.Trim).Value.ToString
+                        itemCarta.texto_exclusión_personal_con_discapacida = workbook.Worksheets(0).Cells("T" & i.ToString.Trim).Value.ToString
+                        itemCarta.DiaInicio = workbook.Worksheets(0).Cells("U" & i.ToString.Trim).Value.ToString
+                        itemCarta.DiaFin = workbook.Worksheets(0).Cells("V" & i.ToString.Trim).Value.ToString
+                        itemCarta.DiaEscrito = workbook.Worksheets(0).Cells("W" & i.ToString.Trim).Value.ToString
+                        Dim email As String = workbook.Worksheets(0).Cells("X" & i.ToString.Trim).Value.ToString
+                        ' If the send is not real, the address comes from column Y instead of
+                        ' column X.
+                        If cbEnvioReal.EditValue = False Then email = workbook.Worksheets(0).Cells("Y" & i.ToString.Trim).Value.ToString
+
+                        ' This branch always uses the CARFONREPR template, whatever cbEnvioDefi
+                        ' says.
+                        Dim Plantilla = bd.PLANTILLAS.Where(Function(x) x.CODIGO = "CARFONREPR").First
+
+
+                        Dim fusion(7) As Byte
+                        fusion = CombinacionCorrespondencia.Utilidades.FusionaPlantillaENPDF(Plantilla.FICHEROS.FICHERO, listadoCertificados)
+
+                        Dim computedHtml = System.Text.Encoding.UTF8.GetString(bd.PLANTILLAS.Where(Function(x) x.CODIGO = "CUNOMI").First.FICHEROS.FICHERO)
+                        Dim Fichero As New bdParlamento.FICHEROS()
+                        Fichero.FICHERO = fusion
+                        Fichero.IDTIPO = fondoprovisional
+                        Fichero.NOMBREFICHERO = "Relación provisional de admitido_excluido.pdf"
+                        Fichero.DESCRIPCION = "CARTA RELACIÓN PROVISIONAL DE ADMITIDO/EXCLUIDO EN CADA MODALIDAD"
+
+                        Fichero.OBSERVACIONES = itemCarta.NOMBRE_APELLIDOS
+                        bd.FICHEROS.AddObject(Fichero)
+                        ' The file is saved first so that the email below can reference IDFICHERO.
+                        ' This save also commits earlier rows' queued emails.
+                        bd.SaveChanges()
+
+                        Dim nuevocorreoENVIOINDIVIDUAL As New bdParlamento.CORREOS
+                        With nuevocorreoENVIOINDIVIDUAL
+
+                            .ASUNTO = "Relación provisional de ADMITIDO/EXCLUIDO en cada modalidad de ayuda solicitada (Fondo de Acción Social 2025)"
+                            .CUERPO = computedHtml.Replace("$CUERPO$", "Adjunto remitimos relación provisional de ADMITIDO/EXCLUIDO en cada modalidad de ayuda solicitada (Fondo de Acción Social 2025)")
+
+                            .RUTAFICHEROADJUNTO = ""
+                            .DESTINATARIO = email
+                            .REMITENTE = "comisionfondosocial@camara.example"
+
+                            .CODIGOAPLICACION = "CORREOSFONDOSOCIAL"
+                            .IDFICHEROADJUNTO = Fichero.IDFICHERO
+
+                            .IDCUENTA = IDCta
+                            .FECHACREACION = Now
+
+                        End With
+                        bd.CORREOS.AddObject(nuevocorreoENVIOINDIVIDUAL)
+
+
+                    End If
+                Next
+
+
+                ' This commits the email queued for the last processed row.
+                bd.SaveChanges()
+
+            End If
+
+        End If
+
+    End Sub
+
+End Class

@@ -1,0 +1,350 @@
+Imports System.Windows.Controls
+Imports System.Windows
+Imports System.Windows.Documents
+Imports bdParlamento
+Imports zendaVex
+Imports System.Collections.Generic
+Imports System.ComponentModel
+
+Partial Public Class ucGenerarCorreosCertificadoRenta
+    Implements zendaVex.IApLineas
+    Private bd As bdParlamento.parlamentoEntities
+    Private WithEvents apLineas As zendaVex.ApLineas
+    Dim ElementosSeleccionados As New zendaVex.SelectionHelper(Of Integer)
+
+    Friend idNomina As Integer
+    Private htIncidencias As Hashtable
+    Public ReadOnly Property NombreTablaBase As String
+        Get
+            Return "PERSONAS"
+        End Get
+    End Property
+
+    Public Function ObtieneContexto(ByVal dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
+        Me.bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Info)
+        Return Me.bd
+    End Function
+
+    Public Function ObtieneCampoIndice() As String
+
+        Return "IDPERSONA"
+    End Function
+
+    Public Sub Nuevo() Implements zendaVex.IApLineas.Nuevo
+    End Sub
+
+    Public Sub EstableceApLin(ByVal ApLin As zendaVex.ApLineas) Implements zendaVex.IApLineas.EstableceApLin
+        Me.apLineas = ApLin
+    End Sub
+
+    Public Function ObtienePermisos() As zendaVex.Permisos Implements zendaVex.IApLineas.ObtienePermisos
+        Dim permisos As zendaVex.Permisos
+
+        permisos = Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", Me.apLineas.dsc.idUsuario)
+        ' Deleting and adding rows are always disabled here, whatever the user's permissions on
+        ' AP.ADMINISTRATIVOS allow.
+        permisos.Eliminar = False
+        permisos.Nuevos = False
+        Return permisos
+    End Function
+
+    Private Sub apLineas_Cargado() Handles apLineas.Cargado
+        ' The year defaults to the previous calendar year.
+        teAño.EditValue = Now.Year - 1
+        lgFiltro.Header = "Generación correos: Certificado Renta " & teAño.EditValue
+        ' Select-all and invert are hidden so the selection stays limited to the rows this screen
+        ' allows.
+        CType(apLineas.ContenedorL.btSeleccionar, DevExpress.Xpf.Bars.BarItem).IsVisible = False
+        CType(apLineas.ContenedorL.btInvertir, DevExpress.Xpf.Bars.BarItem).IsVisible = False
+
+        gcCorreoElectronico.AllowEditing = DevExpress.Utils.DefaultBoolean.False
+        gcCorreoElectronico.ReadOnly = False
+    End Sub
+
+
+    Dim DatacontextEstablecido As Boolean
+    Public Sub EstableceDataContext(ByRef DataContext As Object, Optional ByVal BackGround As Boolean = False) Implements zendaVex.IApLineas.EstableceDataContext
+        Dim lst As New List(Of Accion)
+        lst.Add(New Accion With {.idAccion = 1, .Descripcion = "GENERAR CORREOS CERTIFICACO HACIENDA"})
+        CType(apLineas.ContenedorL.cbAcciones, DevExpress.Xpf.Editors.Settings.LookUpEditSettingsBase).ItemsSource = lst
+        apLineas.ContenedorL.beAcciones.EditValue = lst.First.idAccion
+        DatacontextEstablecido = True
+
+        ObtieneCertificadoHacienda()
+
+        tvNominas.AllowEditing = True
+    End Sub
+
+    Private Function ObtieneCertificadoHacienda() As List(Of PERSONAS)
+        Try
+            If DatacontextEstablecido Then
+                Dim idFicheroIrpf As Integer = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPER.ALTOCARGO").First.IDENUMERACION
+                Dim idFicheroDipAsig As Integer = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPER.DIPASIG").First.IDENUMERACION
+                Dim seleccion = New List(Of PERSONAS)
+
+                ' The incidences are rebuilt on each load. The Incidencias column reads them by
+                ' NIF.
+                htIncidencias = New Hashtable
+
+                Dim ssh As Renci.SshNet.SftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
+                ssh.Connect()
+
+                ' The year is appended directly to the folder name, so 2023 gives
+                ' ".../certificados2023".
+                Dim rutaHacienda = "retribuciones_diputados/borrame/certificados" & teAño.EditValue
+
+                ' The filter is case-sensitive and matches ".pdf" anywhere in the path.
+                Dim lstFicheros = (From x In ssh.ListDirectory(rutaHacienda) Select x.FullName).Where(Function(x) x.Contains(".pdf")).ToList()
+                Dim personas As String = ""
+                For Each archivo As String In lstFicheros.ToList
+                    Dim Dni As String = ""
+                    Dim Apellidos As String = ""
+                    'hay que sacar el NIF y apellidos de los pps
+                    If (ssh.ConnectionInfo.Host = "192.168.41.81") Then
+                        ' The NIF and surname come from the file name, at a path segment whose
+                        ' index depends on the connected host. The name must look like
+                        ' "<NIF>_<SURNAME>.pdf": ".../12345678A_GARCIA.pdf" gives Dni "12345678A"
+                        ' and Apellidos "GARCIA". A name without "_" throws, and the Catch below
+                        ' shows that error.
+                        Dni = archivo.Split("/")(6).Split("_")(0)
+                        Apellidos = archivo.Split("/")(6).Split("_")(1).Split(".")(0)
+                    Else
+                        Dni = archivo.Split("/")(4).Split("_")(0)
+                        Apellidos = archivo.Split("/")(4).Split("_")(1).Split(".")(0)
+                    End If
+
+                    ' A file whose NIF matches no person still gets a row, as a new unsaved
+                    ' PERSONAS with only NIF and APELLIDOS.
+                    Dim per = If((From x In bd.PERSONAS Where x.NIF = Dni).Any, (From x In bd.PERSONAS Where x.NIF = Dni).First, Nothing)
+                    If (per Is Nothing) Then
+                        per = New PERSONAS
+                        per.NIF = Dni
+                        per.APELLIDOS = Apellidos
+                    End If
+
+                    ' The full SFTP path is kept here because GenerarCorreos uses it as the
+                    ' attachment path.
+                    per.LibreAlfabetico1 = archivo
+                    seleccion.Add(per)
+
+                Next archivo
+
+                'Crear incidencias
+                For Each per In seleccion
+                    Dim email As String = per.CORREOELECTRONICOLDAP
+                    Dim erroLeerLDap As String = ""
+                    ' The LDAP address replaces the stored one only when it contains "@" and "."
+                    ' and differs from it.
+                    If (email.Contains("@") And email.Contains(".") And Not email = per.CORREOELECTRONICO) Then
+                        per.CORREOELECTRONICO = email
+                    Else
+                        If (email = "** ERROR EN LA LECTURA LDAP **") Then
+                            erroLeerLDap = "ERROR EN LA LECTURA LDAP"
+                        End If
+                    End If
+
+                    If Not (per.CORREOELECTRONICO IsNot Nothing AndAlso per.CORREOELECTRONICO.Contains("@") AndAlso per.CORREOELECTRONICO.Contains(".")) Then
+                        erroLeerLDap += ", CORREO ELECTRÓNICO INVALIDO"
+                    End If
+
+                    If Not ssh.Exists(rutaHacienda & "/") Then
+                        erroLeerLDap += ", FICHERO NO GENERADO"
+                    End If
+
+                    ' Every incidence after the first is appended with a leading ", ". When the
+                    ' LDAP error is absent, the string starts with the separator, so ", CORREO
+                    ' ELECTRÓNICO INVALIDO, FICHERO NO GENERADO" becomes "CORREO ELECTRÓNICO
+                    ' INVALIDO, FICHERO NO GENERADO".
+                    If erroLeerLDap.StartsWith(", ") Then
+                        erroLeerLDap = erroLeerLDap.Substring(2)
+                    End If
+                    If Not erroLeerLDap = "" Then
+                        ' Hashtable.Add throws on a duplicate key, so two files with the same NIF
+                        ' stop the whole load and show the error.
+                        htIncidencias.Add(per.NIF, erroLeerLDap)
+                    End If
+                Next
+
+                gcNominas.ItemsSource = seleccion.OrderBy(Function(x) x.APELLIDOS & x.NOMBRE)
+                Dim lst = seleccion.Where(Function(x) x.CORREOELECTRONICO IsNot Nothing AndAlso x.CORREOELECTRONICO.Contains("@") AndAlso x.CORREOELECTRONICO.Contains(".")).ToList
+                ' Seleccionamos los que tengan correo electrónico
+                If lst.Count > 0 Then
+                    ' Rows with an address containing "@" and "." are preselected, so only those
+                    ' are sent unless the user changes the selection.
+                    gcNominas.SelectedItems = lst
+                End If
+
+                Return seleccion
+            Else
+                Return Nothing
+            End If
+        Catch ex As Exception
+            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
+            Return Nothing
+        End Try
+    End Function
+
+    Private Sub GenerarCorreos()
+        Try
+            Dim bdCorreos As bdParlamento.parlamentoEntities = Utilidades.NuevaConexion(apLineas.dcn.BasesDatos(0), NivelLogs.Info)
+            Dim seleccion As List(Of PERSONAS) = gcNominas.ElementosSeleccionados.Cast(Of PERSONAS).ToList
+            ' An empty selection ends here, and the Catch shows this text as a warning.
+            If seleccion.Count = 0 Then Throw New Exception("Marque primero las personas de las que quiere enviar el correo electrónico")
+
+            Dim cuenta As CUENTASCORREO
+
+            ' The sending account depends on which database server the connection string names.
+            If bdCorreos.Connection.ConnectionString.Contains("192.168.41.81") Or bdCorreos.Connection.ConnectionString.Contains("bdservidor.example") Then
+                ' Buscamos la cuenta del correo
+                cuenta = (From x In bdCorreos.CUENTASCORREO Where x.CODIGO = "JALBEREN").First
+
+            Else
+                cuenta = (From x In bdCorreos.CUENTASCORREO Where x.CODIGO = "DEFECTO").First
+            End If
+
+            ' Obtenemos la plantilla del mensaje
+            Dim cuerpo = System.Text.Encoding.UTF8.GetString((From x In bd.PLANTILLAS Where x.CODIGO = "CUNOMI").First.FICHEROS.FICHERO)
+
+            ' Only persons without FECHABAJA get a message.
+            For Each archivo In seleccion.Where(Function(x) x.FECHABAJA Is Nothing And (x.CORREOELECTRONICO IsNot Nothing Or x.CORREOELECTRONICO <> ""))
+                Dim cor As New CORREOS
+
+
+                With cor
+                    .ASUNTO = "Certificado retenciones irpf " & teAño.EditValue
+                    ' The template must contain "$CUERPO$" for the certificate text to appear in
+                    ' the body.
+                    .CUERPO = cuerpo.Replace("$CUERPO$", "Adjunto remitimos  Certificado retenciones irpf " & teAño.EditValue)
+                    .RUTAFICHEROADJUNTO = archivo.LibreAlfabetico1
+                    .DESTINATARIO = archivo.CORREOELECTRONICO
+                    .REMITENTE = "gestion.economica@organismo.example"
+                    .CODIGOAPLICACION = "CORREOSNOMINAS"
+                    .IDCUENTA = cuenta.IDCUENTA
+                    .IDPERSONA = archivo.IDPERSONA
+                    .FECHACREACION = Now
+                End With
+                bdCorreos.CORREOS.AddObject(cor)
+
+            Next
+
+            ' All messages are written in a single SaveChanges, so a failure queues none of them.
+            bdCorreos.SaveChanges()
+            DevExpress.Xpf.Core.DXMessageBox.Show("Se han generado " & seleccion.Count.ToString & " correos.", "Generacion Correos")
+        Catch ex As Exception
+            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Atención", MessageBoxButton.OK, MessageBoxImage.Warning)
+        End Try
+    End Sub
+
+    Private Sub gcNominas_SeleccionCambiada(sender As zendaVex.tsGridControl, e As DevExpress.Xpf.Grid.GridSelectionChangedEventArgs) Handles gcNominas.SeleccionCambiada
+        ' A row that is added to the selection is unselected again when its e-mail looks invalid
+        ' or its payroll record has no file.
+        Select Case e.Action
+            Case CollectionChangeAction.Add
+                Dim fila As Integer = tvNominas.FocusedRowHandle
+                Dim correo As String = gcNominas.GetCellValue(fila, "PERSONAS.CORREOELECTRONICO")
+
+                Dim Seleccionada As Integer = CInt(gcNominas.GetCellValue(fila, "IDNOMINATRABAJADOR"))
+
+
+                Dim n As NOMINATRABAJADORCABECERA = (From X In bd.NOMINATRABAJADORCABECERA Where X.IDNOMINATRABAJADOR = Seleccionada).First
+                If (String.IsNullOrEmpty(correo) OrElse Not (correo.Contains(".") And correo.Contains("@"))) Or Not n.ExisteFichero Then
+                    gcNominas.UnselectItem(fila)
+                End If
+
+
+            Case CollectionChangeAction.Refresh
+                Dim seleccionadas() As Integer = gcNominas.GetSelectedRowHandles()
+                ' The loop runs backwards because unselecting rows changes the set of selected
+                ' handles.
+                For i As Integer = seleccionadas.Count - 1 To 0 Step -1
+                    Dim correo As String = gcNominas.GetCellValue(seleccionadas(i), "PERSONAS.CORREOELECTRONICO")
+
+
+                    Dim Seleccionada As Integer = CInt(gcNominas.GetCellValue(seleccionadas(i), "IDNOMINATRABAJADOR"))
+
+
+                    Dim n As NOMINATRABAJADORCABECERA = (From X In bd.NOMINATRABAJADORCABECERA Where X.IDNOMINATRABAJADOR = Seleccionada).First
+
+                    If (String.IsNullOrEmpty(correo) OrElse Not (correo.Contains(".") And correo.Contains("@"))) Or Not n.ExisteFichero Then
+                        gcNominas.UnselectItem(seleccionadas(i))
+                    End If
+                Next
+        End Select
+    End Sub
+
+    Private Sub teAño_Validate(sender As Object, e As DevExpress.Xpf.Editors.ValidationEventArgs)
+        ' Only years from 2015 to 2099 inclusive are accepted.
+        If CInt(e.Value) < 2015 Or CInt(e.Value) > 2099 Then
+            e.IsValid = False
+        Else
+            e.IsValid = True
+        End If
+    End Sub
+
+    Public ReadOnly Property Titulo As String Implements zendaVex.IApLineas.Titulo
+        Get
+            Return "Generar Correos Electrónicos de Nóminas"
+        End Get
+    End Property
+
+    Public Function ObtieneRejilla() As tsGridControl Implements IApLineas.ObtieneRejilla
+        Return Me.gcNominas
+    End Function
+
+    Private Sub apLineas_EjecutarAccion(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idAccion As Integer) Handles apLineas.EjecutarAccion
+        Select Case idAccion
+            Case 1
+                GenerarCorreos()
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' The Incidencias column has no backing field. Its value comes from htIncidencias, or is empty
+    ''' when the NIF has no incidence.
+    ''' </summary>
+    Private Sub gcNominas_CustomUnboundColumnData(sender As Object, e As DevExpress.Xpf.Grid.GridColumnDataEventArgs)
+        Select Case e.Column.FieldName.ToLower()
+            Case "incidencias"
+                Dim NIF As String = e.GetListSourceFieldValue("PERSONAS.NIF")
+                If htIncidencias.Contains(NIF) Then
+                    e.Value = htIncidencias.Item(NIF)
+                Else
+                    e.Value = ""
+                End If
+
+        End Select
+    End Sub
+
+    Private Sub tvNominas_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs) Handles tvNominas.CellValueChanged
+        Select Case e.Column.FieldName.ToLower()
+            Case "personas.correoelectronico"
+                Dim fila As Integer = tvNominas.FocusedRowHandle
+                Dim correo As String = gcNominas.GetCellValue(fila, "PERSONAS.CORREOELECTRONICO")
+
+                Dim IdFichero As Integer? = gcNominas.GetCellValue(fila, "IDFICHERONOMINA")
+
+                If (String.IsNullOrEmpty(correo) OrElse Not (correo.Contains(".") And correo.Contains("@"))) Or Not IdFichero.HasValue Then
+                    gcNominas.UnselectItem(fila)
+                End If
+        End Select
+    End Sub
+
+    Private Sub apLineas_Enlazar(Celda As DevExpress.Xpf.Grid.EditGridCellData, ByVal Defecto As Boolean) Handles apLineas.Enlazar
+        Try
+            Dim strNombreColumna As String = Celda.Column.FieldName
+            Select Case strNombreColumna
+                Case "PERSONAS.APELLIDOSNOMBRE", "PERSONAS.NIF"
+                    ' Abrimos la ficha de nomina de una persona
+                    Dim IdPersona As Integer = CType(gcNominas.CurrentItem, NOMINATRABAJADORCABECERA).IDPERSONA
+                    Dim uc As New ucNominaPersona
+                    Dim inicio As dxwInicio = Window.GetWindow(Me)
+                    Comun.AbrirUcCL(uc, inicio.grupodoc, Nothing, apLineas.dcfg, apLineas.dcn, 0, apLineas.dsc, apLineas.OtrosParametros, IdPersona, True)
+            End Select
+        Catch ex As Exception
+            ' Errors while opening the record are only written to debug output, so the user sees
+            ' nothing.
+            Debug.Write(ex.Message)
+        End Try
+    End Sub
+
+End Class

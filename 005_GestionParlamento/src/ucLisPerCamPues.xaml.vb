@@ -1,0 +1,202 @@
+Imports System.Data.Entity
+Imports bdParlamento
+Public Class ucLisPerCamPues
+    Implements zendaVex.IApCabLin
+    Dim bd As parlamentoEntities
+
+    Friend lp As List(Of PERSONAS)
+    Friend pl As PLANTILLAS
+
+    Private WithEvents apCL As zendaVex.ApCabLin
+
+
+    Public ReadOnly Property Titulo As String Implements zendaVex.IApCabLin.Titulo
+        Get
+            Titulo = "Listado de Personas que han Cambiado de Puesto"
+        End Get
+    End Property
+    Public ReadOnly Property CampoIndice As String Implements zendaVex.IApCabLin.CampoIndice
+        Get
+            CampoIndice = ""
+        End Get
+    End Property
+    Public ReadOnly Property NombreTablaBase As String Implements zendaVex.IApCabLin.NombreTablaBase
+        Get
+            NombreTablaBase = ""
+        End Get
+    End Property
+    Public Sub EstableceApCabLin(ApCabLin As zendaVex.ApCabLin) Implements zendaVex.IApCabLin.EstableceApCabLin
+        ' apCL is WithEvents, so this assignment wires apCL_EjecutarAccion.
+        apCL = ApCabLin
+    End Sub
+    Public Function ObtienePermisos() As zendaVex.Permisos Implements zendaVex.IApCabLin.ObtienePermisos
+
+        Dim p As New zendaVex.Permisos
+        p.Eliminar = False
+        p.Nuevos = False
+        p.Modificar = False
+        p.Otros = False
+        p.Consultar = True
+        ObtienePermisos = p
+
+    End Function
+    Public Function ObtieneTituloPestaña() As String Implements zendaVex.IApCabLin.ObtieneTituloPestaña
+
+
+        ' Throws unless apCL.DataContext is a SESIONES.
+        With CType(apCL.DataContext, SESIONES)
+            ObtieneTituloPestaña = .FECHAHORAINICIO.ToString + " " + .DESCRIPCION
+        End With
+
+    End Function
+
+    Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements zendaVex.IApCabLin.EstableceOrigenDatosAuxiliares
+    End Sub
+    ''' <summary>
+    ''' Uses bd, so ObtieneContexto must have run first.
+    ''' </summary>
+    Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object _
+                                               Implements zendaVex.IApCabLin.ObtieneDataContext
+
+
+        ' The default window is the last 24 hours up to now.
+        teFechaInicial.EditValue = Now.Subtract(New TimeSpan(1, 0, 0, 0))
+        teFechaFinal.EditValue = Now
+
+        Dim Lista As New List(Of zendaVex.Accion)
+        Lista.Add(New zendaVex.Accion With {.idAccion = 1, .Descripcion = "LISTADO DE PERSONAS QUE CAMBIAN DE PUESTO"})
+
+
+        apCL.ContenedorCL.cbAcciones.ItemsSource = Lista
+        ' Preselects the only action so that idAccion 1 is ready to run.
+        apCL.ContenedorCL.beAcciones.EditValue = Lista.First.idAccion
+
+        ' The text of the chosen item decides which branch CambioPuesto takes.
+        cbTipoPersona.ItemsSource = (From x In bd.ENUMERACIONES
+                        Where x.GRUPOSENUMERACIONES.GRUPO = "GRUPER").ToList
+
+    End Function
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext _
+                               Implements zendaVex.IApCabLin.ObtieneContexto
+        bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), _
+                                          NivelLogs.Completo, "", "")
+        Return bd
+    End Function
+
+    Public Sub apCL_EjecutarAccion(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idAccion As Integer) Handles apCL.EjecutarAccion
+        Select Case idAccion
+            Case 1
+                Try
+
+                    Dim FechaInicio As Date? = teFechaInicial.EditValue
+                    Dim FechaFin As Date? = teFechaFinal.EditValue
+
+                    ' EditValue is Nothing when the user clears a date with ClearButton.
+                    If FechaInicio Is Nothing Or FechaFin Is Nothing Then
+                        Throw New Exception("Las fechas de inicio y fin son obligatorias")
+                    End If
+
+
+                    ' Equal dates are allowed.
+                    If FechaFin < FechaInicio Then
+                        Throw New Exception("La fecha de inicio no puede ser posterior a la de fin")
+                    End If
+
+
+                    Dim tp As Integer = (From x In bd.ENUMERACIONES
+                       Where x.CODIGO = "TIPPER.ALTOCARGO").First.IDENUMERACION
+
+                    ' The result may be Nothing if CambioPuesto failed; it is passed to the
+                    ' template as is.
+                    Dim tipoPersona = CambioPuesto(FechaInicio.Value, FechaFin.Value, bd, cbTipoPersona.DisplayText)
+
+                    Dim idFuentePlantilla As Integer = (From x In bd.PLANTILLAS
+                                                      Where x.CODIGO = "LIPECAPU").First.IDPLANTILLA
+
+                    Dim hp As New Hashtable
+                    ' The keys must match the parameter names the LIPECAPU template reads.
+                    hp.Add("FechaInicio", FechaInicio)
+                    hp.Add("FechaFin", FechaFin)
+
+                    Comun.MuestraImpresos(bd, idFuentePlantilla, tipoPersona, apCL.GrupoDocumentos, zendaVex.Comun.dm.DockController, "", hp, False)
+
+                Catch ex As Exception
+                    DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Atención")
+                End Try
+        End Select
+    End Sub
+    ''' <summary>
+    ''' Returns every post, in the window, of people who held posts of at least two distinct
+    ''' IDTIPOPUESTOTRABAJO values there. Example: posts of types A and B give both rows; two posts
+    ''' of type A give none. Rows are sorted by surname, then start date. On any error it shows the
+    ''' message and returns Nothing.
+    ''' </summary>
+    Shared Function CambioPuesto(fi As Date, ff As Date, _
+                                 bd As bdParlamento.parlamentoEntities, _
+                                 Tipo As String) _
+                            As Object
+
+        Dim FechaInicial As Date = fi
+        Dim FechaFinal As Date = ff
+        Try
+            ' Each First throws if its code is missing. The Catch below then turns that into a
+            ' message and a Nothing result.
+            Dim tp As Integer = (From x In bd.ENUMERACIONES
+                       Where x.CODIGO = "TIPPER.ALTOCARGO").First.IDENUMERACION
+
+            Dim ev As Integer = (From x In bd.ENUMERACIONES
+                       Where x.CODIGO = "TIPPER.EVENTUAL").First.IDENUMERACION
+
+            Dim fu As Integer = (From x In bd.ENUMERACIONES
+                       Where x.CODIGO = "TIPPER.FUNCIONARIO").First.IDENUMERACION
+
+            Dim la As Integer = (From x In bd.ENUMERACIONES
+                       Where x.CODIGO = "TIPPER.LABORAL").First.IDENUMERACION
+
+            Dim ii As Integer = (From x In bd.ENUMERACIONES
+                       Where x.CODIGO = "TIPPER.INTERINO").First.IDENUMERACION
+
+            ' Tipo is the combo's display text. Only the exact text "DIPUTADOS" picks this branch.
+            ' Any other value, including empty, lists people of the four staff types instead.
+            If Tipo = "DIPUTADOS" Then
+
+
+                ' "Deputies" here means any person whose type is none of the four staff types.
+                Return (From x In bd.PUESTOSTRABAJO
+                           Where x.PERSONAS.IDTIPO <> ev And _
+                               x.PERSONAS.IDTIPO <> fu And _
+                               x.PERSONAS.IDTIPO <> la And _
+                               x.PERSONAS.IDTIPO <> ii And _
+                               ((x.FECHAINICIO.Value >= FechaInicial And _
+                                 x.FECHAINICIO.Value <= FechaFinal OrElse x.FECHAFIN Is Nothing) Or _
+                                (x.FECHAFIN.HasValue AndAlso (x.FECHAFIN.Value >= FechaInicial And x.FECHAFIN.Value <= FechaFinal)))).Include(Function(x) x.PERSONAS).ToList _
+                       .Where(Function(p) p.PERSONAS.PUESTOSTRABAJO.Where(Function(x) (x.FECHAINICIO.Value >= FechaInicial And x.FECHAINICIO.Value <= FechaFinal OrElse x.FECHAFIN Is Nothing) Or _
+                                                                                     (x.FECHAFIN.HasValue AndAlso (x.FECHAFIN.Value >= FechaInicial And x.FECHAFIN.Value <= FechaFinal))) _
+                                                                 .GroupBy(Function(x) x.IDTIPOPUESTOTRABAJO).Count > 1) _
+                       .OrderBy(Function(x) x.PERSONAS.APELLIDOS).ThenBy(Function(x) x.FECHAINICIO).ToList
+
+
+            Else
+
+                Return (From x In bd.PUESTOSTRABAJO
+                               Where (x.PERSONAS.IDTIPO = ev Or _
+                                      x.PERSONAS.IDTIPO = fu Or _
+                                      x.PERSONAS.IDTIPO = la Or _
+                                      x.PERSONAS.IDTIPO = ii) And _
+                                   ((x.FECHAINICIO.Value >= FechaInicial And _
+                                     x.FECHAINICIO.Value <= FechaFinal OrElse x.FECHAFIN Is Nothing) Or _
+                                    (x.FECHAFIN.HasValue AndAlso (x.FECHAFIN.Value >= FechaInicial And x.FECHAFIN.Value <= FechaFinal)))).Include(Function(x) x.PERSONAS).ToList _
+                       .Where(Function(p) p.PERSONAS.PUESTOSTRABAJO.Where(Function(x) (x.FECHAINICIO.Value >= FechaInicial And x.FECHAINICIO.Value <= FechaFinal OrElse x.FECHAFIN Is Nothing) Or _
+                                                                                     (x.FECHAFIN.HasValue AndAlso (x.FECHAFIN.Value >= FechaInicial And x.FECHAFIN.Value <= FechaFinal))) _
+                                                                 .GroupBy(Function(x) x.IDTIPOPUESTOTRABAJO).Count > 1) _
+                       .OrderBy(Function(x) x.PERSONAS.APELLIDOS).ThenBy(Function(x) x.FECHAINICIO).ToList
+
+            End If
+
+        Catch ex As Exception
+            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Atención")
+        End Try
+
+
+    End Function
+End Class

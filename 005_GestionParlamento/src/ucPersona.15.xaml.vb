@@ -1,0 +1,5 @@
+Partial Public Class ucPersona
+    Inherits System.Windows.Controls.UserControl
+    Implements zendaVex.IApCabLin
+
+End Class

@@ -1,0 +1,222 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports zendaVex
+Imports bdParlamento
+Imports bdReloj
+Imports DevExpress.Spreadsheet
+Imports DevExpress.Utils.CommonDialogs
+Imports System.Data.Objects
+Imports System.IO
+Imports DevExpress.Spreadsheet.Export.Xlsx
+Imports System.Security.Cryptography
+
+Partial Public Class ucPersonas
+    Inherits UserControl
+    Implements IApLineas
+
+    WithEvents ApLineas As ApLineas
+
+    Dim bd As parlamentoEntities
+
+    Private Sub ApLineas_EjecutarAccion(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idAccion As Integer)
+        Try
+            Select Case idAccion
+                Case 1
+                    Dim lista = ObtieneListaIDPERSONAs()
+                    Dim d As New Microsoft.Win32.SaveFileDialog()
+                    ' Date parts are not zero-padded. For example, the name ends in
+                    ' "2024-3-5.xml".
+                    d.FileName = "Regularización " & Now.Year.ToString & "-" & Now.Month.ToString & "-" & Now.Day.ToString & ".xml"
+                    d.Filter = "Archivo xml|*.xml"
+                    d.DefaultExt = ".xml"
+                    If d.ShowDialog() Then
+                        ' The regularization runs against the first configured database. The
+                        ' message and the listing appear only when Iniciar returns True.
+                        Dim irpf = New Calculos.IRPF(lista, ApLineas.dcn.BasesDatos(0), d.FileName)
+                        If irpf.Iniciar Then
+                            DevExpress.Xpf.Core.DXMessageBox.Show("Se han regularizado " & lista.Count.ToString & " IRPF's", "Regularización IRPF", MessageBoxButton.OK)
+                            ListadoRegularizacionIrpf(Me, irpf.IRPFSGenerados, bd, ApLineas.GrupoDocumentos, dm.DockController)
+                        End If
+                    End If
+
+                Case 2
+                    If DevExpress.Xpf.Core.DXMessageBox.Show("¿Está seguro de querer establecer la situación actual del irpf al anterior?", "Atención", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
+                        Dim listaPersonas = ObtieneListaPersonas()
+                        For Each persona In listaPersonas
+                            persona.EstableceSituacionIRPFAnterior(bd)
+                        Next
+                        ' Changes are saved once, after every selected person has been updated.
+                        bd.SaveChanges()
+                    End If
+                Case 3
+                    Dim d As New Microsoft.Win32.OpenFileDialog
+                    If d.ShowDialog Then
+                        Dim stream As TextReader = File.OpenText(d.FileName)
+                        Dim str As String = ""
+                        Dim Val = ""
+                        Do
+                            str = stream.ReadLine()
+                            If Not str Is Nothing Then
+                                Dim values = str.Split(";")
+                                Val = values(0).Trim
+                                ' Both sides are trimmed, so padding in the stored NIF or in the
+                                ' file does not stop a match. Each line is "NIF;amount".
+                                If bd.PERSONAS.Any(Function(x) x.NIF.Trim = Val) Then
+                                    Dim persona = bd.PERSONAS.First(Function(x) x.NIF.Trim = Val)
+                                    persona.SEGUROACCIDENTE = Double.Parse(values(1))
+                                Else
+                                    ' An unknown NIF is only reported, and the rest of the file is
+                                    ' still read.
+                                    MessageBox.Show("PERSONA NO ENCONTRADA EN LA BD: " & Val)
+                                End If
+                            End If
+                        Loop Until str Is Nothing
+                        DevExpress.Xpf.Core.DXMessageBox.Show("Se han incorporado los Seguros de accidente", 0)
+                        stream.Close()
+                        bd.SaveChanges()
+                    End If
+                Case 4
+                    Dim d As New Microsoft.Win32.OpenFileDialog
+                    If d.ShowDialog Then
+                        Dim stream As TextReader = File.OpenText(d.FileName)
+                        Dim str As String = ""
+                        Dim Val = ""
+                        Do
+                            str = stream.ReadLine()
+                            If Not str Is Nothing Then
+                                ' Each line is "NIF;year;month;total". A value that does not parse
+                                ' throws out of the loop before SaveChanges is reached.
+                                Dim values = str.Split(";")
+                                Val = values(0).Trim
+                                ' Unlike the accident-insurance import, the NIF here is compared
+                                ' untrimmed. A stored NIF with padding is not matched, and the
+                                ' line is reported.
+                                If bd.PERSONAS.Any(Function(x) x.NIF = Val) Then
+                                    Dim persona = bd.PERSONAS.First(Function(x) x.NIF = Val)
+                                    ' A record for the same year and month is updated, so one file
+                                    ' line never adds a duplicate month.
+                                    If persona.PRODUCTIVIDAD.Count(Function(x) x.AÑO = values(1) And x.MES = values(2)) > 0 Then
+                                        Dim productividad = persona.PRODUCTIVIDAD.First(Function(x) x.AÑO = values(1) And x.MES = values(2))
+                                        productividad.AÑO = Integer.Parse(values(1))
+                                        productividad.MES = Integer.Parse(values(2))
+                                        productividad.IMPORTETOTAL = Double.Parse(values(3))
+                                        ' The monthly amount is one twelfth of the total. For
+                                        ' example, 1200 gives 100.
+                                        productividad.IMPORTEMES = productividad.IMPORTETOTAL / 12
+                                        ' An existing paid amount is kept, and only a null is set
+                                        ' to 0. A new record starts at 0.
+                                        If productividad.IMPORTEPAGADO Is Nothing Then
+                                            productividad.IMPORTEPAGADO = 0
+                                        End If
+
+                                    Else
+                                        Dim nueva As New PRODUCTIVIDAD
+                                        nueva.AÑO = Integer.Parse(values(1))
+                                        nueva.MES = Integer.Parse(values(2))
+                                        nueva.IMPORTETOTAL = Double.Parse(values(3))
+                                        nueva.IMPORTEMES = nueva.IMPORTETOTAL / 12
+                                        nueva.IMPORTEPAGADO = 0
+                                        persona.PRODUCTIVIDAD.Add(nueva)
+                                    End If
+                                Else
+                                    MessageBox.Show(Val)
+                                End If
+                            End If
+                        Loop Until str Is Nothing
+                        DevExpress.Xpf.Core.DXMessageBox.Show("Se han incorporado productividades", 0)
+                        stream.Close()
+                        bd.SaveChanges()
+                    End If
+                Case 5
+                    Dim d As New Microsoft.Win32.OpenFileDialog
+                    If d.ShowDialog Then
+                        Try
+                            Dim salidaAEAT As AEATRetencionesSalida2024 = norbeno.Utilidades.DeserializaFichero(d.FileName, GetType(AEATRetencionesSalida2024))
+                            Dim listaSalida As New List(Of ComparativaSalidaAEAT)
+                            For Each Retenedor In salidaAEAT.Retenedor
+                                For Each Retenido In Retenedor.Retenido
+                                    Try
+                                        ' First throws when the NIF is not in PERSONAS. A missing
+                                        ' SITUACIONACTUALIRPF also throws here. Both cases fall to
+                                        ' the Catch and are listed as not found, with 0 as the
+                                        ' stored rate.
+                                        Dim persona = bd.PERSONAS.First(Function(x) x.NIF = Retenido.Nif)
+                                        Dim salida = New ComparativaSalidaAEAT
+                                        salida.CIF = Retenido.Nif
+                                        salida.Nombre = persona.APELLIDOSNOMBRE
+                                        salida.SituacionActualIRPF_BD = persona.SITUACIONACTUALIRPF.TIPODERETENCIONCALCULADO
+                                        salida.SituacionActualIRPFFichero = Retenido.TipoRetencion
+                                        ' The stored rate minus the file rate, so a positive value
+                                        ' means the database withholds more. For example, 15 - 12
+                                        ' = 3.
+                                        salida.Diferencia = salida.SituacionActualIRPF_BD - salida.SituacionActualIRPFFichero
+                                        listaSalida.Add(salida)
+                                    Catch ex As Exception
+                                        Dim salida = New ComparativaSalidaAEAT
+                                        salida.CIF = Retenido.Nif
+                                        salida.Nombre = " * NO ENCONTRADO EN BD: " & Retenido.ApellidosNombre
+                                        salida.SituacionActualIRPF_BD = 0
+                                        salida.SituacionActualIRPFFichero = Retenido.TipoRetencion
+                                        salida.Diferencia = salida.SituacionActualIRPF_BD - salida.SituacionActualIRPFFichero
+                                        listaSalida.Add(salida)
+                                    End Try
+                                Next
+                            Next
+                            ' DirectCast throws if the host window is not a dxwInicio. The error
+                            ' is then shown by the Catch below.
+                            Dim bdp = DirectCast(Window.GetWindow(Me), dxwInicio)
+                            zendaVex.ucListado.MuestraListado(listaSalida, "Comparativa IRPF", bdp.grupodoc, dcfg, dcn, bdParlamento.Utilidades.dsc, Nothing, Nothing)
+                        Catch ex As Exception
+                            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error", MessageBoxButton.OK)
+                        End Try
+
+                    End If
+                Case 6
+
+                    Dim d = ObtieneListaPersonas()
+                    Dim wd As New dxwCausasRegularizacion(ApLineas.dcn)
+                    If wd.ShowDialog() Then
+                        For Each persona In d
+                            Dim si = persona.SITUACIONACTUALIRPF
+                            si.CAUSAREGULARIZACION1 = False
+                            si.CAUSAREGULARIZACION2 = False
+                            si.CAUSAREGULARIZACION3 = False
+                            si.CAUSAREGULARIZACION4 = False
+                            si.CAUSAREGULARIZACION5 = False
+                            si.CAUSAREGULARIZACION6 = False
+                            si.CAUSAREGULARIZACION7 = False
+                            si.CAUSAREGULARIZACION8 = False
+                            si.CAUSAREGULARIZACION9 = False
+                            si.CAUSAREGULARIZACION10 = False
+                            si.CAUSAREGULARIZACION11 = False
+                            ' Exactly one cause stays set: all eleven flags are cleared first,
+                            ' then the one named "CAUSAREGULARIZACION" plus VALORALFABETICO1 of
+                            ' the chosen cause is set, for example "3" sets CAUSAREGULARIZACION3.
+                            ' If no property has that name, GetProperty returns Nothing and the
+                            ' call throws before SaveChanges.
+                            si.GetType.GetProperty("CAUSAREGULARIZACION" & wd.Causa.VALORALFABETICO1).SetValue(si, True)
+                        Next
+                        bd.SaveChanges()
+                    End If
+
+                Case 7
+                    Dim lista = ObtieneListaIDPERSONAs()
+                    Dim d As New Microsoft.Win32.SaveFileDialog()
+                    d.FileName = "Cuadro Retribuciones " & Now.Year.ToString & "-" & Now.Month.ToString & "-" & Now.Day.ToString & ".xlsx"
+                    d.Filter = "Archivo .xlsx|*.xlsx"
+                    d.DefaultExt = ".xlsx"
+                    If d.ShowDialog Then
+                        CuadroRetribuciones100x100(bd, lista, d.FileName)
+                    End If
+                Case 8
+                    Dim wuc = New ucCrearTipoPuestoTrabajoEnPersona
+                    AbrirAP(wuc)
+
+            End Select
+        Catch ex As Exception
+            ' The exception is rethrown unchanged, so errors from any action reach the caller.
+            Throw
+        End Try
+    End Sub
+
+End Class
