@@ -210,8 +210,8 @@ namespace zendaVex
                             // Only the direct base type is checked, so a context that derives from
                             // ObjectContext through an intermediate class falls through to the
                             // DbContext path.
-                            if (Contexto.GetType().BaseType == typeof(System.Data.Objects.ObjectContext))
-                                ContextoOc = (System.Data.Objects.ObjectContext)Contexto;
+                            if (Contexto.GetType().BaseType == typeof(System.Data.Entity.Core.Objects.ObjectContext))
+                                ContextoOc = (System.Data.Entity.Core.Objects.ObjectContext)Contexto;
                             else
                                 EstableceContextoOcdbContext();
                             // The main data context must be loaded before the forced state change,

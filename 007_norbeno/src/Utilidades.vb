@@ -3,7 +3,7 @@ Imports System.Text
 Imports System.Xml
 Imports System.Xml.Serialization
 
-Public Class Utilidades
+Partial Public Class Utilidades
 
     ''' <summary>Writes an object as XML (UTF-8) to a file, replacing it.</summary>
     Public Shared Sub serializar(ByVal Objeto As Object, ByVal Fichero As String)

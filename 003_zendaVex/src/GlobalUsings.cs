@@ -1,0 +1,2 @@
+// tsUserControl.cs names EstadosAplicacion unqualified: it is nested in the module-like Comun.
+global using static zendaVex.Comun;
