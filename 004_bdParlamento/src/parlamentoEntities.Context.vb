@@ -6,7 +6,7 @@ Imports System.Data.Metadata.Edm
 Imports System.Data.Objects.DataClasses
 
 Partial Public Class parlamentoEntities
-    Inherits System.Data.Objects.ObjectContext
+    Inherits System.Data.Entity.Core.Objects.ObjectContext
 
     ''' <summary>
     ''' Each field stays Nothing until its property is first read. After that the same ObjectSet
