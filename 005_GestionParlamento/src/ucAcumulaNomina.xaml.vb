@@ -222,7 +222,7 @@ Public Class ucAcumulaNomina
     ''' <summary>
     ''' Punto de entrada. Devuelve el contexto de datos del control
     ''' </summary>
-    Public Function ObtieneContexto(ByVal dcn As Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(ByVal dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
 
         ' Every method of this screen uses this context, so none can query data before this call.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Registrar, "", "")

@@ -57,7 +57,7 @@ Public Class ucAmpliacionJubilaciones
 
     Public Property ucDatosGeneracion As frmGeneraciones
 
-    Public Function ObtieneContexto(ByVal dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext _
+    Public Function ObtieneContexto(ByVal dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext _
         Implements zendaVex.IApCabLin.ObtieneContexto
         Return bd
     End Function

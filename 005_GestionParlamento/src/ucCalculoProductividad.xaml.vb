@@ -49,7 +49,7 @@ Partial Public Class ucCalculoProductividad
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.basesdatos(0), bdParlamento.NivelLogs.Normal, "", "")
         Return bd
     End Function

@@ -53,7 +53,7 @@ Partial Public Class ucCalculoparapagas
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' Only the first database of the connection is used. Permissions and the auxiliary lists
         ' read bd, so this must run before them.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Info, "", "")

@@ -54,7 +54,7 @@ Public Class ucComparaNominas
         apCL = ApCabLin
     End Sub
 
-    Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' The context is built on the first database of the connection data and is the one every
         ' query here uses.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.InfoBasica, "", "")

@@ -57,7 +57,7 @@ Public Class ucContratos
         ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         ' Replaces bd on every call. This must run before ObtieneRegistros or ObtienePermisos,
         ' which both use bd.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.logdebug, "", "")

@@ -44,7 +44,7 @@ Public Class ucCopiasIncidencias
         apCL = ApCabLin
     End Sub
 
-    Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' Other members use bd, so this must run before them.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Consultas)
         Return bd

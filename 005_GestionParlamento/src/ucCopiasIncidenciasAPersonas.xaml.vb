@@ -49,7 +49,7 @@ Public Class ucCopiasIncidenciasAPersonas : Implements zendaVex.IApCabLin
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(ByVal dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext _
+    Public Function ObtieneContexto(ByVal dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext _
         Implements zendaVex.IApCabLin.ObtieneContexto
         ' Opens a new context on the first database on every call. Every other member works
         ' through bd, so this must run first.

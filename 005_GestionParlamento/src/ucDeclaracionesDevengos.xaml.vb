@@ -78,7 +78,7 @@ Public Class ucDeclaracionesDevengos
         ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
         ' Must run before ObtieneRegistros and ObtienePermisos, which both use bd. Only the first
         ' database of the connection is used.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), 2, "", "")

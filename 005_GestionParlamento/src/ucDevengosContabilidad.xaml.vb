@@ -55,7 +55,7 @@ Public Class ucDevengosContabilidad
         ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Objects.ObjectContext _
+    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext _
      Implements IApLineas.ObtieneContexto
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.SoloErrores, "", "")
         Return bd

@@ -91,7 +91,7 @@ Public Class ucDiputados
     ''' Replaces bd with a new context on the first database of the connection; every later query
     ''' and SaveChanges uses it.
     ''' </summary>
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Normal, "", "")
         Return bd
     End Function

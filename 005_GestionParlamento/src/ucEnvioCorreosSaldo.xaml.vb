@@ -161,7 +161,7 @@ Partial Public Class ucEnvioCorreosSaldo
         Return Nothing
     End Function
 
-    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' Only the first database of the client connection is used.
         bd = NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Ninguno, "", "")
         Return bd

@@ -132,7 +132,7 @@ Public Class ucExportarFichero
     End Function
 
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         ' bd is assigned only here; EstableceDataContext and ObtienePermisos read bd, so this has
         ' to run first.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.DETALLADO_DESARROLLO, "", "")

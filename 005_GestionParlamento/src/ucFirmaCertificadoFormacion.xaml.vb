@@ -58,7 +58,7 @@ Public Class ucFirmaCertificadoFormacion
     End Sub
 
     'Estas funciones devuelven el contexto y los permisos del usuario.
-    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         ' bd is set here. ObtienePermisos and the signing run both use this connection, so this
         ' call has to come first.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0))

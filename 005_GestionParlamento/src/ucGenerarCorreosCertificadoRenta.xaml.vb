@@ -20,7 +20,7 @@ Partial Public Class ucGenerarCorreosCertificadoRenta
         End Get
     End Property
 
-    Public Function ObtieneContexto(ByVal dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(ByVal dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
         Me.bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Info)
         Return Me.bd
     End Function

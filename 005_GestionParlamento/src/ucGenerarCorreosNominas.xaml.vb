@@ -35,7 +35,7 @@ Partial Public Class ucGenerarCorreosNominas
             Return "NOMINATRABAJADORCABECERA"
         End Get
     End Property
-    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
         bd = NuevaConexion(dcn.BasesDatos(0), NivelLogs.Ninguno)
         Return bd
     End Function

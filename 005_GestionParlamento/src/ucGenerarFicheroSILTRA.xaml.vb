@@ -116,7 +116,7 @@ Partial Public Class ucGenerarFicheroSILTRA
     End Function
 
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Errores, "", "")
         Return bd
     End Function

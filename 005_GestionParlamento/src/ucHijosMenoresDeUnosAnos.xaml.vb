@@ -27,7 +27,7 @@ Partial Public Class ucHijosMenoresDeUnosAnos
             Return "ENUMERACIONES"
         End Get
     End Property
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements ITabla.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements ITabla.ObtieneContexto
         ' Sets the context field that ObtienePermisos reads, so this must run first.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Completo, "", "")
         Return bd

@@ -37,7 +37,7 @@ Public Class ucHistoricoIRPF
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
         ' Every other member here reads bd, so this must run before permissions, lookups or
         ' records are loaded.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Default, "", "")

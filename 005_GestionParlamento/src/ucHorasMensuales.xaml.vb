@@ -64,7 +64,7 @@ Public Class ucHorasMensuales
         ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(ByVal dcn As DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(ByVal dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         ' Only the first database in dcn.BasesDatos is used.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Errores, "", "")
         Return bd

@@ -67,7 +67,7 @@ Implements IApLineas.EstableceDataContext
 
     Private WithEvents ApLineas As ApLineas
 
-    Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         ' bd is assigned only here, and every other member that queries the database uses it.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.LogDeshabilitado, "", "")
         Return bd

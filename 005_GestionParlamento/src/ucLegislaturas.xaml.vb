@@ -48,7 +48,7 @@ Partial Public Class ucLegislaturas
         ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
         ' Only the first database of the connection data is used.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos.Item(0), NivelLogs.Errores, "", "")
         Return bd

@@ -76,7 +76,7 @@ Public Class ucLisPerCamPues
                         Where x.GRUPOSENUMERACIONES.GRUPO = "GRUPER").ToList
 
     End Function
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext _
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext _
                                Implements zendaVex.IApCabLin.ObtieneContexto
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), _
                                           NivelLogs.Completo, "", "")

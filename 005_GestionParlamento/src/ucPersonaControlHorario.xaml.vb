@@ -70,7 +70,7 @@ Partial Public Class ucPersonaControlHorario
         Me.apCL = ApCabLin
 
     End Sub
-    Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
+    Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), 2, "", "")
         Return bd
     End Function

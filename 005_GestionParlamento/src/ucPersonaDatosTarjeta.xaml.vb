@@ -67,7 +67,7 @@ Public Class ucPersonaDatosTarjeta
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' bd is only set here, and the permission, template, print and save handlers all query it.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Detallado, "", "")
         Return bd

@@ -95,7 +95,7 @@ Public Class ucPicadasEFincumplimiento
 
     End Function
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         'Creamos una nueva conexión para cada contenedor
         bd = Utilidades.NuevaConexion(dcn.BasesDatos.Item(0), bdParlamento.NivelLogs.Information)
         Return bd

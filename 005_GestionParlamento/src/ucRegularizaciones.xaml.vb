@@ -55,7 +55,7 @@ Partial Public Class ucRegularizaciones
     ''' </summary>
     ''' <param name="dcn"></param>
     ''' <returns></returns>
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         ' ObtienePermisos reads bd, so this must run first. Only the first database in the
         ' connection data is used.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.MAXIMO, "", "")

@@ -37,7 +37,7 @@ Partial Public Class ucResumenNominaAnual
             Return "ENUMERACIONES"
         End Get
     End Property
-    Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
 
         ' This replaces bd with a new connection to the first database in dcn; the queries in
         ' EstableceDataContext and the permission lookup use this field and need it set first.

@@ -13,7 +13,7 @@ Partial Public Class ucRetribucionesCobradasEnUnAño
     Dim ElementosSeleccionados As New zendaVex.SelectionHelper(Of Integer)
     Friend _idNomina As Integer
 
-    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         ' Sets the bd field that ObtienePermisos and the action handler use, so this must run
         ' before them.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Detallado, "", "")

@@ -31,7 +31,7 @@ Public Class ucTramo
         Me.apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.NingunLog, "", "")
         Return bd
     End Function

@@ -54,7 +54,7 @@ Public Class ucTransparencia
         apCL = ApCabLin
     End Sub
 
-    Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
+    Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
 
         ' Sets bd, which ObtienePermisos, EstableceOrigenDatosAuxiliares and the click handler all
         ' use, so this must run before them.

@@ -36,7 +36,7 @@ Public Class ucUsuarios
     Public Sub EstableceApLin(ApLin As zendaVex.ApLineas) Implements zendaVex.IApLineas.EstableceApLin
         Me.ApLineas = ApLin
     End Sub
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
         ' Only the first database in dcn is used.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0))
         Return bd

@@ -89,7 +89,7 @@ Partial Public Class ucVaApCo
         Return Nothing
     End Function
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' bd is assigned only here, and the action handler queries it, so this must run before any
         ' action is executed.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Completo, "", "")

@@ -45,7 +45,7 @@ Public Class ucVuelcaProductividad
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' Every other member queries bd, so this must run before them.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Todos, "", "")
         Return bd

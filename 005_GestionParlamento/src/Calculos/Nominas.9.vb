@@ -100,7 +100,7 @@ Partial Public Class Nominas
                         If cg.COTIZASEGURIDADSOCIAL Then nc.TOTALSEGURIDADSOCIAL = nc.TOTALSEGURIDADSOCIAL - ln.TOTALRETRIBUCIONES + ln.TOTALDEDUCCIONES
                         ' Detached after its fields have been read and its breakdown added, so the
                         ' line is not saved.
-                        bd.ObjectStateManager.ChangeObjectState(ln, System.Data.EntityState.Detached)
+                        bd.ObjectStateManager.ChangeObjectState(ln, System.Data.Entity.EntityState.Detached)
                     Next
                 End If
             Next
