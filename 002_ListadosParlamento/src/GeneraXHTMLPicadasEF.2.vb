@@ -16,7 +16,7 @@ Partial Public Class GeneraXHTMLPicadasEF
             ' The splash screen is shown only for interactive runs and only when none is open, and
             ' it is closed on both exit paths.
             If Not Background AndAlso DevExpress.Xpf.Core.DXSplashScreen.IsActive = False Then
-                DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)(startupLocation:=System.Windows.WindowStartupLocation.CenterScreen)
+                MuestraSplash()
             End If
             ' One list of blocks serves the whole call, so every person's tables end up in the
             ' same file.

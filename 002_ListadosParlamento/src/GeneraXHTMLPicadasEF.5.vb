@@ -110,8 +110,8 @@ Partial Public Class GeneraXHTMLPicadasEF
     Public Shared Sub GeneraRegistroCorreoExcepcion(ByVal bd As parlamentoEntities, ByVal ex As Exception, ByVal Rutina As String)
         Try
             ' With no context passed in, a new connection is opened to write the mail.
-            If bd Is Nothing Then bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(""), NivelLogs.NINGUNO, "", "")
-            Dim Cuerpo As String = "Usuario: " & Utilidades.Usuario & vbCrLf
+            If bd Is Nothing Then bd = bdParlamento.Utilidades.NuevaConexion(bdParlamento.Utilidades.ObtieneCBD(""), NivelLogs.NINGUNO, "", "")
+            Dim Cuerpo As String = "Usuario: " & bdParlamento.Utilidades.Usuario & vbCrLf
             Dim Pila As String = "Tipo excepción: " & ex.ToString & vbCrLf
             Dim excepcion As Exception = ex
             ' Runs at least once, so ex must not be Nothing. It appends each inner exception's
@@ -135,7 +135,7 @@ Partial Public Class GeneraXHTMLPicadasEF
             Dim Correo As CORREOS
 
             Correo = New CORREOS With {.ASUNTO = Asunto, .CUERPO = Cuerpo, .DESTINATARIO = Destinatario, .DIRECCIONRESPUESTA = cuenta.REMITENTE,
-                .FECHACREACION = Utilidades.AhoraOracle(bd), .IDCUENTA = cuenta.IDCUENTA, .REMITENTE = cuenta.REMITENTE}
+                .FECHACREACION = bdParlamento.Utilidades.AhoraOracle(bd), .IDCUENTA = cuenta.IDCUENTA, .REMITENTE = cuenta.REMITENTE}
             bd.CORREOS.AddObject(Correo)
             ' This saves every pending change in the context, not only the new mail.
             bd.SaveChanges()

@@ -197,3 +197,19 @@ UNION ALL SELECT 'CONF.SFTP-USUARIO', 'SFTP-USUARIO', 'parlamento', 'CONF'
 UNION ALL SELECT 'CONF.SFTP-CONTRASENNA', 'SFTP-CONTRASENNA', 'parlamento', 'CONF'
 UNION ALL SELECT 'TIPPER.DIPUTADO', 'DIPUTADOS', NULL, 'TIPPER'
 ) v JOIN GRUPOSENUMERACIONES g ON g.GRUPO = v.GRUPO;
+
+-- Template LISAUSEN (absentees listing, ucLisAusen): a report layout in the XtraReports stand-in's XML,
+-- over the departments, persons and days that ListadosParlamento.ObtieneAusenciasEF gives.
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('LISTADO DE AUSENCIAS', 'LISAUSEN.xml',
+'<XtraReport PageWidth="827" PageHeight="1169" Margins="40,40,40,40" Font="Arial,9">
+  <Parameter Name="Fecha" Type="System.DateTime" />
+  <TopMarginBand HeightF="40"><XRLabel LocationFloat="0,12" SizeF="747,20" Font="Arial,12,Bold" Text="LISTADO DE AUSENCIAS" /></TopMarginBand>
+  <DetailBand HeightF="24"><XRLabel LocationFloat="0,4" SizeF="747,18" Font="Arial,10,Bold" Text="[Departamento]" /></DetailBand>
+  <DetailReportBand DataMember="LisPerAuse">
+    <DetailBand HeightF="18"><XRLabel LocationFloat="10,0" SizeF="500,18" Text="[Nombre]" /><XRLabel LocationFloat="520,0" SizeF="200,18" Text="[NIF]" /></DetailBand>
+    <DetailReportBand DataMember="LisAusencias">
+      <DetailBand HeightF="16"><XRLabel LocationFloat="30,0" SizeF="150,16"><XRBinding PropertyName="Text" DataMember="Fecha" FormatString="{0:dd/MM/yyyy}" /></XRLabel><XRLabel LocationFloat="200,0" SizeF="300,16" Text="[Motivo]" /></DetailBand>
+    </DetailReportBand>
+  </DetailReportBand>
+</XtraReport>');
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('LISAUSEN', 'LISTADO DE AUSENCIAS', LAST_INSERT_ID());

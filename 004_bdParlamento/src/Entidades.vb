@@ -401,10 +401,10 @@ Partial Public Class EXCEPCIONESHORARIOS
     Public Property POSIBLEFINTARDE As TimeSpan?
     Public Property POSIBLEINICIOMAÑANA As TimeSpan?
     Public Property POSIBLEINICIOTARDE As TimeSpan?
-    Public Property TRAMO1FACTOR As TimeSpan?
+    Public Property TRAMO1FACTOR As Decimal?
     Public Property TRAMO1FIN As TimeSpan?
     Public Property TRAMO1INICIO As TimeSpan?
-    Public Property TRAMO2FACTOR As TimeSpan?
+    Public Property TRAMO2FACTOR As Decimal?
     Public Property TRAMO2FIN As TimeSpan?
     Public Property TRAMO2INICIO As TimeSpan?
 End Class
@@ -435,6 +435,9 @@ End Class
 
 Partial Public Class FICHEROSCONFIGURACION
     Public Property IDFICHEROCONFIGURACION As Integer
+    Public Property IDUSUARIO As Integer?
+    Public Property APLICACION As String
+    Public Property DISEÑO As Byte()
 End Class
 
 Partial Public Class FIESTAS
@@ -475,6 +478,8 @@ End Class
 
 Partial Public Class GRUPOSMENUS
     Public Property IDGRUPOSMENUS As Integer
+    Public Property IDGRUPO As Integer?
+    Public Property IDMENU As Integer?
 End Class
 
 Partial Public Class GRUPOSUSUARIOS
@@ -534,7 +539,7 @@ Partial Public Class HORARIOSPERSONAS
     Public Property APLICAFACTPERSONHAB As Boolean
     Public Property FACTOREXTRA1 As Decimal?
     Public Property FACTOREXTRA2 As Decimal?
-    Public Property FACTORVIESABDOM As Boolean
+    Public Property FACTORVIESABDOM As Decimal
     Public Property FECHAFIN As Date?
     Public Property FECHAINICIO As Date
     Public Property HORAEXTRACOMPENSAMES As Boolean
@@ -573,10 +578,10 @@ Partial Public Class HORASMES
     Public Overridable Property DIASCOMPENSACION As Coleccion(Of DIASCOMPENSACION) = New Coleccion(Of DIASCOMPENSACION)
     Public Property FECHAFIN As Date?
     Public Property FECHAINICIO As Date
-    Public Property HORASCURSOS As Decimal?
-    Public Property HORASJORNADAHABITUAL As Decimal?
-    Public Property HORASTRABAJADASFUERAJORNADAHABITUALEXTX1 As Decimal?
-    Public Property HORASTRABAJADASJORNADAHABITUAL As Decimal?
+    Public Property HORASCURSOS As TimeSpan?
+    Public Property HORASJORNADAHABITUAL As TimeSpan?
+    Public Property HORASTRABAJADASFUERAJORNADAHABITUALEXTX1 As TimeSpan?
+    Public Property HORASTRABAJADASJORNADAHABITUAL As TimeSpan?
     Public Property IDPERSONA As Integer?
     Public Property MES As Integer?
     Public Property NOMBREMES As String
@@ -584,8 +589,8 @@ Partial Public Class HORASMES
     Public Overridable Property PERSONAS As PERSONAS
     Public Property SALDOADETRAER As Decimal?
     Public Property SALDOHORARECUPERABLES As Decimal?
-    Public Property SALDOHORASRECUPERABLES As Decimal?
-    Public Property SALDOJORNADAHABITUAL As Decimal?
+    Public Property SALDOHORASRECUPERABLES As TimeSpan?
+    Public Property SALDOJORNADAHABITUAL As TimeSpan?
     Public Property SALDOJORNADAHABITUAL_D As Decimal?
     Public Property SALDOSEMESTRE As Decimal?
     Public Property SALDOSEMESTREHORASRECUP_D As Decimal?
@@ -593,7 +598,7 @@ Partial Public Class HORASMES
 End Class
 
 Partial Public Class HUELGAS
-    Public Property IDHUELGAS As Integer
+    Public Property IDHUELGA As Integer
     Public Property FECHAFIN As Date?
     Public Property FECHAINICIO As Date?
     Public Property HORAS As Decimal?
@@ -602,6 +607,7 @@ Partial Public Class HUELGAS
     Public Property IDPERSONA As Integer?
     Public Property NOMINANORMAL As Boolean
     Public Property NOMINASEGURIDADSOCIAL As Boolean
+    Public Property OBSERVACIONES As String
     Public Overridable Property PERSONAS As PERSONAS
 End Class
 
@@ -653,7 +659,7 @@ Partial Public Class INCIDENCIASCONTROLHORARIO
     Public Property HORASACOMPENSAR_D As Decimal?
     Public Property IDGRUPOINCIDENCIA As Integer?
     Public Property IDTIPOINCIDENCIA As Integer?
-    Public Property NUMEROMAXOCURRENCIASDIAS As Boolean?
+    Public Property NUMEROMAXOCURRENCIASDIAS As Integer?
     Public Property NUMEROMAXOCURRENCIASHORAS As TimeSpan?
     Public Property NUMEROMAXOCURRENCIASHORASSTRING As String
     Public Property NUMEROMAXOCURRENCIASHORAS_D As Integer?
@@ -691,6 +697,11 @@ End Class
 
 Partial Public Class MENUS
     Public Property IDMENUS As Integer
+    Public Property GRUPO As String
+    Public Property DESCRIPCION As String
+    Public Property APLICACION As String
+    Public Property PARAMETROS As String
+    Public Property ORDEN As Integer?
 End Class
 
 Partial Public Class MODALIDADESRETRIBUTIVAS
@@ -998,12 +1009,16 @@ Partial Public Class PERIODOSSILTRA
     Public Overridable Property TRAMOSSILTRA As Coleccion(Of TRAMOSSILTRA) = New Coleccion(Of TRAMOSSILTRA)
 End Class
 
+' PERMISOS sits in a module: bdParlamento.PERMISOS still names it, while a bare `Permisos` in files that
+' import both bdParlamento and zendaVex finds zendaVex.Permisos (a type of a namespace wins over a module member).
+Public Module EntidadPermisos
 Partial Public Class PERMISOS
     Public Property IDPERMISO As Integer
     Public Overridable Property AUTORIZACIONESGRUPOS As Coleccion(Of AUTORIZACIONESGRUPOS) = New Coleccion(Of AUTORIZACIONESGRUPOS)
     Public Overridable Property AUTORIZACIONESUSUARIOS As Coleccion(Of AUTORIZACIONESUSUARIOS) = New Coleccion(Of AUTORIZACIONESUSUARIOS)
     Public Property CODIGOPERMISO As String
 End Class
+End Module
 
 Partial Public Class PERMISOSSINRETRIBUCION
     Public Property IDPERMISOSDERETRIBUCION As Integer
@@ -1212,6 +1227,7 @@ End Class
 
 Partial Public Class PLANTILLAS
     Public Property IDPLANTILLA As Integer
+    Public Property IDGRUPOPLANTILLA As Integer?
     Public Property CODIGO As String
     Public Property DESCRIPCION As String
     Public Overridable Property FICHEROS As FICHEROS

@@ -46,10 +46,12 @@ Partial Friend Class Modelo
         mb.Properties(Of Decimal)().Configure(Sub(c) c.HasPrecision(18, 4))
         Dim registra = GetType(Modelo).GetMethod("Registra", BindingFlags.NonPublic Or BindingFlags.Static)
         For Each nombre In Claves.Keys
-            registra.MakeGenericMethod(GetType(Modelo).Assembly.GetType(GetType(Modelo).Namespace & "." & nombre)).Invoke(Nothing, {mb})
+            registra.MakeGenericMethod(If(GetType(Modelo).Assembly.GetType(GetType(Modelo).Namespace & "." & nombre), GetType(PERMISOS))).Invoke(Nothing, {mb})
         Next
         Relaciones(mb)
         mb.Entity(Of PERSONAS)().Property(Function(p) p.APELLIDOSNOMBRE).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
+        mb.Entity(Of HORASEXTRAS)().Property(Function(p) p.HORASASUMAR_D).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
+        mb.Entity(Of HORASMES)().Property(Function(p) p.SALDOJORNADAHABITUAL_D).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
         Compilado = mb.Build(New DbProviderInfo("MySql.Data.MySqlClient", "5.7")).Compile()
     End Sub
 

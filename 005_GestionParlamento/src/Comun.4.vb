@@ -21,7 +21,7 @@ Partial Public Class Comun
     ''' does not handle is passed to ErrorNoControladoAp and queued as a support email.
     ''' </summary>
     Friend Shared Sub AbrirAP(ByVal uc As zendaVex.tsUserControl)
-        uc.AbreAplicacionEnPestaña(dwi.grupodoc,, New zendaVex.tsUserControl.Diseño(AddressOf Comun.Diseño),
+        uc.AbreAplicacionEnPestaña(dwi.grupodoc,,, New zendaVex.tsUserControl.Diseño(AddressOf Comun.Diseño),
                                         New zendaVex.tsUserControl.ErrorNoControlado(AddressOf ErrorNoControladoAp))
     End Sub
     ''' <summary>

@@ -6,7 +6,7 @@ Imports norbeno.Datos
 Imports System.Windows.Controls
 Imports Renci.SshNet
 Partial Public Class Comun
-    Public Shared dwi As dxwInicio
+    Public Shared dwi As IVentanaInicio
     Friend Shared dcfg As New DatosConfiguracionCliente, dcn As New DatosConexionCliente
 
     Friend Shared OtrosParametros As String = ""

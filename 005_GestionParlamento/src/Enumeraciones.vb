@@ -15,7 +15,7 @@ Public Enum PestañaAAbrir
     INCIDENCIAS_NOMINAS
 End Enum
 
-Namespace Enumeraciones
+Namespace EnumeracionesApp
 #Region " Exportación "
 
 Friend Enum EnumTiposFicherosExportacion

@@ -4,7 +4,16 @@ Imports norbeno
 Namespace Calculos
     Partial Public Class IRPF
         Implements zendaVex.IVentanaProgreso
+        ' Backing field typed Object: the class then loads where WPF is absent (engine tests under Mono).
+        Private _VentanaProgreso As Object
         Private Property VentanaProgreso As zendaVex.VentanaProgreso Implements zendaVex.IVentanaProgreso.VentanaProgreso
+            Get
+                Return CType(_VentanaProgreso, zendaVex.VentanaProgreso)
+            End Get
+            Set(value As zendaVex.VentanaProgreso)
+                _VentanaProgreso = value
+            End Set
+        End Property
         ''' <summary>
         ''' Required by IVentanaProgreso; holds the last error for the progress window.
         ''' </summary>

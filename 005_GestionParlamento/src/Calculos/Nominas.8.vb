@@ -11,10 +11,19 @@ Namespace Calculos
 		Private ListaPersonas As List(Of Integer)
 		Public ResultadoCalculo As List(Of bdParlamento.NOMINATRABAJADORCABECERA)
 		Private Property bbdd As norbeno.Datos.BBDD
-		Private Property VentanaProgreso As zendaVex.VentanaProgreso
-		Friend Property ex As Exception
+		' Backing field typed Object: the class then loads where WPF is absent (engine tests under Mono).
+		Private _VentanaProgreso As Object
+		Private Property VentanaProgreso As zendaVex.VentanaProgreso Implements IVentanaProgreso.VentanaProgreso
+			Get
+				Return CType(_VentanaProgreso, zendaVex.VentanaProgreso)
+			End Get
+			Set(value As zendaVex.VentanaProgreso)
+				_VentanaProgreso = value
+			End Set
+		End Property
+		Friend Property ex As Exception Implements IVentanaProgreso.ex
 		Private Property GuardarEnBD As Boolean
-		Private Shared Sub LeeAplicaIncidencia(Conceptos As List(Of CONCEPTOSGENERALES), nc As NOMINATRABAJADORCABECERA, per As PERSONAS, nomina As NOMINAS, Grupo As String, Tipo As String, Tmiss As Double, Tmxss As Double, listaDePuestosTrabajo As Integer, Bd As parlamentoEntities, GrupoTarifa As String)
+		Private Shared Sub LeeAplicaIncidencia(Conceptos As List(Of CONCEPTOSGENERALES), nc As NOMINATRABAJADORCABECERA, per As PERSONAS, nomina As bdParlamento.NOMINAS, Grupo As String, Tipo As String, Tmiss As Double, Tmxss As Double, listaDePuestosTrabajo As Integer, Bd As parlamentoEntities, GrupoTarifa As String)
 			Try
 				Dim Incidencias As List(Of INCIDENCIAS) = per.INCIDENCIAS.Where(Function(x) x.FECHAINICIO = nomina.FECHAINICIO _
 					And x.CONCEPTOSGENERALES.NOMBRE <> "OBSERVACIONES" _
@@ -58,9 +67,9 @@ Namespace Calculos
 									If ide <> 0 Then
 										For Each Periodo In nc.PERIODOSSILTRA.ToList
 											For Each Tramo In Periodo.TRAMOSSILTRA.ToList
-												Bd.ObjectStateManager.ChangeObjectState(Tramo, Data.EntityState.Detached)
+												Bd.ObjectStateManager.ChangeObjectState(Tramo, Data.Entity.EntityState.Detached)
 											Next
-											Bd.ObjectStateManager.ChangeObjectState(Periodo, Data.EntityState.Detached)
+											Bd.ObjectStateManager.ChangeObjectState(Periodo, Data.Entity.EntityState.Detached)
 										Next
 									End If
 									Dim FPaga As Date? = nomina.FECHAINICIO
@@ -105,9 +114,9 @@ Namespace Calculos
 											If con.RETRIBUCIONES Then
 												' Rounded to cents, halves away from zero: 3 ×
 												' 10.125 = 30.375 becomes 30.38.
-												tmpLinea.TOTALRETRIBUCIONES = Math.Round(Incidencia.CANTIDAD * Incidencia.IMPORTE, 2, MidpointRounding.AwayFromZero)
+												tmpLinea.TOTALRETRIBUCIONES = Math.Round(CDec(Incidencia.CANTIDAD * Incidencia.IMPORTE), 2, MidpointRounding.AwayFromZero)
 											Else
-												tmpLinea.TOTALDEDUCCIONES = Math.Round(Incidencia.CANTIDAD * Incidencia.IMPORTE, 2, MidpointRounding.AwayFromZero)
+												tmpLinea.TOTALDEDUCCIONES = Math.Round(CDec(Incidencia.CANTIDAD * Incidencia.IMPORTE), 2, MidpointRounding.AwayFromZero)
 											End If
 											If Tipo.Trim = "R" Then
 												If Incidencia.IRPF.HasValue And Not Incidencia.IRPFFICHA Then

@@ -23,7 +23,7 @@ Partial Public Class Nominas
                          Group By idcg = nf.IDCONCEPTOGENERAL, irpf = nf.PORCENTAJEIRPF, apli = nf.APLICACIONPRESUPUESTARIA Into concagr = Group, Count
             For Each Grp In grupos
                 ' Rounded to cents with midpoint away from zero, so 10.005 becomes 10.01.
-                Dim totalcon As Decimal = Math.Round(Grp.concagr.Sum(Function(x) x.CANTIDAD * x.IMPORTE), 2, MidpointRounding.AwayFromZero)
+                Dim totalcon As Decimal = Math.Round(CDec(Grp.concagr.Sum(Function(x) x.CANTIDAD * x.IMPORTE)), 2, MidpointRounding.AwayFromZero)
 
                 ' Set for each qualifying group and cleared after the first summary line, so each
                 ' group gets one summary line.

@@ -103,8 +103,8 @@ Partial Public Class Nominas
                     If dd.TIPOSTRAMOS.CODIGO = "01" Then
                         ntramo.IMPORTE = dd.IMPORTE
                     End If
-                    ntramo.IMPORTEGLOBAL = Math.Round(oisum * (dd.PORCENTAJETRABAJADOR + dd.PORCENTAJEEMPRESA) / 100, 2, MidpointRounding.AwayFromZero)
-                    ntramo.IMPORTETRABAJADOR = Math.Round(oisum * dd.PORCENTAJETRABAJADOR / 100, 2, MidpointRounding.AwayFromZero)
+                    ntramo.IMPORTEGLOBAL = Math.Round(CDbl(oisum * (dd.PORCENTAJETRABAJADOR + dd.PORCENTAJEEMPRESA) / 100), 2, MidpointRounding.AwayFromZero)
+                    ntramo.IMPORTETRABAJADOR = Math.Round(CDbl(oisum * dd.PORCENTAJETRABAJADOR / 100), 2, MidpointRounding.AwayFromZero)
                     ' Taking the employer share as the difference makes worker plus employer equal
                     ' the global amount. Example: 1500 at 6.35% and 23.6% gives a global of
                     ' 449.25, a worker share of 95.25 and an employer share of 354.00.
@@ -117,7 +117,7 @@ Partial Public Class Nominas
                     End If
 
                     If dd.TIPOSTRAMOS.CODIGO = "551" Then
-                        ntramo.IMPORTEGLOBAL = Math.Round(ntramo.IMPORTE * Double.Parse(perso.CONTRATOS.CONTINGENCIASCOMUNESPORCENTAJEEMPRESA + perso.CONTRATOS.CONTINGENCIASCOMUNESPORCENTAJETRABAJADOR) / 100, 2, MidpointRounding.AwayFromZero)
+                        ntramo.IMPORTEGLOBAL = Math.Round(CDbl(ntramo.IMPORTE * Double.Parse(perso.CONTRATOS.CONTINGENCIASCOMUNESPORCENTAJEEMPRESA + perso.CONTRATOS.CONTINGENCIASCOMUNESPORCENTAJETRABAJADOR) / 100), 2, MidpointRounding.AwayFromZero)
                         Dim xtotcont = perso.CONTRATOS.CONTINGENCIASCOMUNESPORCENTAJETRABAJADOR + perso.CONTRATOS.CONTINGENCIASCOMUNESPORCENTAJEEMPRESA
                         Dim xtotcont1 As Double = (xtotcont) * (1 - perso.CONTRATOS.CONTIGENCIASCOMUNESIMPORTEEMPRESA)
                         ' Base × contract percentage / 100 × CONTIGENCIASCOMUNESIMPORTEEMPRESA,
@@ -132,7 +132,7 @@ Partial Public Class Nominas
                         ' afterwards, so the stored bracket carries only amounts.
                         ntramo.PORCENTAJETRABAJADOR = perso.CONTRATOS.CONTINGENCIASCOMUNESPORCENTAJETRABAJADOR
                         ntramo.PORCENTAJEEMPRESA = perso.CONTRATOS.CONTINGENCIASCOMUNESPORCENTAJEEMPRESA
-                        ntramo.IMPORTETRABAJADOR = Math.Round(oetot * ntramo.PORCENTAJETRABAJADOR / (ntramo.PORCENTAJEEMPRESA + ntramo.PORCENTAJETRABAJADOR), 2, MidpointRounding.AwayFromZero)
+                        ntramo.IMPORTETRABAJADOR = Math.Round(CDbl(oetot * ntramo.PORCENTAJETRABAJADOR / (ntramo.PORCENTAJEEMPRESA + ntramo.PORCENTAJETRABAJADOR)), 2, MidpointRounding.AwayFromZero)
                         ntramo.IMPORTEEMPRESA = oetot - ntramo.IMPORTETRABAJADOR
                         ntramo.IMPORTE = 0
                         ntramo.PORCENTAJEEMPRESA = 0
@@ -142,9 +142,9 @@ Partial Public Class Nominas
                         If master_importe <> 0 Then
                             ' Scales the source employer amount by the prorated 500 base over the
                             ' source 500 base.
-                            ntramo.IMPORTEEMPRESA = Math.Round(dd.IMPORTEEMPRESA / master_importe * master_devenga, 2, MidpointRounding.AwayFromZero)
+                            ntramo.IMPORTEEMPRESA = Math.Round(CDbl(dd.IMPORTEEMPRESA / master_importe * master_devenga), 2, MidpointRounding.AwayFromZero)
                         Else
-                            ntramo.IMPORTEEMPRESA = Math.Round(dd.IMPORTEEMPRESA * 0.004878049, 2, MidpointRounding.AwayFromZero)
+                            ntramo.IMPORTEEMPRESA = Math.Round(CDbl(dd.IMPORTEEMPRESA * 0.004878049), 2, MidpointRounding.AwayFromZero)
                         End If
                         ntramo.IMPORTE = 0
                     End If

@@ -30,7 +30,7 @@ Partial Public Class Nominas
     ''' days, worked share and departure days. FactorPagaExtra and DiasaRertar are ByVal, so
     ''' overrides stay local.
     ''' </summary>
-    Private Shared Function CalculaFactorPagaExtra(ByVal bd As parlamentoEntities, ByVal nc As NOMINATRABAJADORCABECERA, ByVal per As PERSONAS, ByVal nom As NOMINAS,
+    Private Shared Function CalculaFactorPagaExtra(ByVal bd As parlamentoEntities, ByVal nc As NOMINATRABAJADORCABECERA, ByVal per As PERSONAS, ByVal nom As bdParlamento.NOMINAS,
                                                    ByVal FactorPagaExtra As Double, ByVal FechaInicioPaga As Date, ByVal FechaFinPaga As Date,
                                                    ByVal DiasaRertar As Double, ByVal PorJorARestar As Integer,
                                                    ByVal GeneraObs As Boolean, ByVal PersonalEnBaja As Boolean, ByVal puesto As PUESTOSTRABAJO) As Object
@@ -270,7 +270,7 @@ Partial Public Class Nominas
 
 
             If MaternidadPaternidad And (nom.PAGAEXTRA Or PersonalEnBaja) Then
-                Dim Maternidad As IEnumerable(Of MATERNIDADES) = per.MATERNIDADES.Where(Function(x) x.FECHAFIN > FechaInicioPaga)
+                Dim Maternidad As IEnumerable(Of bdParlamento.MATERNIDADES) = per.MATERNIDADES.Where(Function(x) x.FECHAFIN > FechaInicioPaga)
                 Dim tipo As String = "Maternidad"
                 ' The note label depends on SEXO.DESCRIPCION being exactly "HOMBRE".
                 If per.SEXO.DESCRIPCION = "HOMBRE" Then

@@ -1,4 +1,4 @@
-Namespace Enumeraciones
+Namespace EnumeracionesApp
 Public Class TipoFichero
     Public Property id As Integer
     Public Property Descripcion As String
