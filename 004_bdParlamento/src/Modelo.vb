@@ -15,6 +15,18 @@ Public Class ConfiguracionEF
     End Sub
 End Class
 
+''' <summary>
+''' MySql.Data.Entity 6.9.5 writes Contains/StartsWith/EndsWith of a variable as LIKE '%p__linq__0%', the
+''' parameter's name inside the text: this puts the parameter back in its place.
+''' </summary>
+Friend Class CorrigeLike
+    Inherits System.Data.Entity.Infrastructure.Interception.DbCommandInterceptor
+    Private Shared ReadOnly Patron As New Text.RegularExpressions.Regex("'(%?)(p__linq__\d+)(%?)'")
+    Public Overrides Sub ReaderExecuting(command As DbCommand, interceptionContext As System.Data.Entity.Infrastructure.Interception.DbCommandInterceptionContext(Of DbDataReader))
+        command.CommandText = Patron.Replace(command.CommandText, "CONCAT('$1', @$2, '$3')")
+    End Sub
+End Class
+
 ''' <summary>Names the model's entity container parlamentoEntities, as the context expects.</summary>
 Friend Class NombreContenedor
     Implements IConceptualModelConvention(Of System.Data.Entity.Core.Metadata.Edm.EntityContainer)
@@ -38,6 +50,7 @@ Partial Friend Class Modelo
         Catch ex As InvalidOperationException
             ' EF is already in use in this process with a configuration of its own (which must hold the provider)
         End Try
+        System.Data.Entity.Infrastructure.Interception.DbInterception.Add(New CorrigeLike())
         Dim mb As New DbModelBuilder()
         mb.Conventions.Remove(Of PluralizingTableNameConvention)()
         mb.Conventions.Remove(Of PluralizingEntitySetNameConvention)()
