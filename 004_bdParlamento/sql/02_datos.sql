@@ -213,3 +213,25 @@ INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('LISTADO DE A
   </DetailReportBand>
 </XtraReport>');
 INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('LISAUSEN', 'LISTADO DE AUSENCIAS', LAST_INSERT_ID());
+
+-- Issue 9: menu rows and templates of its screens.
+
+
+-- Issue 10: menu rows and templates of its screens.
+
+
+-- Issue 11: menu rows and templates of its screens.
+
+
+-- Issue 12: menu rows and templates of its screens.
+
+
+-- Issue 13: menu rows and templates of its screens.
+
+
+-- Issue 14: menu rows and templates of its screens.
+
+
+-- Issue 15: menu rows and templates of its screens.
+
+

@@ -61,7 +61,7 @@ Namespace Calculos
                 ' Earnings and withholdings of the year so far, and what the current job post will
                 ' pay in the rest of the year (monthly concepts for the months left, extra-pay
                 ' concepts for the June and December pays still to come).
-                Dim cabeceras = per.NOMINATRABAJADORCABECERA.Where(Function(x) x.AÑONOMINA = anno AndAlso Not x.ESLIQUIDACIONDIPUTADO).ToList
+                Dim cabeceras = per.NOMINATRABAJADORCABECERA.Where(Function(x) If(x.AÑONOMINA = anno, False) AndAlso Not x.ESLIQUIDACIONDIPUTADO).ToList
                 Dim pagado As Double = cabeceras.Sum(Function(x) CDbl(If(x.TOTALHABERES, 0)))
                 Dim retenido As Double = cabeceras.Sum(Function(x) CDbl(If(x.TOTALIRPF, 0)))
                 Dim cotizado As Double = cabeceras.Sum(Function(x) CDbl(If(x.TOTALSEGURIDADSOCIAL, 0)))
@@ -70,7 +70,7 @@ Namespace Calculos
                 Dim puesto = per.PUESTOSTRABAJO.Where(Function(x) Not x.FECHAFIN.HasValue OrElse x.FECHAFIN.Value >= Date.Today).OrderBy(Function(x) x.FECHAINICIO).LastOrDefault
                 If puesto IsNot Nothing Then
                     For Each c In puesto.CONCEPTOSPUESTOSDETRABAJO
-                        Dim cg = conceptos.FirstOrDefault(Function(x) x.IDCONCEPTOSGENERALES = c.IDCONCEPTOGENERAL)
+                        Dim cg = conceptos.FirstOrDefault(Function(x) If(x.IDCONCEPTOSGENERALES = c.IDCONCEPTOGENERAL, False))
                         If cg Is Nothing OrElse Not cg.COTIZAIRPF OrElse Not cg.RETRIBUCIONES Then Continue For
                         If c.EXTRA Then extra += CDbl(If(c.IMPORTE, 0)) Else mensual += CDbl(If(c.IMPORTE, 0))
                     Next
@@ -81,7 +81,7 @@ Namespace Calculos
                 Dim retribuciones As Double = pagado + pendiente
                 Dim cotizaciones As Double = cotizado + Math.Round(pendiente * porcentajeSS / 100, 2, MidpointRounding.AwayFromZero)
 
-                Dim situacion = enumeraciones.FirstOrDefault(Function(x) x.IDENUMERACION = h.IDSITUACIONFAMILIAR)
+                Dim situacion = enumeraciones.FirstOrDefault(Function(x) If(x.IDENUMERACION = h.IDSITUACIONFAMILIAR, False))
                 Dim numSituacion As Integer = 3
                 If situacion IsNot Nothing AndAlso situacion.CODIGO IsNot Nothing AndAlso situacion.CODIGO.StartsWith("SITFAM.") Then Integer.TryParse(situacion.CODIGO.Substring(7), numSituacion)
                 Dim edad As Integer = If(per.FECHANACIMIENTO.HasValue, anno - per.FECHANACIMIENTO.Value.Year, 0)

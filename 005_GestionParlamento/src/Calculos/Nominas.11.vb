@@ -11,11 +11,14 @@ Partial Public Class Nominas
 
     ''' <summary>
     ''' Concepts whose lines RehacerNominaIt may prorate or remove: the two IT concepts
-    ''' (PREECOITACOM, PREPORDIRREENIT). Filled at the start of each run.
+    ''' (PREECOITACOM, PREPORDIRREENIT). Filled at the start of each run. Kept in EstadoCalculoNominas:
+    ''' a Shared field here would make Mono lay out this class, whose interface names WPF types.
     ''' </summary>
-    Private Shared IDsNoIt As New List(Of Integer?)
-    ''' <summary>Enumeration id of the common-illness type (TIPENF.EC) of the current run.</summary>
-    Private Shared IdTipoEnfermedadComun As Integer
+    Private Shared ReadOnly Property IDsNoIt As List(Of Integer?)
+        Get
+            Return EstadoCalculoNominas.IDsNoIt
+        End Get
+    End Property
 
     ''' <summary>
     ''' Builds the payslip of each person of ListaPersonas for the payroll idNomina and returns the
@@ -42,8 +45,8 @@ Partial Public Class Nominas
             Dim idEnfermedad As Integer = IdEnumeracion(lstEnumeraciones, "TIPENF.EC")
             Dim idAccidente As Integer = IdEnumeracion(lstEnumeraciones, "TIPENF.AT")
             Dim idAccidenteNoLaboral As Integer = IdEnumeracion(lstEnumeraciones, "TIPENF.ANL")
-            IdTipoEnfermedadComun = idEnfermedad
-            IDsNoIt = conceptos.Where(Function(x) x.NOMBRE = "PREECOITACOM" OrElse x.NOMBRE = "PREPORDIRREENIT").Select(Function(x) CType(x.IDCONCEPTOSGENERALES, Integer?)).ToList
+            EstadoCalculoNominas.IdTipoEnfermedadComun = idEnfermedad
+            EstadoCalculoNominas.IDsNoIt = conceptos.Where(Function(x) x.NOMBRE = "PREECOITACOM" OrElse x.NOMBRE = "PREPORDIRREENIT").Select(Function(x) CType(x.IDCONCEPTOSGENERALES, Integer?)).ToList
             Dim diasNaturales As Integer = CInt((nomina.FECHAFIN.Value - nomina.FECHAINICIO.Value).TotalDays + 1)
 
             Dim contador As Integer = 0
@@ -83,7 +86,7 @@ Partial Public Class Nominas
                     Dim factorExtra As Double = 1
                     If nomina.PAGAEXTRA Then factorExtra = FactorPagaExtraPuesto(bdp, nc, per, nomina, puesto, GeneraObservaciones, PersonalEnBaja)
                     For Each cps In puesto.CONCEPTOSPUESTOSDETRABAJO.ToList
-                        Dim cg As CONCEPTOSGENERALES = conceptos.FirstOrDefault(Function(x) x.IDCONCEPTOSGENERALES = cps.IDCONCEPTOGENERAL)
+                        Dim cg As CONCEPTOSGENERALES = conceptos.FirstOrDefault(Function(x) If(x.IDCONCEPTOSGENERALES = cps.IDCONCEPTOGENERAL, False))
                         If cg Is Nothing Then Continue For
                         Dim cantidad As Double = dias
                         Dim importe As Double = CDbl(If(cps.IMPORTE, 0)) / 30 * dias
@@ -103,7 +106,7 @@ Partial Public Class Nominas
                 AsignaConceptos(nc, conceptos)
 
                 ' Pay in kind (loan interest) and the loan instalment of the month.
-                For Each amortizacion In per.PRESTAMOS.SelectMany(Function(x) x.AMORTIZACIONESPRESTAMOS).Where(Function(x) x.AÑO = nomina.AÑO AndAlso x.MES = nomina.MES).ToList
+                For Each amortizacion In per.PRESTAMOS.SelectMany(Function(x) x.AMORTIZACIONESPRESTAMOS).Where(Function(x) If(x.AÑO = nomina.AÑO AndAlso x.MES = nomina.MES, False)).ToList
                     If If(amortizacion.IMPORTEPAGOESPECIE, 0) > 0 AndAlso per.SITUACIONACTUALIRPF IsNot Nothing Then
                         AñadeNominaTrabajadorPagoEspecie(nc, per, "PRESTAMOS", CDbl(amortizacion.IMPORTEPAGOESPECIE), True, 1)
                     End If
@@ -225,7 +228,7 @@ Partial Public Class Nominas
     ''' <summary>Official's group (enumeration description, e.g. "A1"); "A1" when the person has none
     ''' or the concepts carry no budget column for it.</summary>
     Private Shared Function GrupoFuncionario(lista As List(Of ENUMERACIONES), per As PERSONAS) As String
-        Dim e = lista.FirstOrDefault(Function(x) x.IDENUMERACION = per.IDGRUPOFUNCIONARIO)
+        Dim e = lista.FirstOrDefault(Function(x) If(x.IDENUMERACION = per.IDGRUPOFUNCIONARIO, False))
         Dim grupo As String = If(e Is Nothing OrElse e.DESCRIPCION Is Nothing, "A1", e.DESCRIPCION.Trim)
         If GetType(CONCEPTOSGENERALES).GetProperty("APLICACIONPRESUPUESTARIAFUNCIONARIO" & grupo) Is Nothing Then grupo = "A1"
         Return grupo
@@ -311,7 +314,7 @@ Partial Public Class Nominas
     ''' <summary>Gives every line its general concept (the helpers set only IDCONCEPTOGENERAL).</summary>
     Private Shared Sub AsignaConceptos(nc As NOMINATRABAJADORCABECERA, conceptos As List(Of CONCEPTOSGENERALES))
         For Each linea In nc.NOMINATRABAJADORLINEA.Where(Function(x) x.CONCEPTOSGENERALES Is Nothing AndAlso x.IDCONCEPTOGENERAL.HasValue).ToList
-            linea.CONCEPTOSGENERALES = conceptos.FirstOrDefault(Function(x) x.IDCONCEPTOSGENERALES = linea.IDCONCEPTOGENERAL)
+            linea.CONCEPTOSGENERALES = conceptos.FirstOrDefault(Function(x) If(x.IDCONCEPTOSGENERALES = linea.IDCONCEPTOGENERAL, False))
             linea.IDCONCEPTOSGENERALES = linea.IDCONCEPTOGENERAL
         Next
     End Sub
@@ -457,7 +460,7 @@ Partial Public Class Nominas
     End Function
 
     Private Shared Function EsEnfermedadComun(e As bdParlamento.ENFERMEDADES) As Boolean
-        Return IdTipoEnfermedadComun <> 0 AndAlso e.TIPOENFERMEDADESID = IdTipoEnfermedadComun
+        Return EstadoCalculoNominas.IdTipoEnfermedadComun <> 0 AndAlso If(e.TIPOENFERMEDADESID = EstadoCalculoNominas.IdTipoEnfermedadComun, False)
     End Function
 
 #End Region
@@ -547,5 +550,12 @@ Partial Public Class Nominas
 
 #End Region
 
+End Class
+
+''' <summary>State of the running payroll calculation that the helpers of Nominas read.</summary>
+Friend Class EstadoCalculoNominas
+    Friend Shared IDsNoIt As New List(Of Integer?)
+    ''' <summary>Enumeration id of the common-illness type (TIPENF.EC) of the current run.</summary>
+    Friend Shared IdTipoEnfermedadComun As Integer
 End Class
 End Namespace
