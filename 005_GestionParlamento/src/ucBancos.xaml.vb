@@ -28,7 +28,7 @@ Public Class ucBancos
     End Property
 
 
-    Public Function ObtieneContexto(dcn As DatosConexionCliente) As Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' Only the first database of the connection is used.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Completo, "", "")
         Return bd

@@ -30,7 +30,7 @@ Partial Public Class ucCapitulo1
 		End Get
 	End Property
 
-	Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Data.Objects.ObjectContext _
+	Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext _
 		Implements IApLineas.ObtieneContexto
 		' bd is only assigned here, so this must run before ObtienePermisos and
 		' EstableceDataContext, which both query it.

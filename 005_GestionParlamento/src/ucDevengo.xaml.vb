@@ -34,7 +34,7 @@ Public Class ucDevengo
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' Every other member reads bd, so this must run before permissions, lookups or the data
         ' context are requested; until then bd is Nothing.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.INTENSIVOFICHEROSXML, "", "")

@@ -41,7 +41,7 @@ Public Class ucDiputadoLegislatura
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As DatosConexionCliente) As Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Errores, "", "")
         Return bd
     End Function

@@ -23,7 +23,7 @@ Public Class ucFiestas
     End Property
 
     WithEvents apCL As ApCabLin
-    Public Function ObtieneContexto(dcn As DatosConexionCliente) As Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
         ' bd is only assigned here. ObtienePermisos and ObtieneDataContext both read it, so this
         ' must run before either of them or they find Nothing.
         bd = NuevaConexion(dcn.BasesDatos(0), CType(2, NivelLogs), "", "")

@@ -59,7 +59,7 @@ Partial Public Class ucGeneracion190
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As DatosConexionCliente) As Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' ObtienePermisos reads bd, so the context must be obtained here before permissions are
         ' requested.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Detallado, "", "")

@@ -27,7 +27,7 @@ Public Class ucGenerarLiquidaciones
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Data.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
         ' bd is assigned only here. ObtienePermisos, EstableceOrigenDatosAuxiliares,
         ' ObtieneDataContext and ObtienePersonas all query bd, so this must run first.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.SqlInicial, "", "")

@@ -18,7 +18,7 @@ Public Class ucGenerarResumenNominaPartidoPolitico
         End Get
     End Property
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Objects.ObjectContext
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext
         ' Other members use bd, so this must run before them.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Normal, "", "")
         Return bd

@@ -110,7 +110,7 @@ Public Class ucGrupoEnumeraciones
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Normal, "", "")
         Return bd
     End Function

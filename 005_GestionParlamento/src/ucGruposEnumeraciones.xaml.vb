@@ -62,7 +62,7 @@ Public Class ucGruposEnumeraciones
         ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
         ' Every other member that reads bd depends on this having run first.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0))
         Return bd

@@ -44,7 +44,7 @@ Public Class ucGruposUsuarios
         ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApLineas.ObtieneContexto
         ' EstableceDataContext and ObtienePermisos use bd, so this must run before either of them.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0))
         Return bd

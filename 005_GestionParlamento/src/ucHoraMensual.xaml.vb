@@ -35,7 +35,7 @@ Public Class ucHoraMensual
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' Every other member uses bd, so this must run before permissions, data or printing.
         bd = NuevaConexion(dcn.BasesDatos(0), NivelLogs.Normal, "", "")
         Return bd

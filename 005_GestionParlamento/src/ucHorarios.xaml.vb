@@ -45,7 +45,7 @@ Public Class ucHorarios
         ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Errores)
         Return bd
     End Function

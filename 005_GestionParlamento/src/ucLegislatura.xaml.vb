@@ -45,7 +45,7 @@ Public Class ucLegislatura
     ''' <summary>
     ''' Opens the context on the first database of the connection data, logging errors only.
     ''' </summary>
-    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Errores)
         Return bd
     End Function

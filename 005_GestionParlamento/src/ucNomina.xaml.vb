@@ -63,7 +63,7 @@ Partial Public Class ucNomina
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Data.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements zendaVex.IApCabLin.ObtieneContexto
         ' Only the first database of the connection is used.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.SoloLectura, "", "")
         ObtieneContexto = bd

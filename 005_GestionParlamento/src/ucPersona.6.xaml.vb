@@ -29,7 +29,7 @@ Partial Public Class ucPersona
         apCL = ApCabLin
     End Sub
 
-    Public Overloads Function ObtieneContexto(dcn As DatosConexionCliente) As Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Overloads Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' This context is kept in bd and used later for permissions, enumerations and the file
         ' server connection.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0))

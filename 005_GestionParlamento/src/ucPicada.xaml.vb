@@ -26,7 +26,7 @@ Public Class ucPicada
     Public Sub EstableceApCabLin(ApCabLin As ApCabLin) Implements IApCabLin.EstableceApCabLin
         apCL = ApCabLin
     End Sub
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' bd is created here and used by the other members, so this must run before permissions,
         ' lists or records are loaded.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0))

@@ -69,7 +69,7 @@ Public Class ucSalHor
         Return Nothing
     End Function
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Parcial, "", "")
         Return bd
     End Function
