@@ -6,7 +6,7 @@ Namespace Calculos
         Implements zendaVex.IVentanaProgreso
         ' Backing field typed Object: the class then loads where WPF is absent (engine tests under Mono).
         Private _VentanaProgreso As Object
-        Public Property VentanaProgreso As zendaVex.VentanaProgreso Implements zendaVex.IVentanaProgreso.VentanaProgreso
+        Private Property VentanaProgreso As zendaVex.VentanaProgreso Implements zendaVex.IVentanaProgreso.VentanaProgreso
             Get
                 Return CType(_VentanaProgreso, zendaVex.VentanaProgreso)
             End Get

@@ -197,6 +197,7 @@ Partial Public Class Nominas
                 Generadas.Add(nc)
 
                 If GuardarEnBD Then
+                    AjustaDecimales(bdp)
                     bdp.SaveChanges()
                     If nomina.ENUMERACIONES1 IsNot Nothing AndAlso nomina.ENUMERACIONES1.CODIGO = "TIPONOM.C" Then Generatramoscomple(bdp, nc)
                 End If
@@ -210,6 +211,19 @@ Partial Public Class Nominas
             Throw New Exception(ex.Message, ex)
         End Try
     End Function
+
+    ''' <summary>Rounds the decimals of the rows to save to the 4 places the columns keep (unit prices
+    ''' such as 1700 / 30): MariaDB would round them with a warning, which MySql.Data 6.9 cannot read.</summary>
+    Private Shared Sub AjustaDecimales(bdp As parlamentoEntities)
+        bdp.DetectChanges()
+        For Each entrada In bdp.ObjectStateManager.GetObjectStateEntries(System.Data.Entity.EntityState.Added Or System.Data.Entity.EntityState.Modified)
+            If entrada.IsRelationship OrElse entrada.Entity Is Nothing Then Continue For
+            For Each propiedad In entrada.Entity.GetType.GetProperties.Where(Function(x) x.PropertyType Is GetType(Decimal?) AndAlso x.CanWrite)
+                Dim valor = CType(propiedad.GetValue(entrada.Entity, Nothing), Decimal?)
+                If valor.HasValue AndAlso Math.Round(valor.Value, 4) <> valor.Value Then propiedad.SetValue(entrada.Entity, CType(Math.Round(valor.Value, 4, MidpointRounding.AwayFromZero), Decimal?), Nothing)
+            Next
+        Next
+    End Sub
 
     Private Shared Sub Informa(Worker As BackgroundWorker, contador As Integer, total As Integer, descripcion As String, progreso As Integer)
         Worker.ReportProgress(CInt(contador * 100 / Math.Max(1, total)), New TareaProgreso With {.id = contador, .Progreso = progreso, .Tipo = TiposTareaProgresoEnum.Proceso, .Descripcion = descripcion, .FechaInicio = Now})
@@ -328,7 +342,14 @@ Partial Public Class Nominas
 
     ''' <summary>Takes out of a collection the objects of 'antes' that a helper detached from the
     ''' context, so they are neither saved nor totalled.</summary>
-    Private Shared Sub QuitaDesligados(Of T As Class)(bdp As parlamentoEntities, coleccion As ICollection(Of T), antes As List(Of T))
+    Private Shared Sub QuitaDesligados(bdp As parlamentoEntities, coleccion As ICollection(Of NOMINATRABAJADORLINEA), antes As List(Of NOMINATRABAJADORLINEA))
+        Dim entrada As System.Data.Entity.Core.Objects.ObjectStateEntry = Nothing
+        For Each o In antes
+            If Not bdp.ObjectStateManager.TryGetObjectStateEntry(o, entrada) AndAlso coleccion.Contains(o) Then coleccion.Remove(o)
+        Next
+    End Sub
+
+    Private Shared Sub QuitaDesligados(bdp As parlamentoEntities, coleccion As ICollection(Of PERIODOSSILTRA), antes As List(Of PERIODOSSILTRA))
         Dim entrada As System.Data.Entity.Core.Objects.ObjectStateEntry = Nothing
         For Each o In antes
             If Not bdp.ObjectStateManager.TryGetObjectStateEntry(o, entrada) AndAlso coleccion.Contains(o) Then coleccion.Remove(o)

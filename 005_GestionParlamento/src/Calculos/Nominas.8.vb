@@ -13,7 +13,7 @@ Namespace Calculos
 		Private Property bbdd As norbeno.Datos.BBDD
 		' Backing field typed Object: the class then loads where WPF is absent (engine tests under Mono).
 		Private _VentanaProgreso As Object
-		Public Property VentanaProgreso As zendaVex.VentanaProgreso Implements IVentanaProgreso.VentanaProgreso
+		Private Property VentanaProgreso As zendaVex.VentanaProgreso Implements IVentanaProgreso.VentanaProgreso
 			Get
 				Return CType(_VentanaProgreso, zendaVex.VentanaProgreso)
 			End Get
