@@ -45,20 +45,20 @@ Partial Public Class ASISTENCIAS
     Public Property FECHAINICIO As Date
     Public Property FECHAOCURRENCIA As Date?
     Public Property FECHAOCURRENCIAFIN As Date?
-    Public Property HORAFINMAÑANAEXTRA_D As Date?
-    Public Property HORAFINMAÑANA_D As Date?
-    Public Property HORAFINTARDEEXTRA_D As Date?
-    Public Property HORAFINTARDE_D As Date?
-    Public Property HORAINCIDENCIA_D As Date?
-    Public Property HORAINICIOMAÑANAEXTRA_D As Date?
-    Public Property HORAINICIOMAÑANA_D As Date?
-    Public Property HORAINICIOTARDEEXTRA_D As Date?
-    Public Property HORAINICIOTARDE_D As Date?
+    Public Property HORAFINMAÑANAEXTRA_D As Decimal?
+    Public Property HORAFINMAÑANA_D As Decimal?
+    Public Property HORAFINTARDEEXTRA_D As Decimal?
+    Public Property HORAFINTARDE_D As Decimal?
+    Public Property HORAINCIDENCIA_D As Decimal?
+    Public Property HORAINICIOMAÑANAEXTRA_D As Decimal?
+    Public Property HORAINICIOMAÑANA_D As Decimal?
+    Public Property HORAINICIOTARDEEXTRA_D As Decimal?
+    Public Property HORAINICIOTARDE_D As Decimal?
     Public Property HORASCOMPENSACION_D As Decimal?
     Public Property HORASDURACION As Decimal?
     Public Property HORASTRABAJADASMAÑANA As TimeSpan?
     Public Property HORASTRABAJADASMAÑANAEXTRA_D As Decimal?
-    Public Property HORASTRABAJADASMAÑANASTRING As Decimal?
+    Public Property HORASTRABAJADASMAÑANASTRING As String
     Public Property HORASTRABAJADASMAÑANA_D As Decimal?
     Public Property HORASTRABAJADASTARDE As TimeSpan?
     Public Property HORASTRABAJADASTARDEEXTRAS_D As Decimal?
@@ -127,6 +127,7 @@ Partial Public Class CODIGOSPOSTALES
     Public Property IDCODIGOSPOSTALES As Integer
     Public Property CODIGOMUNICIPIO As String
     Public Property CODIGOPOSTAL As String
+    Public Property DESCRIPCIONADICIONAL As String
     Public Property IDMUNICIPIOS As Integer?
     Public Overridable Property MUNICIPIOS As MUNICIPIOS
 End Class
@@ -145,7 +146,7 @@ Partial Public Class CONCEPTOSGENERALES
     Public Property CONCEPTOAPLICACIONPRESUPUESTARIA As String
     Public Property COTIZAIRPF As Boolean
     Public Property COTIZASEGURIDADSOCIAL As Boolean
-    Public Property DEDUCCIONES As Decimal?
+    Public Property DEDUCCIONES As Boolean
     Public Property DESCRIPCION As String
     Public Property EXTRA As Boolean
     Public Property IDCONCEPTOGENERAL As Integer?
@@ -343,6 +344,9 @@ End Class
 
 Partial Public Class ENLACES
     Public Property IDENLACES As Integer
+    Public Property IDSECCION As Integer?
+    Public Property DESCRIPCION As String
+    Public Property URL As String
 End Class
 
 Partial Public Class ENUMERACIONES
@@ -484,6 +488,7 @@ End Class
 
 Partial Public Class GRUPOSUSUARIOS
     Public Property IDGRUPO As Integer
+    Public Property NOMBRE As String
 End Class
 
 Partial Public Class HIJOS
@@ -544,13 +549,13 @@ Partial Public Class HORARIOSPERSONAS
     Public Property FECHAINICIO As Date
     Public Property HORAEXTRACOMPENSAMES As Boolean
     Public Property HORAFINEXTRA1 As TimeSpan?
-    Public Property HORAFINEXTRA1_D As Date?
+    Public Property HORAFINEXTRA1_D As Decimal?
     Public Property HORAFINEXTRA2 As TimeSpan?
-    Public Property HORAFINEXTRA2_D As Date?
+    Public Property HORAFINEXTRA2_D As Decimal?
     Public Property HORAINICIOEXTRA1 As TimeSpan?
-    Public Property HORAINICIOEXTRA1_D As Date?
+    Public Property HORAINICIOEXTRA1_D As Decimal?
     Public Property HORAINICIOEXTRA2 As TimeSpan?
-    Public Property HORAINICIOEXTRA2_D As Date?
+    Public Property HORAINICIOEXTRA2_D As Decimal?
     Public Property HORASLACTANCIA_D As Decimal?
     Public Property IDHORARIO As Integer?
     Public Property IDPERSONA As Integer?
@@ -565,8 +570,8 @@ Partial Public Class HORASEXTRAS
     Public Property FACTOR As Decimal?
     Public Property FECHAHORAFIN As Date?
     Public Property FECHAHORAINICIO As Date?
-    Public Property HORAFINSTRING As Date?
-    Public Property HORAINICIOSTRING As Date?
+    Public Property HORAFINSTRING As String
+    Public Property HORAINICIOSTRING As String
     Public Property HORASASUMAR As TimeSpan?
     Public Property HORASASUMAR_D As Decimal?
     Public Property IDPERSONA As Integer?
@@ -587,12 +592,12 @@ Partial Public Class HORASMES
     Public Property NOMBREMES As String
     Public Property NOMBREMESAÑO As String
     Public Overridable Property PERSONAS As PERSONAS
-    Public Property SALDOADETRAER As Decimal?
+    Public Property SALDOADETRAER As TimeSpan?
     Public Property SALDOHORARECUPERABLES As Decimal?
     Public Property SALDOHORASRECUPERABLES As TimeSpan?
     Public Property SALDOJORNADAHABITUAL As TimeSpan?
     Public Property SALDOJORNADAHABITUAL_D As Decimal?
-    Public Property SALDOSEMESTRE As Decimal?
+    Public Property SALDOSEMESTRE As TimeSpan?
     Public Property SALDOSEMESTREHORASRECUP_D As Decimal?
     Public Property SALDOSEMESTRE_D As Decimal?
 End Class
@@ -684,6 +689,7 @@ End Class
 Partial Public Class MAPEOSUSUARIOS
     Public Property IDMAPEOSUSUARIOS As Integer
     Public Property IDPERSONA As Integer?
+    Public Property USUARIO As String
 End Class
 
 Partial Public Class MATERNIDADES
@@ -714,6 +720,7 @@ End Class
 Partial Public Class MUNICIPIOS
     Public Property IDMUNICIPIOS As Integer
     Public Property CODIGOMUNICIPIO As String
+    Public Property CODIGOPROVINCIA As String
     Public Property IDPROVINCIAS As Integer?
     Public Property NOMBRE As String
     Public Overridable Property PROVINCIAS As PROVINCIAS
@@ -821,12 +828,12 @@ Partial Public Class NOMINATRABAJADORCABECERA
     <NotMapped> Public Property SUMACONCEPTO200IMPORTEEMPRESA As Decimal?
     <NotMapped> Public Property SUMACONCEPTO200IMPORTEGLOBAL As Decimal?
     <NotMapped> Public Property SUMACONCEPTO200IMPORTETRABAJADOR As Decimal?
-    <NotMapped> Public Property SUMACONCEPTO497IMPORTE As Decimal?
-    <NotMapped> Public Property SUMACONCEPTO497IMPORTETRABAJADOR As Decimal?
-    <NotMapped> Public Property SUMACONCEPTO498IMPORTE As Decimal?
-    <NotMapped> Public Property SUMACONCEPTO498IMPORTETRABAJADOR As Decimal?
-    <NotMapped> Public Property SUMACONCEPTO499IMPORTE As Decimal?
-    <NotMapped> Public Property SUMACONCEPTO499IMPORTETRABAJADOR As Decimal?
+    <NotMapped> Public Property SUMACONCEPTO497IMPORTE As Decimal
+    <NotMapped> Public Property SUMACONCEPTO497IMPORTETRABAJADOR As Decimal
+    <NotMapped> Public Property SUMACONCEPTO498IMPORTE As Decimal
+    <NotMapped> Public Property SUMACONCEPTO498IMPORTETRABAJADOR As Decimal
+    <NotMapped> Public Property SUMACONCEPTO499IMPORTE As Decimal
+    <NotMapped> Public Property SUMACONCEPTO499IMPORTETRABAJADOR As Decimal
     <NotMapped> Public Property SUMACONCEPTO500IMPORTE As Decimal?
     <NotMapped> Public Property SUMACONCEPTO500IMPORTEEMPRESA As Decimal?
     <NotMapped> Public Property SUMACONCEPTO500IMPORTEGLOBAL As Decimal?
@@ -886,7 +893,7 @@ End Class
 Partial Public Class NOMINATRABAJADORLINEA
     Public Property IDNOMINATRABAJADORLINEA As Integer
     Public Property APLICACIONPRESUPUESTARIA As String
-    Public Property CANTIDAD As Decimal?
+    Public Property CANTIDAD As Decimal
     Public Property CANTIDADMODIFICADA As Decimal?
     Public Property CODIGOCONCEPTO As String
     Public Property CONCEPTOAL100 As String
@@ -909,11 +916,11 @@ Partial Public Class NOMINATRABAJADORLINEA
     Public Property ORDEN As Integer?
     Public Property PERCEPCIONDEDUCCION As String
     Public Property PORCENTAJEIRPF As Decimal?
-    Public Property REDUCCIONJORNADA As Decimal?
+    Public Property REDUCCIONJORNADA As Decimal
     Public Property TIENEDESGLOSE As Boolean
     Public Property TOTALDEDUCCIONES As Decimal?
     Public Property TOTALDEDUCCIONESMODIFICADA As Decimal?
-    Public Property TOTALRETRIBUCIONES As Decimal?
+    Public Property TOTALRETRIBUCIONES As Decimal
     Public Property TOTALRETRIBUCIONESMODIFICADA As Decimal?
     Public Property TRABAJOATIEMPOPARCIAL As Decimal?
     Public Property VIENEDEINCIDENCIA As String
@@ -922,7 +929,7 @@ End Class
 Partial Public Class NOMINATRABAJADORLINEADESGLOSE
     Public Property IDNOMINATRABAJADORLINEADESGLOSE As Integer
     Public Property APLICACIONPRESUPUESTARIA As String
-    Public Property CANTIDAD As Decimal?
+    Public Property CANTIDAD As Decimal
     Public Property CANTIDADMODIFICADA As Decimal?
     Public Property CONCEPTOAL100 As String
     Public Property DESCRIPCIONCONCEPTO As String
@@ -934,10 +941,10 @@ Partial Public Class NOMINATRABAJADORLINEADESGLOSE
     Public Property IMPORTEMODIFICADO As Decimal?
     Public Overridable Property NOMINATRABAJADORLINEA As NOMINATRABAJADORLINEA
     Public Property PORCENTAJEIRPF As Decimal?
-    Public Property REDUCCIONJORNADA As Decimal?
+    Public Property REDUCCIONJORNADA As Decimal
     Public Property TOTALDEDUCCIONES As Decimal?
     Public Property TOTALDEDUCCIONESMODIFICADA As Decimal?
-    Public Property TOTALRETRIBUCIONES As Decimal?
+    Public Property TOTALRETRIBUCIONES As Decimal
     Public Property TRABAJOATIEMPOPARCIAL As Decimal?
 End Class
 
@@ -987,6 +994,7 @@ Partial Public Class PERIODOS
 End Class
 
 Partial Public Class PERIODOSSILTRA
+    Public Overridable Property CUENTASCOTIZACIONPATRONAL As CUENTASCOTIZACIONPATRONAL
     Public Property IDPERIODOSILTRA As Integer
     Public Property CNAE As String
     Public Property DIAS As Decimal?
@@ -1118,7 +1126,7 @@ Partial Public Class PERSONAS
     Public Property NOMBRE As String
     Public Property NOMBREPARTIDOPOLITICOACTUAL As String
     Public Overridable Property NOMINATRABAJADORCABECERA As Coleccion(Of NOMINATRABAJADORCABECERA) = New Coleccion(Of NOMINATRABAJADORCABECERA)
-    Public Property NUMEROAFILIACIONMUTUA As Integer?
+    Public Property NUMEROAFILIACIONMUTUA As String
     Public Property NUMEROPLURIEMPLEO As Integer?
     Public Property NUMEROQUINQUENIO As Integer?
     Public Property NUMEROSEXENIO As Integer?
@@ -1397,7 +1405,13 @@ End Class
 Partial Public Class TIPOSESTADOSASISTENCIA
     Public Property IDTIPOESTADOASISTENCIA As Integer
     Public Property ESTADO As String
-    Public Property POSIBLESESTADOSASISTENCIA As String
+    Public Overridable Property POSIBLESESTADOSASISTENCIA As Coleccion(Of POSIBLESESTADOSASISTENCIA) = New Coleccion(Of POSIBLESESTADOSASISTENCIA)
+End Class
+
+Partial Public Class POSIBLESESTADOSASISTENCIA
+    Public Property IDPOSIBLEESTADOASISTENCIA As Integer
+    Public Property IDTIPOESTADOASISTENCIA As Integer?
+    Public Property IDTIPOESTADOASISTENCIASIGUIENTE As Integer?
 End Class
 
 Partial Public Class TIPOSOCUPACIONES
@@ -1447,6 +1461,10 @@ Partial Public Class TIPOSTRAMOS
     Public Property MODIFICABLE As Boolean
     Public Property RESTAENACUMULADO As Boolean
     Public Property TIPOFICXML As String
+    Public Property SOLICITADOALUSUARIO As Boolean
+    Public Property SEMANDAIMPORTEEMPRESA As Boolean
+    Public Property IDTIPOFICHEROXML As Integer?
+    Public Overridable Property TIPOFICHEROXML As ENUMERACIONES
 End Class
 
 Partial Public Class TRABAJADORTIEMPOPARCIAL

@@ -65,6 +65,7 @@ Partial Friend Class Modelo
         mb.Entity(Of PERSONAS)().Property(Function(p) p.APELLIDOSNOMBRE).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
         mb.Entity(Of HORASEXTRAS)().Property(Function(p) p.HORASASUMAR_D).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
         mb.Entity(Of HORASMES)().Property(Function(p) p.SALDOJORNADAHABITUAL_D).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
+        mb.Entity(Of HORASMES)().Property(Function(p) p.SALDOSEMESTRE_D).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
         Compilado = mb.Build(New DbProviderInfo("MySql.Data.MySqlClient", "5.7")).Compile()
     End Sub
 

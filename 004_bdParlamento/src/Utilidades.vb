@@ -87,12 +87,11 @@ Public Class Utilidades
     ''' <summary>
     ''' Connects to the program's SFTP file store. Server, port, user and password are the
     ''' enumerations CONF.SFTP-SERVIDOR (VALORALFABETICO1), CONF.SFTP-PUERTO, CONF.SFTP-USUARIO and
-    ''' CONF.SFTP-CONTRASENNA.
+    ''' CONF.SFTP-CONTRASENNA. Not connected: every caller calls Connect itself (a second Connect throws).
     ''' </summary>
     Public Shared Function ConectaServidorSftp(ByVal bd As parlamentoEntities) As SftpClient
         Dim v = Function(c As String) bd.ENUMERACIONES.First(Function(x) x.CODIGO = c).VALORALFABETICO1
         Dim cliente As New SftpClient(v("CONF.SFTP-SERVIDOR"), CInt(v("CONF.SFTP-PUERTO")), v("CONF.SFTP-USUARIO"), v("CONF.SFTP-CONTRASENNA"))
-        cliente.Connect()
         Return cliente
     End Function
 

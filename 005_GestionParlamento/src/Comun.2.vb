@@ -31,14 +31,14 @@ Partial Public Class Comun
                 Catch ex As Exception
                     ' The error is reported for this clock only, and the loop carries on with the
                     ' remaining clocks.
-                    DevExpress.Xpf.Core.DXMessageBox.Show("No se ha podido eliminar los datos del reloj " & reloj.IP & vbNewLine & ex.Message, "Atencion")
+                    MuestraAviso("No se ha podido eliminar los datos del reloj " & reloj.IP & vbNewLine & ex.Message, "Atencion")
 
                 End Try
             Next
 
 
         Catch ex As Exception
-            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
+            MuestraAviso(ex.Message, "Error")
 
         End Try
     End Sub
@@ -61,14 +61,14 @@ Partial Public Class Comun
                         AlmacenaPersonasTarjetas(bd, Persona, bdr)
 
                     Catch ex As Exception
-                        DevExpress.Xpf.Core.DXMessageBox.Show("Error Almacenando Personas/Tarjetas en el Reloj " & r.DESCRIPCION & ". Pongase en contacto con informática.", "Error")
+                        MuestraAviso("Error Almacenando Personas/Tarjetas en el Reloj " & r.DESCRIPCION & ". Pongase en contacto con informática.", "Error")
 
                     End Try
                 Next
             End If
 
         Catch ex As Exception
-            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error En AlmacenaPersonasTarjetas")
+            MuestraAviso(ex.Message, "Error En AlmacenaPersonasTarjetas")
 
         End Try
     End Sub

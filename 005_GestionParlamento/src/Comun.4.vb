@@ -99,7 +99,7 @@ Partial Public Class Comun
         Catch ex2 As Exception
             ' The error is shown and not rethrown, so a failure to queue the report never reaches
             ' the caller's unhandled-error handler.
-            DevExpress.Xpf.Core.DXMessageBox.Show(ex2.Message & vbCrLf & ex2.StackTrace, "Error Generando Correo Excepcion")
+            MuestraErrorCorreoExcepcion(ex2)
         End Try
     End Sub
     ''' <summary>

@@ -20,6 +20,7 @@ Namespace EnumeracionesApp
 
 Friend Enum EnumTiposFicherosExportacion
     GESTION_ECONOMICA
+    DFERIA_PERSONAL
 End Enum
 
 Friend Enum EnumTiposFicheros

@@ -240,7 +240,7 @@ Partial Public Class Informes
                             ' The table amount uplifted by 1.5% (for example, 1000.00 × 12 ×
                             ' 1.015 / 12 = 1015.00) stays only for groups not listed below.
                             ' Listed groups get the fixed amount instead.
-                            Dim SUELDO As Double = Math.Round(uTipoPersonalFuncionario.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = uidSUELDO).IMPORTE * 12 * 1.015 / 12, 2, MidpointRounding.AwayFromZero)
+                            Dim SUELDO As Double = Math.Round(uTipoPersonalFuncionario.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = uidSUELDO).IMPORTE.GetValueOrDefault * 12 * 1.015 / 12, 2, MidpointRounding.AwayFromZero)
 
                             ' Roman-numeral groups map to the same amounts as A1, A2, C1 and
                             ' C2. Any other group keeps the table-derived amount.
@@ -352,7 +352,7 @@ Partial Public Class Informes
 
                             ' The table-derived amount survives only for levels not in the
                             ' list below.
-                            Dim ImportePuestoTrabajo As Double = Math.Round(uTipoPersonalFuncionario.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = uidCOMPLEMENTOCATEGORIA).IMPORTE * 12 * 1.015 / 12, 2, MidpointRounding.AwayFromZero)
+                            Dim ImportePuestoTrabajo As Double = Math.Round(uTipoPersonalFuncionario.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = uidCOMPLEMENTOCATEGORIA).IMPORTE.GetValueOrDefault * 12 * 1.015 / 12, 2, MidpointRounding.AwayFromZero)
 
                             Select Case uCategoria
                                 Case "14"
@@ -559,7 +559,7 @@ Partial Public Class Informes
 
                             Dim uCategoria As String = uListaENUMERACIONES.First(Function(x) x.IDENUMERACION = uGrupo).DESCRIPCION.Trim
 
-                            Dim ImporteSueldoExtra As Double = CDbl(Math.Round(uTipoPersonalFuncionario.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = uidSUELDOEXTRA).IMPORTE, 2, MidpointRounding.AwayFromZero))
+                            Dim ImporteSueldoExtra As Double = CDbl(Math.Round(uTipoPersonalFuncionario.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = uidSUELDOEXTRA).IMPORTE.GetValueOrDefault, 2, MidpointRounding.AwayFromZero))
 
                             ' ProporcionExtra is set here from the paid amount over the table
                             ' amount, before the group override below. For example, 354.31
@@ -619,7 +619,7 @@ Partial Public Class Informes
                                 End If
                             End If
 
-                            Dim ImportePuestoTrabajo As Double = CDbl(Math.Round(uTipoPersonalFuncionario.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = uidCOMPLEMENTOCATEGORIAEXTRA).IMPORTE, 2, MidpointRounding.AwayFromZero))
+                            Dim ImportePuestoTrabajo As Double = CDbl(Math.Round(uTipoPersonalFuncionario.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = uidCOMPLEMENTOCATEGORIAEXTRA).IMPORTE.GetValueOrDefault, 2, MidpointRounding.AwayFromZero))
 
                             Select Case uCategoria
                                 Case "14"
@@ -664,7 +664,7 @@ Partial Public Class Informes
 
                         'COMPLEMENTO PUESTO DE TRABAJO EXTRA
                         If LineaConcepto.IDCONCEPTOGENERAL = uidCOMPLEMENTOPUESTOTRABAJOEXTRA Then
-                            Dim ImportePuestoTrabajo As Double = Math.Round(uTipoPersonalFuncionario.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = uidCOMPLEMENTOPUESTOTRABAJOEXTRA).IMPORTE * 1.015, 2, MidpointRounding.AwayFromZero)
+                            Dim ImportePuestoTrabajo As Double = Math.Round(uTipoPersonalFuncionario.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = uidCOMPLEMENTOPUESTOTRABAJOEXTRA).IMPORTE.GetValueOrDefault * 1.015, 2, MidpointRounding.AwayFromZero)
 
                             ImportePuestoTrabajo = Math.Round(ImportePuestoTrabajo * LineaConcepto.REDUCCIONJORNADA * ProporcionExtra, 2, MidpointRounding.AwayFromZero)
 

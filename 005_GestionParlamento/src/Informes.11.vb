@@ -140,7 +140,7 @@ Partial Public Class Informes
                     End If
                     ' fact removes unpaid leave days and applies the strike factor. A 31-day month
                     ' with 3 unpaid days and no strike gives 28 / 31 ≈ 0.9032.
-                    Dim fact = (dias - oNominaCabeceraMes.DIASPERMISOSSINRETRIBUIR) / dias * factMayo18
+                    Dim fact As Double = (dias - oNominaCabeceraMes.DIASPERMISOSSINRETRIBUIR) / dias * factMayo18
 
                     ' The row is advanced before writing, so the first row written is 2 and row 1
                     ' of the template is left as it is.
@@ -438,7 +438,7 @@ Partial Public Class Informes
                             ' This base is the post-type extra amount and is used only to derive
                             ' factor16. The fixed table then sets the due amount for the listed
                             ' groups.
-                            Dim elImporte As Double = CDbl(Math.Round(tpt.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOSGENERALES = idConceptoSueldoExtra).IMPORTE, 2, MidpointRounding.AwayFromZero))
+                            Dim elImporte As Double = CDbl(Math.Round(tpt.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOSGENERALES = idConceptoSueldoExtra).IMPORTE.GetValueOrDefault, 2, MidpointRounding.AwayFromZero))
                             ' factor16 is the share of the post-type extra amount that was
                             ' actually paid. For example, 354.31 paid against a base of 708.61
                             ' gives 0.5. The value stays set for the rest of this person's
@@ -483,7 +483,7 @@ Partial Public Class Informes
                                 Dim ptt = db.PUESTOSTRABAJO.First(Function(x) x.IDPUESTOSTRABAJO = cncPuestoGenerico.IDPUESTOTRABAJO)
                                 If ptt.NIVEL > nivelGrupoFuncDest Then nivelGrupoFuncDest = ptt.NIVEL
                             End If
-                            Dim elImporteDest As Double = CDbl(Math.Round(tpt.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOSGENERALES = idConceptoComplDestinoExtra).IMPORTE, 2, MidpointRounding.AwayFromZero))
+                            Dim elImporteDest As Double = CDbl(Math.Round(tpt.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOSGENERALES = idConceptoComplDestinoExtra).IMPORTE.GetValueOrDefault, 2, MidpointRounding.AwayFromZero))
                             Select Case nivelGrupoFuncDest
                                 Case "14"
                                     elImporteDest = Math.Round(315.82739999999995, 2, MidpointRounding.AwayFromZero)

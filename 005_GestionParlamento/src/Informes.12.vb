@@ -235,7 +235,7 @@ Partial Public Class Informes
                             ' 1.5%; the annual multiply and divide cancel. For example, 1000
                             ' becomes 1015.00. It is kept only when the group description matches
                             ' none of the cases below.
-                            Dim subida2018 As Double = Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(y) y.CONCEPTOSGENERALES.IDCONCEPTOSGENERALES = idSueldo).IMPORTE * 12 * 1.015 / 12, 2, MidpointRounding.AwayFromZero)
+                            Dim subida2018 As Double = Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(y) y.CONCEPTOSGENERALES.IDCONCEPTOSGENERALES = idSueldo).IMPORTE.GetValueOrDefault * 12 * 1.015 / 12, 2, MidpointRounding.AwayFromZero)
 
                             ' The letter and roman forms of each group share the same amount. Any
                             ' other description, E included, keeps the catalogue-based value.
@@ -324,7 +324,7 @@ Partial Public Class Informes
                             End If
 
                             Dim nivel As String = listaEnumeraciones.First(Function(n) n.IDENUMERACION = idGrupoFuncionario).DESCRIPCION.Trim
-                            Dim subida2018 As Double = Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(y) y.CONCEPTOSGENERALES.IDCONCEPTOSGENERALES = idComplementoDestino).IMPORTE * 12 * 1.015 / 12, 2, MidpointRounding.AwayFromZero)
+                            Dim subida2018 As Double = Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(y) y.CONCEPTOSGENERALES.IDCONCEPTOSGENERALES = idComplementoDestino).IMPORTE.GetValueOrDefault * 12 * 1.015 / 12, 2, MidpointRounding.AwayFromZero)
                             ' A level missing from this table keeps the catalogue amount raised by
                             ' 1.5%. Each literal is rounded to cents; for example, 315.8274
                             ' becomes 315.83.
@@ -509,7 +509,7 @@ Partial Public Class Informes
                             End If
                             Dim nivel As String = listaEnumeraciones.First(Function(n) n.IDENUMERACION = idGrupoFuncionario).DESCRIPCION.Trim
 
-                            Dim subida2018 As Double = System.Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(y) y.CONCEPTOSGENERALES.IDCONCEPTOSGENERALES = idSueldoExtra).IMPORTE, 2, MidpointRounding.AwayFromZero)
+                            Dim subida2018 As Double = System.Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(y) y.CONCEPTOSGENERALES.IDCONCEPTOSGENERALES = idSueldoExtra).IMPORTE.GetValueOrDefault, 2, MidpointRounding.AwayFromZero)
                             ' factorRendi is the share of the catalogue extra-pay salary that was
                             ' actually paid. For example, 350 paid against a catalogue amount of
                             ' 700 gives 0.5, and an A1 line then becomes 708.61 * 0.5 = 354.305,
@@ -566,7 +566,7 @@ Partial Public Class Informes
                                 If puesto.NIVEL > nivel Then nivel = puesto.NIVEL
                             End If
 
-                            Dim subida2018 As Double = System.Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(y) y.CONCEPTOSGENERALES.IDCONCEPTOSGENERALES = idComplementoDestinoExtra).IMPORTE, 2, MidpointRounding.AwayFromZero)
+                            Dim subida2018 As Double = System.Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(y) y.CONCEPTOSGENERALES.IDCONCEPTOSGENERALES = idComplementoDestinoExtra).IMPORTE.GetValueOrDefault, 2, MidpointRounding.AwayFromZero)
 
                             Select Case nivel
                                 Case "14"

@@ -15,7 +15,7 @@ Partial Public Class Informes
         Try
             ' OverwriteChanges makes the template rows come from the database, so values already
             ' held in this context do not hide a newer layout.
-            bd.PLANTILLAS.MergeOption = Objects.MergeOption.OverwriteChanges
+            bd.PLANTILLAS.MergeOption = System.Data.Entity.Core.Objects.MergeOption.OverwriteChanges
 
             If Tipo = "Nomina" Then
                 Nomina = bd.PLANTILLAS.Where(Function(x) x.CODIGO = "RECNOMPER").First

@@ -16,7 +16,7 @@ Partial Public Class Informes
 
             ' Makes the template query overwrite cached entities, so template changes saved since
             ' the context first loaded them are picked up.
-            bd.PLANTILLAS.MergeOption = Data.Objects.MergeOption.OverwriteChanges
+            bd.PLANTILLAS.MergeOption = System.Data.Entity.Core.Objects.MergeOption.OverwriteChanges
 
             ' First throws if no template with this code exists; the report cannot open without
             ' it.
@@ -50,7 +50,7 @@ Partial Public Class Informes
 
         Try
 
-            bd.PLANTILLAS.MergeOption = Data.Objects.MergeOption.OverwriteChanges
+            bd.PLANTILLAS.MergeOption = System.Data.Entity.Core.Objects.MergeOption.OverwriteChanges
 
             Dim p As bdParlamento.PLANTILLAS = (From x In bd.PLANTILLAS Where x.CODIGO = "RESNOMPAPO").First
             Dim parametros As New Hashtable
@@ -77,7 +77,7 @@ Partial Public Class Informes
                                        ByVal GrupoDocumentos As DocumentGroup, _
                                        ByVal dc As DockController, ByVal Parametros As Hashtable)
 
-        bd.PLANTILLAS.MergeOption = Data.Objects.MergeOption.OverwriteChanges
+        bd.PLANTILLAS.MergeOption = System.Data.Entity.Core.Objects.MergeOption.OverwriteChanges
         Dim p As bdParlamento.PLANTILLAS = (From x In bd.PLANTILLAS Where x.CODIGO = "LISBASSIL").First
 
         Comun.MuestraImpresos(bd, p.IDPLANTILLA, nominaper, GrupoDocumentos, dc, "", Parametros, False)
@@ -89,7 +89,7 @@ Partial Public Class Informes
                                        ByVal GrupoDocumentos As DocumentGroup, _
                                        ByVal dc As DockController)
 
-        bd.PLANTILLAS.MergeOption = Data.Objects.MergeOption.OverwriteChanges
+        bd.PLANTILLAS.MergeOption = System.Data.Entity.Core.Objects.MergeOption.OverwriteChanges
         Dim p As bdParlamento.PLANTILLAS = (From x In bd.PLANTILLAS Where x.CODIGO = "LISCRA").First
 
         ' No report parameters are passed for this listing.

@@ -30,7 +30,7 @@ Partial Public Class Informes
     Friend Shared Sub ListadoGenerico(Origen As UserControl, Titulo As String, Listado As Object)
         ' Origen must sit inside a dxwInicio window, or this assignment fails.
         Dim vPadre As dxwInicio = Window.GetWindow(Origen)
-        MuestraListado(Listado, Titulo, vPadre.grupodoc, dcfg, dcn, Utilidades.dsc, Nothing, Nothing)
+        MuestraListado(Listado, Titulo, vPadre.grupodoc, Comun.dcfg, Comun.dcn, Utilidades.dsc, Nothing, Nothing)
     End Sub
 
     Shared Sub ListadoRegularizacionIrpf(Ventana As UserControl, IRPFSGenerados As List(Of bdParlamento.HISTORICOIRPF), bd As parlamentoEntities, GrupoDocumentos As DocumentGroup, dc As DockController)
@@ -75,7 +75,7 @@ Partial Public Class Informes
             anos = 25
         End If
 
-        Dim bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Normal, "", "")
+        Dim bd = Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), NivelLogs.Normal, "", "")
         Dim vPadre As dxwInicio = Window.GetWindow(dwi)
         ' First throws if either enumeration code is missing, so both must exist.
         Dim IDTipoDiputado = (From e In bd.ENUMERACIONES Where e.CODIGO = "TIPPER.DIPASIG").First.IDENUMERACION
@@ -106,7 +106,7 @@ Partial Public Class Informes
             End If
 
         Next
-        MuestraListado(l, "Personal Con Hijos Menores de " & anos.ToString & " años", vPadre.grupodoc, dcfg, dcn, Utilidades.dsc, Nothing, Nothing)
+        MuestraListado(l, "Personal Con Hijos Menores de " & anos.ToString & " años", vPadre.grupodoc, Comun.dcfg, Comun.dcn, Utilidades.dsc, Nothing, Nothing)
 
 
     End Sub

@@ -429,7 +429,7 @@ Partial Public Class Informes
                                 idGrupo = dcn.PUESTOSTRABAJO.First(Function(x) x.IDPUESTOSTRABAJO = linea.IDPUESTOTRABAJO).IDGRUPOFUNCIONARIO
                             End If
                             Dim grupo As String = daba.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
-                            Dim sueldoExtra As Double = CDbl(Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = idCgSueldoExtra).IMPORTE, 2, MidpointRounding.AwayFromZero))
+                            Dim sueldoExtra As Double = CDbl(Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = idCgSueldoExtra).IMPORTE.GetValueOrDefault, 2, MidpointRounding.AwayFromZero))
                             ' The ratio is taken before the group amount below replaces
                             ' sueldoExtra, so it compares the paid amount with the position type's
                             ' table amount. For example, paid 354.31 against a table amount of
@@ -472,7 +472,7 @@ Partial Public Class Informes
                                 Dim puesto = dcn.PUESTOSTRABAJO.First(Function(x) x.IDPUESTOSTRABAJO = linea.IDPUESTOTRABAJO)
                                 If puesto.NIVEL > nivel Then nivel = puesto.NIVEL
                             End If
-                            Dim complementoDestinoExtra As Double = CDbl(Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = idCgComplementoDestinoExtra).IMPORTE, 2, MidpointRounding.AwayFromZero))
+                            Dim complementoDestinoExtra As Double = CDbl(Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = idCgComplementoDestinoExtra).IMPORTE.GetValueOrDefault, 2, MidpointRounding.AwayFromZero))
                             Select Case nivel
                                 Case "14"
                                     complementoDestinoExtra = Math.Round(315.82739999999995, 2, MidpointRounding.AwayFromZero)
@@ -511,7 +511,7 @@ Partial Public Class Informes
                             ' The extra specific supplement starts from the position type's table
                             ' amount, not from the paid amount. Breakdown lines outside March
                             ' still fall back to paid * 1.015.
-                            Dim impProrrateado As Double = Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = idCgComplementoEspecificoExtra).IMPORTE * 1.015, 2, MidpointRounding.AwayFromZero)
+                            Dim impProrrateado As Double = Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = idCgComplementoEspecificoExtra).IMPORTE.GetValueOrDefault * 1.015, 2, MidpointRounding.AwayFromZero)
                             impProrrateado = Math.Round(impProrrateado * linea.REDUCCIONJORNADA * factorSueldoExtra, 2, MidpointRounding.AwayFromZero)
                             If linea.TIENEDESGLOSE And nom.NOMINAS.MES <> 3 Then impProrrateado = Math.Round(linea.TOTALRETRIBUCIONES * 1.015, 2, MidpointRounding.AwayFromZero)
                             Dim impMensual As Double = linea.TOTALRETRIBUCIONES

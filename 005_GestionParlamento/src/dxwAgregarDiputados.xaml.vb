@@ -15,17 +15,7 @@ Partial Public Class dxwAgregarDiputados
     Private Sub dxwAgregar_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Try
             bd = Utilidades.NuevaConexion(_dcn.BasesDatos(0), NivelLogs.Normal, "", "")
-            Dim idTipoAltoCargo As Integer = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.ALTOCARGO").IDENUMERACION
-            lp = (From x In bd.PERSONAS Where x.IDTIPO = idTipoAltoCargo And Not x.FECHABAJADIETAS.HasValue).ToList
-            For Each asistente In Asistentes
-                If Not lp.Any(Function(x) x.IDPERSONA = asistente.IDPERSONA) Then
-                    ' Attendees who are no longer active officials are added back so that existing
-                    ' attendance stays visible and can be kept or removed.
-                    lp.Add(bd.PERSONAS.First(Function(x) x.IDPERSONA = asistente.PERSONAS.IDPERSONA))
-                End If
-            Next
-            ' Sorting happens after the merge so the added attendees also fall in name order.
-            lp = (From x In lp Order By x.APELLIDOSNOMBRE).ToList
+            lp = GestionSesiones.ObtieneDiputados(bd, Asistentes)
             gc.ItemsSource = lp
             Dim i As Integer
             For Each persona In lp
@@ -81,6 +71,11 @@ Partial Public Class dxwAgregarDiputados
                     e.Value = " ** DESCONOCIDO EN ESA FECHA **"
                 End Try
         End Select
+    End Sub
+
+    ' Total under the name column: how many deputies are ticked (gc_SeleccionCambiada refreshes it).
+    Private Sub gc_CustomSummary(sender As Object, e As DevExpress.Xpf.Grid.CustomSummaryEventArgs)
+        e.TotalValue = "Seleccionados: " & gc.ElementosSeleccionados.Count
     End Sub
 
     Private Sub gc_SeleccionCambiada(gc As zendaVex.tsGridControl, e As DevExpress.Xpf.Grid.GridSelectionChangedEventArgs) Handles gc.SeleccionCambiada

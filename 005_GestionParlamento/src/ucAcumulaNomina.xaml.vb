@@ -1,5 +1,5 @@
 Imports System.Windows
-Imports GestionParlamento.Enumeraciones
+Imports GestionParlamento.EnumeracionesApp
 Imports norbeno
 
 ''' <summary>
@@ -58,7 +58,6 @@ Public Class ucAcumulaNomina
                             ' The date moves three years for every matching category, whether or
                             ' not a count is raised below.
                             pp.PERSONAS.FECHACUMPLIMIENTOTRIENIO = DateAdd(DateInterval.Year, 3, pp.PERSONAS.FECHACUMPLIMIENTOTRIENIO.Value)
-
 
                             ' Each matching category raises both of its counters by one.
                             Select Case categoria
@@ -121,7 +120,6 @@ Public Class ucAcumulaNomina
 
     End Sub
 
-
     Private Sub cbTipoPersona_EditValueChanged(sender As Object, e As DevExpress.Xpf.Editors.EditValueChangedEventArgs) Handles cbTipoPersona.EditValueChanged
         Try
             If cbTipoPersona.EditValue IsNot Nothing Then
@@ -158,7 +156,6 @@ Public Class ucAcumulaNomina
 
     End Sub
 
-
     ''' <summary>
     ''' Establece el contexto de datos que se utilizará en el enlace WPF
     ''' </summary>
@@ -171,7 +168,7 @@ Public Class ucAcumulaNomina
             apLineas.ContenedorL.cbAcciones.ItemsSource = lista
             apLineas.ContenedorL.beAcciones.EditValue = lista.First.idAccion
 
-            cbTipoPersona.ItemsSource = Enumeraciones.Utilidades.ListadoTipoPersonasExportar
+            cbTipoPersona.ItemsSource = EnumeracionesApp.Utilidades.ListadoTipoPersonasExportar
             ' Setting a value raises EditValueChanged, which loads the grid.
             cbTipoPersona.EditValue = 0
 
@@ -264,7 +261,6 @@ Public Class ucAcumulaNomina
     Private Function ObtieneListaNominasSeleccionadas() As List(Of bdParlamento.NOMINATRABAJADORCABECERA)
         Dim Lista As List(Of bdParlamento.NOMINATRABAJADORCABECERA)
         Try
-
 
             ' With selection mode on, only the checked rows are used. Otherwise every visible data
             ' row is used, so rows inside collapsed groups are left out.

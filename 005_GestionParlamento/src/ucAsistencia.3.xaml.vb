@@ -9,7 +9,6 @@ Partial Public Class ucAsistencia
 
     Private WithEvents apCL As zendaVex.ApCabLin
 
-    Private _contentLoaded As Boolean
 
     Private Sub apCL_CampoActualizado(sender As Object, e As DataTransferEventArgs) Handles apCL.CampoActualizado
         Try
@@ -55,7 +54,7 @@ Partial Public Class ucAsistencia
                                             idh = tt.IDHORARIO
                                             idt = tt.IDTURNO
                                         End If
-                                        he = CargaHorario(bd, idh, idt, iui.Value)
+                                        he = bdParlamento.CargaHorario(bd, idh, idt, iui.Value)
                                     End If
                                 End If
                             End If

@@ -14,14 +14,8 @@ Partial Public Class ucAsistencia
     Private bd As parlamentoEntities
     Friend IDPERSONA As Integer?
     Dim ra As ASISTENCIAS
-    Friend WithEvents contenido As System.Windows.Controls.Grid
-    Friend WithEvents Foto As DevExpress.Xpf.Editors.ImageEdit
-    Friend WithEvents cbIncidencia As DevExpress.Xpf.Editors.ComboBoxEdit
-    Friend WithEvents fechaAsistencia As DevExpress.Xpf.Editors.DateEdit
     Friend WithEvents hlAdjunto As System.Windows.Documents.Hyperlink
     Friend WithEvents DXTabPersonal As DevExpress.Xpf.Core.DXTabControl
-    Friend WithEvents gcEstadosAsistencias As tsGridControl
-    Friend WithEvents cbEstados As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
 
 #Region "ApCabLin"
     Private Sub ucpersona_ValidarControl(ByVal sender As Object, ByVal e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl

@@ -79,7 +79,7 @@ Public Class ucAsistencias
         End Get
     End Property
 
-    Public Sub Nuevo()
+    Public Sub Nuevo() Implements IApLineas.Nuevo
         Dim uc As New GestionParlamento.ucAsistencia
         Comun.AbrirUcCL(uc, DirectCast(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
     End Sub
@@ -106,7 +106,7 @@ Public Class ucAsistencias
     End Function
 
 
-    Public Function ObtieneCampoIndice() As String
+    Public Function ObtieneCampoIndice() As String Implements IApLineas.ObtieneCampoIndice
         Return "IDASISTENCIA"
     End Function
 #End Region

@@ -390,7 +390,7 @@ Partial Public Class ucCalculoparapagas
                         ' A maternity is listed only if it starts or ends inside the range. One
                         ' that starts before finicio and ends after ffin matches neither test and
                         ' gets no row.
-                        For Each mat As MATERNIDADES In lin_per_mat.MATERNIDADES.Where(Function(x) (x.FECHAINICIO >= CDate(deFechaInicio.EditValue) AndAlso x.FECHAINICIO <= CDate(deFechaFin.EditValue)) OrElse (x.FECHAFIN >= CDate(deFechaInicio.EditValue) AndAlso x.FECHAFIN <= CDate(deFechaFin.EditValue))).OrderBy(Function(x) x.FECHAINICIO).ToList
+                        For Each mat As bdParlamento.MATERNIDADES In lin_per_mat.MATERNIDADES.Where(Function(x) (x.FECHAINICIO >= CDate(deFechaInicio.EditValue) AndAlso x.FECHAINICIO <= CDate(deFechaFin.EditValue)) OrElse (x.FECHAFIN >= CDate(deFechaInicio.EditValue) AndAlso x.FECHAFIN <= CDate(deFechaFin.EditValue))).OrderBy(Function(x) x.FECHAINICIO).ToList
 
                             Dim fechainiciop = finicio
                             Dim fechafinp = ffin

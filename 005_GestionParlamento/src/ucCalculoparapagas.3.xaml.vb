@@ -11,7 +11,6 @@ Imports System.Drawing
 Partial Public Class ucCalculoparapagas
     Inherits System.Windows.Controls.UserControl
     Implements zendaVex.IApCabLin
-    Private _contentLoaded As Boolean
 
     'Funcion para rellenar los 4 tramos
     Private Sub RellenaTramo(ByVal Lisper As List(Of NOMINATRABAJADORCABECERA), ByVal Linea As Integer, wb As Workbook, ByVal LinTotDevFun As Integer, DiasProd As Integer, LineaIniSum As Integer)

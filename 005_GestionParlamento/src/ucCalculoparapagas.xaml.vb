@@ -19,11 +19,6 @@ Partial Public Class ucCalculoparapagas
 
 #Region "Referencias a los objetos del formulario"
     Private WithEvents apCL As ApCabLin
-    Friend WithEvents contenido As System.Windows.Controls.Grid
-    Friend WithEvents lgDatosClase As DevExpress.Xpf.LayoutControl.LayoutGroup
-    Friend WithEvents deFechaInicio As DevExpress.Xpf.Editors.DateEdit
-    Friend WithEvents deFechaFin As DevExpress.Xpf.Editors.DateEdit
-    Friend WithEvents cbTipoPersona As DevExpress.Xpf.Editors.ComboBoxEdit
 #End Region
 
     Public Sub New()

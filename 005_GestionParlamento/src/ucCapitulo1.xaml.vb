@@ -5,12 +5,6 @@ Partial Public Class ucCapitulo1
 	Inherits System.Windows.Controls.UserControl
 	Implements IApLineas
 
-	Friend WithEvents contenido As System.Windows.Controls.Grid
-	Friend WithEvents lgFiltro As Global.DevExpress.Xpf.LayoutControl.LayoutGroup
-	Friend WithEvents teAño As Global.DevExpress.Xpf.Editors.TextEdit
-	Friend WithEvents gc As Global.zendaVex.tsGridControl
-	Friend WithEvents tv As Global.DevExpress.Xpf.Grid.TableView
-	Friend WithEvents beDirectorioManual As Global.DevExpress.Xpf.Editors.ButtonEdit
 
 	Private bd As bdParlamento.parlamentoEntities
 
@@ -46,7 +40,7 @@ Partial Public Class ucCapitulo1
 
 	End Function
 
-	Public Sub Nuevo()
+	Public Sub Nuevo() Implements IApLineas.Nuevo
 	End Sub
 
 	Public Sub EstableceApLin(ApLin As ApLineas) Implements IApLineas.EstableceApLin
@@ -90,7 +84,7 @@ Partial Public Class ucCapitulo1
 		' deselects some.
 		gc.SelectAll()
 
-		Dim directorioActual = My.MySettings.Default.UltimaRuta
+		Dim directorioActual = My.Settings.UltimaRuta
 		' Directory.Exists is also false for an empty or missing setting, which falls back to My
 		' Documents.
 		If Not IO.Directory.Exists(directorioActual) Then

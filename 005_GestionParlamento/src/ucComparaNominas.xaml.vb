@@ -31,7 +31,6 @@ Public Class ucComparaNominas
     Friend _NominaLiquidacion As String
     Private comparacion As ComparadorNomina
 
-
     Public ReadOnly Property Titulo As String Implements IApCabLin.Titulo
         Get
             Return "Compara Nóminas"
@@ -80,7 +79,6 @@ Public Class ucComparaNominas
         apCL.ContenedorCL.btNuevo.IsVisible = False
         apCL.ContenedorCL.siEstado.IsVisible = False
 
-
         Dim btCompararImportesHead As BarButtonItem
         btCompararImportesHead = New BarButtonItem
         btCompararImportesHead.Name = "btComparar"
@@ -122,7 +120,6 @@ Public Class ucComparaNominas
             Dim idNominaOrigen As Integer = cbNominaOrigen.EditValue
             Dim idNominaDestino As Integer = cbNominaDestino.EditValue
             comparacion = ObtieneDiferencias(idNominaOrigen, idNominaDestino, TiposPersonas, bd, False)
-
 
             Dim lineas As List(Of DiferenciaConceptos)
             ' The grid gets every person's concept rows flattened and ordered by name. The
@@ -173,7 +170,6 @@ Public Class ucComparaNominas
         ' The grid is filled by the comparison itself, so the container's refresh is disabled and
         ' Nothing is returned.
         apCL.DeshabilitarRefresco = True
-
 
         ' Staff types are not checked here, and Comparar_ItemClick reports the error when they are
         ' missing.
@@ -303,7 +299,6 @@ Public Class ucComparaNominas
                                 ' budget lines.
                                 LineaConConcepto = CabNomOri.NOMINATRABAJADORLINEA.First(Function(x) x.IDCONCEPTOGENERAL = ConceptoOrigen.First.IDCONCEPTOGENERAL)
 
-
                                 'buscar el saldo original
                                 Dim existe As Boolean
                                 existe = (From x In CabNomDes.NOMINATRABAJADORLINEA Where x.IDCONCEPTOGENERAL = ConceptoOrigen.First.IDCONCEPTOGENERAL).Any
@@ -335,7 +330,6 @@ Public Class ucComparaNominas
 
                                     Dim SaldoDesFinal = (From x In CabNomDes.NOMINATRABAJADORLINEA Where x.IDCONCEPTOGENERAL = ConceptoOrigen.First.IDCONCEPTOGENERAL Select Math.Round(x.TOTALRETRIBUCIONES, 2, MidpointRounding.AwayFromZero)).Sum
 
-
                                     Dim diferencia As New DiferenciaConceptos
                                     diferencia.ApellidosNombre = CabNomOri.PERSONAS.APELLIDOSNOMBRE
                                     diferencia.AplicacionPresupuestaria = LineaConConcepto.APLICACIONPRESUPUESTARIA.Trim
@@ -347,7 +341,6 @@ Public Class ucComparaNominas
                                     ' 1250.00 gives -50.00.
                                     diferencia.DiferenciaConcepto = Convert.ToDouble(SaldoOriFinal - SaldoDesFinal)
                                     diferencia.idconceptogeneral = ConceptoOrigen.First.IDCONCEPTOGENERAL
-
 
                                     'miro si el origen tiene desglose
                                     If LineaConConcepto.TIENEDESGLOSE Then
@@ -371,7 +364,6 @@ Public Class ucComparaNominas
                                         Next
                                     End If
 
-
                                     'miro si el concepto en origen viene de dos líneas
                                     If (From l In CabNomOri.NOMINATRABAJADORLINEA Where l.IDCONCEPTOGENERAL = ConceptoOrigen.First.IDCONCEPTOGENERAL And l.TOTALRETRIBUCIONES <> 0).Count > 1 Then
                                         diferencia.Causa = diferencia.Causa & " Desglose :"
@@ -393,7 +385,6 @@ Public Class ucComparaNominas
                                         Next
                                     End If
 
-
                                     'miro si el destino tiene desglose
                                     If LineaEnElsDesglose.TIENEDESGLOSE Then
                                         For Each LineaDesgloseTrabajadorDestino In LineaEnElsDesglose.NOMINATRABAJADORLINEADESGLOSE.ToList
@@ -413,7 +404,6 @@ Public Class ucComparaNominas
                                             End If
                                         Next
                                     End If
-
 
                                     'miro si el concepto en destino viene de dos líneas
                                     If (From l In CabNomDes.NOMINATRABAJADORLINEA Where l.IDCONCEPTOGENERAL = ConceptoOrigen.First.IDCONCEPTOGENERAL And l.TOTALRETRIBUCIONES <> 0).Count > 1 Then
@@ -436,10 +426,8 @@ Public Class ucComparaNominas
                                         Next
                                     End If
 
-
                                     ' añado
                                     lineaCabecera.Conceptos.Add(diferencia)
-
 
                                     ' The flat copy carries person and header ids and feeds only
                                     ' the budget-line totals built at the end.
@@ -466,7 +454,6 @@ Public Class ucComparaNominas
                                         difLinea.ImporteDestino = 0
                                         difLinea.DiferenciaConcepto = Convert.ToDouble(SaldoOriFinal)
 
-
                                         difLinea.Causa = "CONCEPTO NUEVO"
                                         difLinea.idconceptogeneral = ConceptoOrigen.First.IDCONCEPTOGENERAL
                                         ' añado
@@ -477,7 +464,6 @@ Public Class ucComparaNominas
                                     End If
 
                                 End If
-
 
                             Next
 
@@ -543,7 +529,6 @@ Public Class ucComparaNominas
                     lineaCabecera = New Cabecera
 
                     lineaCabecera.Nombre = CabNomDes.PERSONAS.APELLIDOSNOMBRE
-
 
                     Dim CabExiste As Boolean = False
 
@@ -726,7 +711,6 @@ Public Class ucComparaNominas
                 Dim linesum As New DiferenciaConceptos
                 linesum.AplicacionPresupuestaria = cn.First.AplicacionPresupuestaria.Trim
                 linesum.NombreConcepto = cn.First.NombreConcepto.Trim
-
 
                 linesum.ImporteOrigen = (From id In cn Select id.ImporteOrigen).Sum
                 linesum.ImporteDestino = (From id In cn Select id.ImporteDestino).Sum

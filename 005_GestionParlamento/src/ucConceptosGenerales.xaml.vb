@@ -105,20 +105,9 @@ Public Class ucConceptosGenerales
                 'El atributo Valor de inputbox ya contiene lo que ha introducido el usuario
                 Dim listaConceptosGenerales As List(Of CONCEPTOSGENERALES)
                 listaConceptosGenerales = gc.ItemsSource
-                ' Duplicates are checked only against the list loaded last, not against the
-                ' database.
-                If listaConceptosGenerales.Any(Function(x) x.DESCRIPCION = inputbox.Valor) Then
-                    Throw New Exception("La descripción " & inputbox.Valor & " propuesta ya existe")
-                Else
-                    ' Marking the tracked entity as Added makes SaveChanges insert it as a new row
-                    ' carrying the new description. No update is sent for the row it was loaded
-                    ' from.
-                    bd.ObjectStateManager.ChangeObjectState(concepCopia, EntityState.Added)
-                    concepCopia.DESCRIPCION = inputbox.Valor
-                    bd.SaveChanges()
-                    ' Reload so the grid shows both the original and the copy.
-                    EstableceDataContext(DataContext)
-                End If
+                ReglasConceptosGenerales.CopiaConcepto(bd, listaConceptosGenerales, concepCopia, inputbox.Valor)
+                ' Reload so the grid shows both the original and the copy.
+                EstableceDataContext(DataContext)
             End If
 
         Catch ex As Exception

@@ -40,7 +40,7 @@ Public Class ucContratos
 
     End Function
 
-    Public ReadOnly Property NombreTablaBase As String
+    Public ReadOnly Property NombreTablaBase As String Implements IApLineas.NombreTablaBase
         Get
             Return "CONTRATOS"
         End Get

@@ -78,7 +78,6 @@ Public Class ucCopiasIncidencias
 
         AddHandler btCopiarIncidenciasdeUnMesenOtro.ItemClick, AddressOf CopiarIncidenciasdeUnMesenOtro_ItemClick
 
-
     End Sub
 
     Private Sub CopiarIncidenciasdeUnMesenOtro_ItemClick(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs)
@@ -203,6 +202,5 @@ Public Class ucCopiasIncidencias
             Throw New Exception(ex.Message)
         End Try
     End Sub
-
 
 End Class

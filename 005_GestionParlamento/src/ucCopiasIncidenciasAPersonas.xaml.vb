@@ -65,7 +65,6 @@ Public Class ucCopiasIncidenciasAPersonas : Implements zendaVex.IApCabLin
     Public Function ObtieneTituloPestaña() As String Implements zendaVex.IApCabLin.ObtieneTituloPestaña
         Return "Copia Incidencias"
 
-
     End Function
 
     Private Sub apCL_Cargado() Handles apCL.Cargado
@@ -73,7 +72,6 @@ Public Class ucCopiasIncidenciasAPersonas : Implements zendaVex.IApCabLin
         apCL.ContenedorCL.btEliminar.IsVisible = False
         apCL.ContenedorCL.btNuevo.IsVisible = False
         apCL.ContenedorCL.siEstado.IsVisible = False
-
 
         Dim btCopiarIncidenciasdeUnMesenOtro As New Bars.BarButtonItem
         btCopiarIncidenciasdeUnMesenOtro.Name = "btCopiarIncidenciasdeUnMesenOtro"
@@ -140,7 +138,6 @@ Public Class ucCopiasIncidenciasAPersonas : Implements zendaVex.IApCabLin
         ' First throws if _idNomina matches no payroll, before either grid is filled.
         Dim datosNomina = (From x In bd.NOMINAS
                            Where x.IDNOMINA = _idNomina).First()
-
 
         ' Active staff are those with no FECHABAJA.
         Dim Personas As List(Of bdParlamento.PERSONAS) = (From x In bd.PERSONAS

@@ -83,69 +83,10 @@ Public Class ucCrearTipoPuestoTrabajoEnPersona
                 Case 1
 
                     Dim fechaalta = CDate(txtFecha.EditValue)
-                    ' The old position ends the day before the new one starts, so the two never
-                    ' overlap: a start on the 10th closes the old one on the 9th.
-                    Dim fechabaja = fechaalta.AddDays(-1)
-
-                    ' With no type chosen, CInt gives 0, and the First below then throws unless a
-                    ' type with id 0 exists.
+                    ' With no type chosen, CInt gives 0.
                     Dim iTipoPuesto = CInt(cbTiposPuestosTrabajo.EditValue)
-
-                    Dim tp = bd.TIPOSPUESTOSTRABAJO.First(Function(x) x.IDTIPOPUESTO = iTipoPuesto)
-
                     Dim personas = gcPersonas.ElementosSeleccionados.Cast(Of bdParlamento.PERSONAS).ToList
-
-                    For Each p In personas.ToList()
-                        ' Only the first open position (no FECHAFIN) is closed. If a selected
-                        ' person has none, First throws and the loop stops before SaveChanges, so
-                        ' nothing is stored for anyone.
-                        Dim puestoAnterior = p.PUESTOSTRABAJO.First(Function(x) Not x.FECHAFIN.HasValue)
-
-                        puestoAnterior.FECHAFIN = fechabaja
-
-                        Dim pt = New bdParlamento.PUESTOSTRABAJO
-                        p.PUESTOSTRABAJO.Add(pt)
-
-                        pt.FECHAINICIO = fechaalta
-
-                        pt.NIVEL = tp.NIVEL
-                        pt.EPIGRAFE = tp.EPIGRAFE
-                        pt.GRUPOTARIFA = tp.GRUPOTARIFA
-                        ' The person type comes from the type's IDTIPOPERSONA.
-                        pt.IDTIPO = tp.IDTIPOPERSONA
-                        pt.IDTIPOPUESTOTRABAJO = iTipoPuesto
-                        pt.IDOCUPACION = tp.IDOCUPACION
-                        pt.IDGRUPOFUNCIONARIO = tp.IDGRUPOFUNCIONARIO
-
-                        pt.LIQUIDAPAGA = False
-
-                        ' Concepts are copied into new rows per person, so the new position holds
-                        ' its own amounts rather than pointing at the type's.
-                        For Each cpt In tp.CONCEPTOSTIPOSPUESTOSTRABAJO.ToList
-                            Dim cps As New bdParlamento.CONCEPTOSPUESTOSDETRABAJO
-                            pt.CONCEPTOSPUESTOSDETRABAJO.Add(cps)
-
-                            cps.NOMBRE = cpt.NOMBRE
-                            cps.DESCRIPCION = cpt.DESCRIPCION
-                            cps.IMPORTE = cpt.IMPORTE
-                            cps.CONCEPTOAPLPRES = cpt.CONCEPTOAPLPRES
-
-                            cps.APLICACIONPRESUPUESTARIA = cpt.APLICACIONPRESUPUESTARIA
-
-                            cps.RETRIBUCIONES = cpt.RETRIBUCIONES
-                            cps.DEDUCCIONES = cpt.DEDUCCIONES
-                            cps.COTIZASEGURIDADSOCIAL = cpt.COTIZASEGURIDADSOCIAL
-                            cps.COTIZAIRPF = cpt.COTIZAIRPF
-
-                            cps.EXTRA = cpt.EXTRA
-
-                            cps.IDCONCEPTOGENERAL = cpt.IDCONCEPTOGENERAL
-                        Next
-
-                    Next
-                    ' One SaveChanges after the loop, so every selected person is written in a
-                    ' single call.
-                    bd.SaveChanges()
+                    AccionesPersonas.CreaPuestosTrabajo(bd, personas, iTipoPuesto, fechaalta)
 
             End Select
         Catch ex As Exception

@@ -42,7 +42,7 @@ Public Class ucDeclaracionDevengos
         apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As ObjectContext Implements IApCabLin.ObtieneContexto
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0))
         Return bd
     End Function

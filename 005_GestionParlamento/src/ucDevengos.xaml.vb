@@ -41,6 +41,8 @@ Public Class ucDevengos
             ' aqui carga en cbAcciones las opciones de combo 
             Dim lCombo As New List(Of Accion)
             lCombo.Add(New Accion() With {.idAccion = 1, .Descripcion = "OBTIENE DEVENGOS SICALWIN"})
+            lCombo.Add(New Accion() With {.idAccion = 2, .Descripcion = "MARCA DEVENGOS COMO FISCALIZADOS"})
+            lCombo.Add(New Accion() With {.idAccion = 3, .Descripcion = "DESMARCA DEVENGOS COMO FISCALIZADOS"})
 
 
             ApLineas.ContenedorL.cbAcciones.ItemsSource = lCombo
@@ -105,88 +107,8 @@ Public Class ucDevengos
         Select Case idAccion
             Case 1
                 Try
-                    ' First throws when the code is missing. The catch below shows the error.
-                    Dim vConfCS = (From x In bd.ENUMERACIONES Where x.CODIGO = "CONF.SICALWIN-CS").First.VALORALFABETICOLARGO
-                    Dim vConfNV = (From x In bd.ENUMERACIONES Where x.CODIGO = "CONF.SICALWIN-NV").First.VALORALFABETICO1
-                    Dim con = New OracleConnection(vConfCS)
-                    con.Open()
-                    Dim ds As New DataSet()
-                    Dim da As New OracleDataAdapter("Select * FROM " & vConfNV, con)
-
-                    da.Fill(ds, "Datos190")
                     Dim vNumDevengosInc, vNumPerceptoresInc As Integer
-
-                    For Each dr In ds.Tables(0).Rows
-                        ' CStr, CInt, CDbl and CDate throw on a null column. That stops the import
-                        ' at that row. Recipients added before it stay saved, but none of the new
-                        ' payments are.
-                        Dim vNIF = CStr(dr("DNI"))
-                        Dim vNombre = CStr(dr("NOMBRE"))
-                        Dim vClave = CStr(dr("CLAVE"))
-                        Dim vSubclave = CStr(dr("SUBCLAVE"))
-                        Dim vConcepto = CStr(dr("CONCEPTO"))
-                        Dim vEjercicio = CInt(dr("EJERCICIO"))
-                        Dim vMes = CInt(dr("MES"))
-                        Dim vFecha = CDate(dr("FECHA"))
-                        Dim vEjercicioDeveng = CInt(dr("EJERCICIO_DEVENGO"))
-                        Dim vBase = CDbl(dr("BASE"))
-                        Dim vCuota = CDbl(dr("CUOTA"))
-                        Dim vGastos = CDbl(dr("GASTOS"))
-                        Dim vTipoRetencion = CDbl(dr("TIPO_RETENCION"))
-
-                        Dim vPerceptor As PERCEPTORES
-
-                        If (From x In bd.PERCEPTORES Where x.NIFPERCEPTOR = vNIF).Any Then
-                            vPerceptor = (From x In bd.PERCEPTORES Where x.NIFPERCEPTOR = vNIF).First
-                        Else
-                            vNumPerceptoresInc += 1
-                            vPerceptor = New PERCEPTORES
-                            vPerceptor.NIFPERCEPTOR = vNIF
-                            vPerceptor.APELLIDOSNOMBREDENOMINACION = vNombre
-
-                            ' New recipients get these fixed values. Only NIF and name come from
-                            ' the view.
-                            vPerceptor.CODIGOPROVINCIA = "41"
-                            vPerceptor.NIFREPRESENTANTE = ""
-                            vPerceptor.RENTASOBTENIDASENCEUTAOMELILLA = False
-                            bd.PERCEPTORES.AddObject(vPerceptor)
-                            ' Saved at once because the query above reads from the database.
-                            ' Without it, a later row with the same NIF would not find this
-                            ' recipient and would add it a second time.
-                            bd.SaveChanges()
-                        End If
-                        ' A row counts as already imported only when this recipient has a payment
-                        ' with the same base, key, subkey, withheld amount and date. Any
-                        ' difference adds a new payment.
-                        If Not vPerceptor.DEVENGOS.Any(Function(x) x.PERCEPCIONESINTEGRAS = vBase AndAlso
-                                                           x.IDCLAVE.HasValue AndAlso x.CLAVE.CODIGO = "CLAVDEV." & vClave AndAlso
-                                                           x.IDSUBCLAVE.HasValue AndAlso x.SUBCLAVE.CODIGO = "SUBCLAVDEV." & vSubclave AndAlso
-                                                           x.RETENCIONES = vCuota AndAlso
-                                                           x.FECHA = vFecha) Then
-                            Dim vDevengo = New DEVENGOS
-                            vDevengo.FECHA = vFecha
-                            ' Throws when the key has no matching enumeration, which aborts the
-                            ' whole import.
-                            vDevengo.IDCLAVE = (From c In bd.ENUMERACIONES Where c.CODIGO = "CLAVDEV." & vClave).First.IDENUMERACION
-                            ' An empty subkey leaves IDSUBCLAVE unset.
-                            If vSubclave <> "" Then
-                                vDevengo.IDSUBCLAVE = (From c In bd.ENUMERACIONES Where c.CODIGO = "SUBCLAVDEV." & vSubclave).First.IDENUMERACION
-                            End If
-                            vDevengo.PERCEPCIONESINTEGRAS = vBase
-                            vDevengo.RETENCIONES = vCuota
-                            vDevengo.EJERCICIO = vEjercicioDeveng
-                            vDevengo.MES = vMes
-                            vDevengo.CONCEPTO = vConcepto
-                            vDevengo.ORIGENDATO = "SICALWIN"
-                            ' Imported payments are marked as reviewed today.
-                            vDevengo.FECHAFISCALIZACION = Now.Date
-                            vPerceptor.DEVENGOS.Add(vDevengo)
-                            vNumDevengosInc += 1
-                        End If
-                    Next
-                    ' One save for all new payments, so an error here loses every payment from
-                    ' this run.
-                    bd.SaveChanges()
+                    GestionDevengos.ImportaSicalwinDevengos(bd, vNumPerceptoresInc, vNumDevengosInc)
                     DXMessageBox.Show("Nº De perceptores incorporados: " & vNumPerceptoresInc.ToString & " Nº de devengos incorporados: " & vNumDevengosInc.ToString)
                     ' Reloads the list and resets the dates to the current year.
                     EstableceDataContext(Nothing)
@@ -205,16 +127,6 @@ Public Class ucDevengos
                         lDevengos = CType(gc.ItemsSource, List(Of DEVENGOS)).ToList
                         L = lDevengos.Where(Function(d) ApLineas.ElementosSeleccionados.GetIsSelected(d.IDDEVENGO)).ToList
                         If L.Count = 0 Then Throw New Exception("No hay ningún devengo seleccionado")
-
-                        '' Se ponen como fechas de fiscalización la fecha de ahora o como vacías, dependiendo 
-                        '' del botón pulsado
-                        For Each d In L
-                            If idAccion = 2 Then
-                                d.FECHAFISCALIZACION = Now.Date
-                            Else
-                                d.FECHAFISCALIZACION = Nothing
-                            End If
-                        Next
                     Else
                         'Todas
                         If gc.VisibleRowCount = 0 Then Throw New Exception("No hay ningún devengo seleccionado")
@@ -228,18 +140,9 @@ Public Class ucDevengos
                                 L.Add(d)
                             End If
                         Next
-
-                        For Each d In L
-                            If idAccion = 2 Then
-                                d.FECHAFISCALIZACION = Now.Date
-                            Else
-                                d.FECHAFISCALIZACION = Nothing
-                            End If
-                        Next
                     End If
 
-                    ' One save covers every changed row.
-                    bd.SaveChanges()
+                    GestionDevengos.MarcaFiscalizacion(bd, L, idAccion)
                 Catch ex1 As Exception
                     DXMessageBox.Show(ex1.Message & vbCrLf & ex1.StackTrace, "Error")
                 End Try

@@ -123,6 +123,13 @@ Public Class ucDiputados
 
     Private Sub ApLineas_Cargado() Handles ApLineas.Cargado
         If ApLineas.OtrosParametros.ToLower.Contains("tarjetas") Or ApLineas.OtrosParametros.ToLower.Contains("controlhorario") Then
+        Else
+            ' The IRPF actions of EjecutarAccion (as ucPersona lists them), for the deputies' own list only.
+            Dim l As New List(Of Accion)
+            l.Add(New Accion With {.idAccion = 1, .Descripcion = "CALCULAR / REGULARIZAR IRPF"})
+            l.Add(New Accion With {.idAccion = 2, .Descripcion = "ELIMINA LA ÚLTIMA REGULARIZACIÓN"})
+            ApLineas.ContenedorL.cbAcciones.ItemsSource = l
+            ApLineas.ContenedorL.beAcciones.EditValue = 1
         End If
     End Sub
 

@@ -156,7 +156,7 @@ Partial Public Class ucDocumentosFirmadoc
             Dim idPHU = (From x In bd.CONCEPTOSGENERALES Where x.NOMBRE = "COTPHU").First.IDCONCEPTOSGENERALES
             ' Each line's IMPORTE is rounded to two decimals before summing, so 10.005 counts as
             ' 10.01. The MUFACE total instead sums TOTALDEDUCCIONES unrounded.
-            c.TotalTransferenciaMugeju = ns.SelectMany(Function(x) x.NOMINATRABAJADORLINEA).Where(Function(it) it.IDCONCEPTOSGENERALES = idMugeju).Sum(Function(x) Math.Round(x.IMPORTE, 2, MidpointRounding.AwayFromZero))
+            c.TotalTransferenciaMugeju = ns.SelectMany(Function(x) x.NOMINATRABAJADORLINEA).Where(Function(it) it.IDCONCEPTOSGENERALES = idMugeju).Sum(Function(x) Math.Round(CDec(x.IMPORTE), 2, MidpointRounding.AwayFromZero))
             c.TotalTransferenciaLetrasMugeju = c.TotalTransferenciaMugeju.AEurosEnLetras.ToUpper
             ' The month comes from MESNOMINA, padded to two digits, so month 7 becomes "07". It is
             ' followed by ":" and NumeroEnvioMuface as given.
@@ -258,7 +258,7 @@ Partial Public Class ucDocumentosFirmadoc
                 Dim sm As New PersonaMugeju
                 sm.NombreApellidos = lnm.NOMINATRABAJADORCABECERA.PERSONAS.APELLIDOSNOMBRE
                 sm.DNI = lnm.NOMINATRABAJADORCABECERA.PERSONAS.NIF
-                sm.CuotaMugeju = CDbl(Math.Round(lnm.IMPORTE, 2, MidpointRounding.AwayFromZero))
+                sm.CuotaMugeju = CDbl(Math.Round(CDec(lnm.IMPORTE), 2, MidpointRounding.AwayFromZero))
                 If lnm.DESCRIPCIONCONCEPTO = "COTIZACION MUTUALIDAD MUGEJU" Then
                     Dim idSEspecial = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "DESMUT").IDCONCEPTOSGENERALES
                     If lnm.NOMINATRABAJADORCABECERA.PERSONAS.INCIDENCIAS.Any(Function(x) x.IDCONCEPTOSGENERALES = idSEspecial) Then
@@ -285,7 +285,7 @@ Partial Public Class ucDocumentosFirmadoc
                     Dim sm As New PersonaIsfas
                     sm.NombreApellidos = lnm.NOMINATRABAJADORCABECERA.PERSONAS.APELLIDOSNOMBRE
                     sm.DNI = lnm.NOMINATRABAJADORCABECERA.PERSONAS.NIF
-                    sm.CuotaIsfas = CDbl(Math.Round(lnm.IMPORTE, 2, MidpointRounding.AwayFromZero))
+                    sm.CuotaIsfas = CDbl(Math.Round(CDec(lnm.IMPORTE), 2, MidpointRounding.AwayFromZero))
                     ' Only the very first ISFAS line, not the first per person, also adds the
                     ' TOTALSEGURIDADSOCIALCONCEPTO of the first header in lsIsfas. ln2 counts
                     ' every line, duplicates included, so the addition happens once per run.
@@ -309,7 +309,7 @@ Partial Public Class ucDocumentosFirmadoc
                     c.PersonasIsfas.Add(sm)
                 Else
                     Dim pISfas As PersonaIsfas = c.PersonasIsfas.First(Function(x) x.DNI = lnm.NOMINATRABAJADORCABECERA.PERSONAS.NIF)
-                    pISfas.CuotaIsfas = pISfas.CuotaIsfas + CDbl(Math.Round(lnm.IMPORTE, 2, MidpointRounding.AwayFromZero))
+                    pISfas.CuotaIsfas = pISfas.CuotaIsfas + CDbl(Math.Round(CDec(lnm.IMPORTE), 2, MidpointRounding.AwayFromZero))
                     ' The running ISFAS total is rounded to two decimals, away from zero, after
                     ' every addition.
                     c.TotalTransferenciaIsfas = Math.Round(c.TotalTransferenciaIsfas + CDbl(lnm.IMPORTE), 2, MidpointRounding.AwayFromZero)

@@ -20,19 +20,6 @@ Imports norbeno.TSutilidades.Archivos
 Partial Public Class ucDocumentosFirmadoc
     Inherits Global.System.Windows.Controls.UserControl
     Implements zendaVex.IApLineas
-    Friend WithEvents contenido As Global.System.Windows.Controls.Grid
-    Friend WithEvents lgFiltro As Global.DevExpress.Xpf.LayoutControl.LayoutGroup
-    Friend WithEvents cbCuenta As Global.DevExpress.Xpf.Editors.ComboBoxEdit
-    Friend WithEvents txtFechaEmision As Global.DevExpress.Xpf.Editors.DateEdit
-    Friend WithEvents txtFechaEjecucion As Global.DevExpress.Xpf.Editors.DateEdit
-    Friend WithEvents liEnvioMUFACE As Global.DevExpress.Xpf.LayoutControl.LayoutItem
-    Friend WithEvents teEnvioMUFACE As Global.DevExpress.Xpf.Editors.TextEdit
-    Friend WithEvents teClave As Global.DevExpress.Xpf.Editors.TextEdit
-    Friend WithEvents gcTipo As Global.zendaVex.tsGridControl
-    Friend WithEvents tvTipo As Global.DevExpress.Xpf.Grid.TableView
-    Friend WithEvents gc As Global.zendaVex.tsGridControl
-    Friend WithEvents tv As Global.DevExpress.Xpf.Grid.TableView
-    Friend WithEvents beDirectorioManual As Global.DevExpress.Xpf.Editors.ButtonEdit
     ''' <summary>
     ''' Builds a SEPA 34.14 file with the configured account as payer and a single MUGEJU transfer.
     ''' The ns list is not read here.

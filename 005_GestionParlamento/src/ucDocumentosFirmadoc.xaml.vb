@@ -149,7 +149,7 @@ Partial Public Class ucDocumentosFirmadoc
         txtFechaEmision.EditValue = Now
     End Sub
 
-    Public ReadOnly Property Titulo As String
+    Public ReadOnly Property Titulo As String Implements zendaVex.IApLineas.Titulo
         Get
             Return "Generacion Ficheros Firmadoc"
         End Get

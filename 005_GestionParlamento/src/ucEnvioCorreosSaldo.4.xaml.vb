@@ -13,6 +13,5 @@ Imports DevExpress.Xpf.Layout.Core
 Partial Public Class ucEnvioCorreosSaldo
     Inherits System.Windows.Controls.UserControl
 
-    Private _contentLoaded As Boolean
 
 End Class

@@ -56,24 +56,6 @@ Partial Public Class ucEnvioCorreosSaldo
     Friend lp As List(Of PERSONAS)
     Friend pl As PLANTILLAS
 
-    Friend WithEvents grid As System.Windows.Controls.Grid
-    Friend WithEvents lgFiltros As DevExpress.Xpf.LayoutControl.LayoutGroup
-    Friend WithEvents liAño As zendaVex.tsLayoutItem
-    Friend WithEvents teAño As DevExpress.Xpf.Editors.ComboBoxEdit
-    Friend WithEvents liMes As zendaVex.tsLayoutItem
-    Friend WithEvents cbMes As DevExpress.Xpf.Editors.ComboBoxEdit
-    Friend WithEvents cbGrabafichero As DevExpress.Xpf.Editors.CheckEdit
-    Friend WithEvents gc As zendaVex.tsGridControl
-    Friend WithEvents ApellidosNombre As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents SaldoSemestreAnterior As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents SaldoSemestreAnteriorHorasRecuperables As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents CompensacionSemestreAnterior As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents SaldoSemestre As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents SaldoSemestreHorasRecuperables As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents SaldoMes As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents SaldoMesHorasRecuperables As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents cbTipoCorreo As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents Correo As DevExpress.Xpf.Grid.GridColumn
 
 
     Public Sub New()

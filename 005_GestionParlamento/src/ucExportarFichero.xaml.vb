@@ -18,7 +18,6 @@ Public Class ucExportarFichero
                                        .Hint = "Exportar Fichero",
                                        .IsEnabled = True}
 
-
         ' The button must be in Items before the link below is added, because the link finds it by
         ' Name through BarItemName.
         apLineas.ContenedorL.BarraBotones.Items.Add(BtAccion)
@@ -58,9 +57,9 @@ Public Class ucExportarFichero
 
                 Dim C1 As String = ""
                 Dim C2 As String = ""
-                Dim TipoFichero As Enumeraciones.EnumTiposFicherosExportacion = cbTipoFichero.EditValue
+                Dim TipoFichero As EnumeracionesApp.EnumTiposFicherosExportacion = cbTipoFichero.EditValue
                 Select Case TipoFichero
-                    Case Enumeraciones.EnumTiposFicherosExportacion.DFERIA_PERSONAL
+                    Case EnumeracionesApp.EnumTiposFicherosExportacion.DFERIA_PERSONAL
 
                     Case Else
 
@@ -112,8 +111,8 @@ Public Class ucExportarFichero
             cbNominaOrigen.EditValue = idnomina
         End If
 
-        cbTipoFichero.ItemsSource = Enumeraciones.Utilidades.ListadoTipoFicherosExportacion
-        cbTipoPersona.ItemsSource = Enumeraciones.Utilidades.ListadoTipoPersonasExportar
+        cbTipoFichero.ItemsSource = EnumeracionesApp.Utilidades.ListadoTipoFicherosExportacion
+        cbTipoPersona.ItemsSource = EnumeracionesApp.Utilidades.ListadoTipoPersonasExportar
 
     End Sub
 
@@ -131,7 +130,6 @@ Public Class ucExportarFichero
         Return "IDNOMINAS"
     End Function
 
-
     Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         ' bd is assigned only here; EstableceDataContext and ObtienePermisos read bd, so this has
         ' to run first.
@@ -139,17 +137,14 @@ Public Class ucExportarFichero
         Return bd
     End Function
 
-
     Public Function ObtienePermisos() As Permisos Implements IApLineas.ObtienePermisos
         'Permisos de la ventana.
         Return Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", apLineas.dsc.idUsuario)
     End Function
 
-
     Public Function ObtieneRejilla() As zendaVex.tsGridControl Implements IApLineas.ObtieneRejilla
         Return gcNominaTrabajadorCabecera
     End Function
-
 
     Public ReadOnly Property Titulo() As String Implements IApLineas.Titulo
         Get

@@ -25,9 +25,6 @@ Partial Public Class ucGeneracion190
     Inherits System.Windows.Controls.UserControl
     Implements IApCabLin
 
-    Friend WithEvents contenido As System.Windows.Controls.Grid
-    Friend WithEvents lgDatosClase As DevExpress.Xpf.LayoutControl.LayoutGroup
-    Friend WithEvents teAño As DevExpress.Xpf.Editors.TextEdit
 
     Private bd As parlamentoEntities
 

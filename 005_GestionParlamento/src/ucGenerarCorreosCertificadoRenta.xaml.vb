@@ -14,7 +14,7 @@ Partial Public Class ucGenerarCorreosCertificadoRenta
 
     Friend idNomina As Integer
     Private htIncidencias As Hashtable
-    Public ReadOnly Property NombreTablaBase As String
+    Public ReadOnly Property NombreTablaBase As String Implements zendaVex.IApLineas.NombreTablaBase
         Get
             Return "PERSONAS"
         End Get
@@ -25,7 +25,7 @@ Partial Public Class ucGenerarCorreosCertificadoRenta
         Return Me.bd
     End Function
 
-    Public Function ObtieneCampoIndice() As String
+    Public Function ObtieneCampoIndice() As String Implements zendaVex.IApLineas.ObtieneCampoIndice
 
         Return "IDPERSONA"
     End Function

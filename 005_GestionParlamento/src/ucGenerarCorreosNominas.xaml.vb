@@ -77,7 +77,7 @@ Partial Public Class ucGenerarCorreosNominas
         apLineas.ContenedorL.cbAcciones.ItemsSource = TipoMovimiento
         apLineas.ContenedorL.beAcciones.EditValue = TipoMovimiento.First.idAccion
 
-        cbTipoPersona.ItemsSource = Enumeraciones.Utilidades.ListadoTipoPersonasExportar
+        cbTipoPersona.ItemsSource = EnumeracionesApp.Utilidades.ListadoTipoPersonasExportar
         cbTipoPersona.EditValue = 0
 
         DatacontextEstablecido = True
@@ -101,12 +101,12 @@ Partial Public Class ucGenerarCorreosNominas
                 ' only ALTOCARGO rows flagged ESLIQUIDACIONDIPUTADO.
                 NominasTrabajadorCabecera = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina And x.IDTIPOPERSONA = idTipoPersD And x.ESLIQUIDACIONDIPUTADO = True).ToList
             Else
-                Select Case DirectCast(cbTipoPersona.EditValue, Enumeraciones.EnumPersonasExportacion)
-                    Case Enumeraciones.EnumPersonasExportacion.ALTOS_CARGOS
+                Select Case DirectCast(cbTipoPersona.EditValue, EnumeracionesApp.EnumPersonasExportacion)
+                    Case EnumeracionesApp.EnumPersonasExportacion.ALTOS_CARGOS
                         NominasTrabajadorCabecera = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina And x.IDTIPOPERSONA = idTipoPersD And x.ESLIQUIDACIONDIPUTADO = False).ToList
-                    Case Enumeraciones.EnumPersonasExportacion.DIPUTADOS_EN_ASIGNACION
+                    Case EnumeracionesApp.EnumPersonasExportacion.DIPUTADOS_EN_ASIGNACION
                         NominasTrabajadorCabecera = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina And x.IDTIPOPERSONA = idTipoPersC And x.ESLIQUIDACIONDIPUTADO = False).ToList
-                    Case Enumeraciones.EnumPersonasExportacion.PERSONAL
+                    Case EnumeracionesApp.EnumPersonasExportacion.PERSONAL
                         ' PERSONAL means everyone who is neither ALTOCARGO nor DIPASIG.
                         NominasTrabajadorCabecera = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina And Not (x.IDTIPOPERSONA = idTipoPersD Or x.IDTIPOPERSONA = idTipoPersC) And x.ESLIQUIDACIONDIPUTADO = False).ToList
                     Case Else

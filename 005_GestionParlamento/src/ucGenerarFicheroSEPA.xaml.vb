@@ -85,7 +85,7 @@ Public Class ucGenerarFicheroSEPA
         Me.apLineas.ContenedorL.cbAcciones.ItemsSource = listado
         Me.apLineas.ContenedorL.beAcciones.EditValue = listado.First.idAccion
 
-        cbTipoPersona.ItemsSource = Enumeraciones.Utilidades.ListadoTipoPersonasExportar()
+        cbTipoPersona.ItemsSource = EnumeracionesApp.Utilidades.ListadoTipoPersonasExportar()
         cbTipoPersona.EditValue = 0
 
 
@@ -125,12 +125,12 @@ Public Class ucGenerarFicheroSEPA
                 ' memory on the loaded rows. Liquidations ignore the person-type combo.
                 query = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina).ToList.Where(Function(x) x.TIPOPERSONA.CODIGO = "TIPPER.ALTOCARGO" And x.ESLIQUIDACIONDIPUTADO = True).ToList
             Else
-                Select Case CType(cbTipoPersona.EditValue, Enumeraciones.EnumPersonasExportacion)
-                    Case Enumeraciones.EnumPersonasExportacion.ALTOS_CARGOS
+                Select Case CType(cbTipoPersona.EditValue, EnumeracionesApp.EnumPersonasExportacion)
+                    Case EnumeracionesApp.EnumPersonasExportacion.ALTOS_CARGOS
                         query = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina).ToList.Where(Function(x) x.TIPOPERSONA.CODIGO = "TIPPER.ALTOCARGO" And x.ESLIQUIDACIONDIPUTADO = False).ToList
-                    Case Enumeraciones.EnumPersonasExportacion.DIPUTADOS_EN_ASIGNACION
+                    Case EnumeracionesApp.EnumPersonasExportacion.DIPUTADOS_EN_ASIGNACION
                         query = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina).ToList.Where(Function(x) x.TIPOPERSONA.CODIGO = "TIPPER.DIPASIG" And x.ESLIQUIDACIONDIPUTADO = False).ToList
-                    Case Enumeraciones.EnumPersonasExportacion.PERSONAL
+                    Case EnumeracionesApp.EnumPersonasExportacion.PERSONAL
                         ' PERSONAL means every type except ALTOCARGO and DIPASIG.
                         query = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina).ToList.Where(Function(x) Not (x.TIPOPERSONA.CODIGO = "TIPPER.ALTOCARGO" Or x.TIPOPERSONA.CODIGO = "TIPPER.DIPASIG") And x.ESLIQUIDACIONDIPUTADO = False).ToList
                     Case Else

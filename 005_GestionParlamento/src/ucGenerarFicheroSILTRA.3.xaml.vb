@@ -7,8 +7,6 @@ Partial Public Class ucGenerarFicheroSILTRA
     Inherits System.Windows.Controls.UserControl
     Implements IApLineas
 
-    Friend WithEvents cbCuentaCotizacionPatronal As DevExpress.Xpf.Editors.ComboBoxEdit
-    Friend WithEvents gcNominas As zendaVex.tsGridControl
 
     ''' <summary>
     ''' Builds a draft settlement request for the chosen contribution account and writes it as XML
@@ -47,61 +45,7 @@ Partial Public Class ucGenerarFicheroSILTRA
             saveFileDialog.Filter = "Archivo xml|*.xml"
             saveFileDialog.DefaultExt = ".xml"
             If saveFileDialog.ShowDialog() Then
-                Dim esbf As New GestionParlamento.siltra.SolicitudBorrador
-                esbf.Autorizado = emp.AUTORIZADO
-                esbf.ReferenciaExterna = "R" & Letra.Substring(0, 1) & diaActual
-
-                Dim liqBuil = New List(Of siltra.Liquidacion8)
-
-
-                Dim newLiq As New siltra.Liquidacion8
-
-                newLiq.Ccc = New siltra.CtaCot11
-                ' CODIGO holds two province characters followed by nine of the account number, so
-                ' it needs at least 11 characters.
-                newLiq.Ccc.Numero = emp.CODIGO.Substring(2, 9)
-                newLiq.Ccc.Provincia = emp.CODIGO.Substring(0, 2)
-                newLiq.Ccc.Regimen = emp.REGIMEN
-
-                Dim arrayNI = New List(Of Object)
-
-
-                ' From and to are the same month, so the request covers a single period.
-                Dim fechDesde = New siltra.Periodo7
-                fechDesde.Anho = nominaN.AÑO.ToString
-                fechDesde.Mes = ObtieneMesSiltra7(nominaN.MES)
-
-
-                ' The first entry needs a SILTRA period with a settlement type set. Without one,
-                ' First or Value throws.
-                Dim idTipoLiquidacion As Integer = listaNominasaEnviar(0).PERIODOSSILTRA.First.IDTIPOLIQUIDACION.Value
-                Dim ValorenNomina = bd.ENUMERACIONES.Where(Function(x) x.IDENUMERACION = idTipoLiquidacion).First().VALORALFABETICO1
-
-
-                Dim fechHasta = New siltra.Periodo7
-                fechHasta.Anho = nominaN.AÑO.ToString
-                fechHasta.Mes = ObtieneMesSiltra7(nominaN.MES)
-
-                Dim tipoSiltra = ValorenNomina
-
-                Dim AceptarBasesAnt = New siltra.AceptarBasesAnteriores2
-
-                AceptarBasesAnt = siltra.AceptarBasesAnteriores2.S
-                arrayNI.Add(fechDesde)
-                arrayNI.Add(fechHasta)
-                arrayNI.Add(tipoSiltra)
-                arrayNI.Add(AceptarBasesAnt)
-
-                newLiq.Items = arrayNI.ToArray
-                ' The serializer names each Items entry by the element at the same index here, so
-                ' both arrays must keep the same length and this order.
-                newLiq.ItemsElementName = CType(New siltra.ItemsChoiceType() {siltra.ItemsChoiceType.PeriodoDesde, siltra.ItemsChoiceType.PeriodoHasta, siltra.ItemsChoiceType.Tipo, siltra.ItemsChoiceType.AceptarBasesAnteriores}, siltra.ItemsChoiceType2())
-
-
-                liqBuil.Add(newLiq)
-
-
-                esbf.Liquidacion = liqBuil.ToArray
+                Dim esbf = SolicitudesSiltra.ConstruyeSolicitudBorrador(bd, listaNominasaEnviar, nominaN, emp, Letra, diaActual)
 
                 norbeno.Utilidades.Serializar(esbf, saveFileDialog.FileName, False)
 

@@ -4,9 +4,6 @@ Partial Public Class ucGenerarFicheroSILTRA
     Inherits System.Windows.Controls.UserControl
     Implements zendaVex.IApLineas
 
-    Friend WithEvents deFecha As DevExpress.Xpf.Editors.DateEdit
-    Friend WithEvents cbTipo As DevExpress.Xpf.Editors.ComboBoxEdit
-    Friend WithEvents txtNumeroLiquidacion As DevExpress.Xpf.Editors.TextEdit
 
     ''' <summary>
     ''' Writes a calculation request from the first selected payroll entry and the chosen employer

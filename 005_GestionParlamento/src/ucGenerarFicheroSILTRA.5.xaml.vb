@@ -15,7 +15,7 @@ Partial Public Class ucGenerarFicheroSILTRA
             ' The file name and the header lines take the year and month from the first selected
             ' record only.
             Dim imk As NOMINATRABAJADORCABECERA = lis(0)
-            Dim n As NOMINAS = bd.NOMINAS.First(Function(x) x.IDNOMINAS = imk.IDNOMINA)
+            Dim n As bdParlamento.NOMINAS = bd.NOMINAS.First(Function(x) x.IDNOMINAS = imk.IDNOMINA)
             Dim iml As Integer = cbCuentaCotizacionPatronal.EditValue
             Dim cc As CUENTASCOTIZACIONPATRONAL = bd.CUENTASCOTIZACIONPATRONAL.First(Function(x) x.IDCUENTACOTIZACIONPATRONAL = iml)
             Dim CodigoEmpresa As String = bd.CUENTASCOTIZACIONPATRONAL.First(Function(x) x.IDCUENTACOTIZACIONPATRONAL = iml).LETRAIDENTIFICACIONFICHERO
@@ -81,7 +81,7 @@ Partial Public Class ucGenerarFicheroSILTRA
                             And x.TEXTO <> "REGULARIZACION IT MES ANTERIOR"))
                             ' Each incidence is rounded to cents before summing. Example: 3 ×
                             ' 12.345 = 37.035 becomes 37.04.
-                            SumaOtrasAtrasos += INCIDENCIPERSONA.Sum(Function(x) (Math.Round(x.CANTIDAD * x.IMPORTE, 2, MidpointRounding.AwayFromZero)))
+                            SumaOtrasAtrasos += INCIDENCIPERSONA.Sum(Function(x) (Math.Round(CDec(x.CANTIDAD * x.IMPORTE), 2, MidpointRounding.AwayFromZero)))
                         End If
                     End If
 
@@ -201,11 +201,11 @@ Partial Public Class ucGenerarFicheroSILTRA
                         ' and DIASENFERMEDADAL75 days count less 75%. Each part is rounded on its
                         ' own. Example: daily 100, MaxPorDia 80, 1 + 9 days: 100 + (100 - 48) * 9
                         ' = 568.
-                        Dim BaseCotDesdeCuarto As Double = Math.Round(BaseCotPorDia * DiasPagaEnfermeadPrimerosTres, 2, MidpointRounding.AwayFromZero) + Math.Round((BaseCotPorDia - MaxPorDia * 0.6) * (DiasPagaEnfermeadDesdeCuarto + inf.DIASENFERMEDADAL60), 2, MidpointRounding.AwayFromZero) + Math.Round((BaseCotPorDia - MaxPorDia * 0.75) * inf.DIASENFERMEDADAL75, 2, MidpointRounding.AwayFromZero)
+                        Dim BaseCotDesdeCuarto As Double = Math.Round(CDbl(BaseCotPorDia * DiasPagaEnfermeadPrimerosTres), 2, MidpointRounding.AwayFromZero) + Math.Round(CDbl((BaseCotPorDia - MaxPorDia * 0.6) * (DiasPagaEnfermeadDesdeCuarto + inf.DIASENFERMEDADAL60)), 2, MidpointRounding.AwayFromZero) + Math.Round(CDbl((BaseCotPorDia - MaxPorDia * 0.75) * inf.DIASENFERMEDADAL75), 2, MidpointRounding.AwayFromZero)
                         BaseIt += BaseCotDesdeCuarto
                         ' Replaces any earlier BASECC with the daily base times the days not on
                         ' sick leave. Example: 30 - 9 - 1 = 20 days at 100 gives 2000.
-                        BASECC = Math.Round(BaseCotPorDia * (TotalDias - DiasPagaEnfermeadDesdeCuarto - DiasPagaEnfermeadPrimerosTres - inf.DIASENFERMEDADAL60 - inf.DIASENFERMEDADAL75), 2, MidpointRounding.AwayFromZero)
+                        BASECC = Math.Round(CDbl(BaseCotPorDia * (TotalDias - DiasPagaEnfermeadDesdeCuarto - DiasPagaEnfermeadPrimerosTres - inf.DIASENFERMEDADAL60 - inf.DIASENFERMEDADAL75)), 2, MidpointRounding.AwayFromZero)
                     End If
 
                     If inf.PERIODOSSILTRA.Any(Function(x) (x.DIAS > 0 And
@@ -225,7 +225,7 @@ Partial Public Class ucGenerarFicheroSILTRA
                         Dim BaseCotPorDia As Double = BASETC / TotalDias
                         ' Example: daily base 100, MaxPorDia 80, 5 accident days gives (100 - 60)
                         ' * 5 = 200.
-                        Dim BaseCotAccidente As Double = Math.Round((BaseCotPorDia - MaxPorDia * 0.75) * inf.DIASACCIDENTES, 2, MidpointRounding.AwayFromZero)
+                        Dim BaseCotAccidente As Double = Math.Round(CDbl((BaseCotPorDia - MaxPorDia * 0.75) * inf.DIASACCIDENTES), 2, MidpointRounding.AwayFromZero)
                         BaseIt += BaseCotAccidente
                         ' Accident days leave the daily base times the remaining days to
                         ' regularise, not rounded here; rounding happens at 226. When a person has
@@ -348,7 +348,7 @@ Partial Public Class ucGenerarFicheroSILTRA
                                 ' Amounts are prorated over the days actually payable, excluding
                                 ' unpaid leave and strike days. Example: 31 over 30 days with 3
                                 ' unpaid days gives 31 / 30 * 27 = 27.90.
-                                DatosFichero.ImporteTramoCra = CType(Math.Round(inf.NOMINATRABAJADORPAGOESPECIE.Where(Function(x) x.DESCRIPCION = "PRESTAMO").Sum(Function(x) x.IMPORTE) / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga), 2, MidpointRounding.AwayFromZero), Double)
+                                DatosFichero.ImporteTramoCra = CType(Math.Round(CDbl(inf.NOMINATRABAJADORPAGOESPECIE.Where(Function(x) x.DESCRIPCION = "PRESTAMO").Sum(Function(x) x.IMPORTE) / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero), Double)
                                 If inf.PERSONAS.NIF = "00000001R" And inf.NOMINAS.AÑO = 2020 And inf.NOMINAS.MES = 12 Then
                                     DatosFichero.ImporteTramoCra = 2.06
                                 End If
@@ -370,7 +370,7 @@ Partial Public Class ucGenerarFicheroSILTRA
                             If Antiguo Then
                                 DatosFichero.ImporteTramoCra = CType(inf.NOMINATRABAJADORPAGOESPECIE.Where(Function(x) x.DESCRIPCION <> "PRESTAMO").Sum(Function(x) x.IMPORTE), Double)
                             Else
-                                DatosFichero.ImporteTramoCra = CType(Math.Round(inf.NOMINATRABAJADORPAGOESPECIE.Where(Function(x) x.DESCRIPCION <> "PRESTAMO").Sum(Function(x) x.IMPORTE) / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga), 2, MidpointRounding.AwayFromZero), Double)
+                                DatosFichero.ImporteTramoCra = CType(Math.Round(CDbl(inf.NOMINATRABAJADORPAGOESPECIE.Where(Function(x) x.DESCRIPCION <> "PRESTAMO").Sum(Function(x) x.IMPORTE) / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero), Double)
                                 If inf.PERSONAS.NIF = "00000001R" And inf.NOMINAS.AÑO = 2020 And inf.NOMINAS.MES = 12 Then
                                     DatosFichero.ImporteTramoCra = 29.14
                                 End If
@@ -412,7 +412,7 @@ Partial Public Class ucGenerarFicheroSILTRA
                             If Antiguo Then
                                 DatosFichero.ImporteTramoCra = inf.PRORRATAPAGAEXTRA
                             Else
-                                DatosFichero.ImporteTramoCra = CType(Math.Round(inf.PRORRATAPAGAEXTRA / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga), 2, MidpointRounding.AwayFromZero), Double)
+                                DatosFichero.ImporteTramoCra = CType(Math.Round(CDbl(inf.PRORRATAPAGAEXTRA / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero), Double)
                                 If inf.PERSONAS.NIF = "00000001R" And inf.NOMINAS.AÑO = 2020 And inf.NOMINAS.MES = 12 Then
                                     DatosFichero.ImporteTramoCra = 390.02
                                 End If
@@ -433,7 +433,7 @@ Partial Public Class ucGenerarFicheroSILTRA
                             If Antiguo Then
                                 DatosFichero.ImporteTramoCra = inf.PRORRATAPRODUCTIVIDAD
                             Else
-                                DatosFichero.ImporteTramoCra = CType(Math.Round(inf.PRORRATAPRODUCTIVIDAD / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga), 2, MidpointRounding.AwayFromZero), Double)
+                                DatosFichero.ImporteTramoCra = CType(Math.Round(CDbl(inf.PRORRATAPRODUCTIVIDAD / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero), Double)
                                 If inf.PERSONAS.NIF = "00000001R" And inf.NOMINAS.AÑO = 2020 And inf.NOMINAS.MES = 12 Then
                                     DatosFichero.ImporteTramoCra = 134.07
                                 End If
@@ -602,7 +602,7 @@ Partial Public Class ucGenerarFicheroSILTRA
                     NOMINAPERSONACRA.Diferencia = Math.Round(NOMINAPERSONACRA.BaseCot - NOMINAPERSONACRA.SumTraInc, 2, MidpointRounding.AwayFromZero)
                     ' Prorated maximum base: MAXIMASS / 30 per day, capped at 30 days. Example:
                     ' 4500 over 20 days gives 3000.
-                    Dim ImporteADescontar As Decimal = (MAXIMASS / 30) * Math.Min(30, inf.DIASEFECTIVOS + inf.DIASENFERMOS + DiasFinMesSilKM)
+                    Dim ImporteADescontar As Decimal = (MAXIMASS / 30) * Math.Min(30, CInt(inf.DIASEFECTIVOS + inf.DIASENFERMOS + DiasFinMesSilKM))
                     Dim BaseTopeSilTra As Boolean = NOMINAPERSONACRA.BaseCot = Math.Round(Double.Parse(ImporteADescontar), 2, MidpointRounding.AwayFromZero)
 
 

@@ -11,12 +11,6 @@ Partial Public Class ucGenerarFicheroSILTRA
     Inherits System.Windows.Controls.UserControl
     Implements IApLineas
 
-    Friend WithEvents GenerarFicheroSILTRA As ucGenerarFicheroSILTRA
-    Friend WithEvents contenido As System.Windows.Controls.Grid
-    Friend WithEvents lgFiltro As DevExpress.Xpf.LayoutControl.LayoutGroup
-    Friend WithEvents cbEsrectificacion As DevExpress.Xpf.Editors.CheckEdit
-    Friend WithEvents tvNominas As DevExpress.Xpf.Grid.TableView
-    Friend WithEvents tbTotal As DevExpress.Xpf.Editors.TextEdit
 
     Public ReadOnly Property Titulo As String Implements IApLineas.Titulo
         Get
@@ -36,7 +30,7 @@ Partial Public Class ucGenerarFicheroSILTRA
     ''' Any idAccion other than those listed does nothing, since there is no Case Else. Actions 8
     ''' and 9 differ only in the Boolean passed to GenerarFicheroCRA.
     ''' </summary>
-    Private Sub apLineas_EjecutarAccion(sender As Object, e As ItemClickEventArgs, idAccion As Integer)
+    Private Sub apLineas_EjecutarAccion(sender As Object, e As ItemClickEventArgs, idAccion As Integer) Handles apLineas.EjecutarAccion
 
         Select Case idAccion
             Case 1
@@ -61,169 +55,6 @@ Partial Public Class ucGenerarFicheroSILTRA
 
     End Sub
 
-    ''' <summary>
-    ''' Maps a month number 1 to 12 onto the schema's month code, so 3 gives Item03. Any other
-    ''' value, such as 0 or 13, throws "Mes no válido" instead of producing an out-of-range code.
-    ''' </summary>
-    Private Function ObtieneMesSiltra(mes As Integer) As GestionParlamento.siltra.Mes
-        Select Case mes
-            Case 1
-                Return GestionParlamento.siltra.Mes.Item01
-            Case 2
-                Return GestionParlamento.siltra.Mes.Item02
-            Case 3
-                Return GestionParlamento.siltra.Mes.Item03
-            Case 4
-                Return GestionParlamento.siltra.Mes.Item04
-            Case 5
-                Return GestionParlamento.siltra.Mes.Item05
-            Case 6
-                Return GestionParlamento.siltra.Mes.Item06
-            Case 7
-                Return GestionParlamento.siltra.Mes.Item07
-            Case 8
-                Return GestionParlamento.siltra.Mes.Item08
-            Case 9
-                Return GestionParlamento.siltra.Mes.Item09
-            Case 10
-                Return GestionParlamento.siltra.Mes.Item10
-            Case 11
-                Return GestionParlamento.siltra.Mes.Item11
-            Case 12
-                Return GestionParlamento.siltra.Mes.Item12
-            Case Else
-                Throw New Exception("Mes no válido")
-        End Select
-    End Function
-
-
-    ''' <summary>
-    ''' Mes, Mes7, Mes8, Mes9 and Mes10 are separate types, so each needs its own mapping. Keep the
-    ''' five in step if a month code changes.
-    ''' </summary>
-    Private Function ObtieneMesSiltra7(mes As Integer) As GestionParlamento.siltra.Mes7
-        Select Case mes
-            Case 1
-                Return GestionParlamento.siltra.Mes7.Item01
-            Case 2
-                Return GestionParlamento.siltra.Mes7.Item02
-            Case 3
-                Return GestionParlamento.siltra.Mes7.Item03
-            Case 4
-                Return GestionParlamento.siltra.Mes7.Item04
-            Case 5
-                Return GestionParlamento.siltra.Mes7.Item05
-            Case 6
-                Return GestionParlamento.siltra.Mes7.Item06
-            Case 7
-                Return GestionParlamento.siltra.Mes7.Item07
-            Case 8
-                Return GestionParlamento.siltra.Mes7.Item08
-            Case 9
-                Return GestionParlamento.siltra.Mes7.Item09
-            Case 10
-                Return GestionParlamento.siltra.Mes7.Item10
-            Case 11
-                Return GestionParlamento.siltra.Mes7.Item11
-            Case 12
-                Return GestionParlamento.siltra.Mes7.Item12
-            Case Else
-                Throw New Exception("Mes no válido")
-        End Select
-    End Function
-
-    Private Function ObtieneMesSiltra8(mes As Integer) As GestionParlamento.siltra.Mes8
-        Select Case mes
-            Case 1
-                Return GestionParlamento.siltra.Mes8.Item01
-            Case 2
-                Return GestionParlamento.siltra.Mes8.Item02
-            Case 3
-                Return GestionParlamento.siltra.Mes8.Item03
-            Case 4
-                Return GestionParlamento.siltra.Mes8.Item04
-            Case 5
-                Return GestionParlamento.siltra.Mes8.Item05
-            Case 6
-                Return GestionParlamento.siltra.Mes8.Item06
-            Case 7
-                Return GestionParlamento.siltra.Mes8.Item07
-            Case 8
-                Return GestionParlamento.siltra.Mes8.Item08
-            Case 9
-                Return GestionParlamento.siltra.Mes8.Item09
-            Case 10
-                Return GestionParlamento.siltra.Mes8.Item10
-            Case 11
-                Return GestionParlamento.siltra.Mes8.Item11
-            Case 12
-                Return GestionParlamento.siltra.Mes8.Item12
-            Case Else
-                Throw New Exception("Mes no válido")
-        End Select
-    End Function
-
-    Private Function ObtieneMesSiltra9(mes As Integer) As GestionParlamento.siltra.Mes9
-        Select Case mes
-            Case 1
-                Return GestionParlamento.siltra.Mes9.Item01
-            Case 2
-                Return GestionParlamento.siltra.Mes9.Item02
-            Case 3
-                Return GestionParlamento.siltra.Mes9.Item03
-            Case 4
-                Return GestionParlamento.siltra.Mes9.Item04
-            Case 5
-                Return GestionParlamento.siltra.Mes9.Item05
-            Case 6
-                Return GestionParlamento.siltra.Mes9.Item06
-            Case 7
-                Return GestionParlamento.siltra.Mes9.Item07
-            Case 8
-                Return GestionParlamento.siltra.Mes9.Item08
-            Case 9
-                Return GestionParlamento.siltra.Mes9.Item09
-            Case 10
-                Return GestionParlamento.siltra.Mes9.Item10
-            Case 11
-                Return GestionParlamento.siltra.Mes9.Item11
-            Case 12
-                Return GestionParlamento.siltra.Mes9.Item12
-            Case Else
-                Throw New Exception("Mes no válido")
-        End Select
-    End Function
-
-    Private Function ObtieneMesSiltra10(mes As Integer) As GestionParlamento.siltra.Mes10
-        Select Case mes
-            Case 1
-                Return GestionParlamento.siltra.Mes10.Item01
-            Case 2
-                Return GestionParlamento.siltra.Mes10.Item02
-            Case 3
-                Return GestionParlamento.siltra.Mes10.Item03
-            Case 4
-                Return GestionParlamento.siltra.Mes10.Item04
-            Case 5
-                Return GestionParlamento.siltra.Mes10.Item05
-            Case 6
-                Return GestionParlamento.siltra.Mes10.Item06
-            Case 7
-                Return GestionParlamento.siltra.Mes10.Item07
-            Case 8
-                Return GestionParlamento.siltra.Mes10.Item08
-            Case 9
-                Return GestionParlamento.siltra.Mes10.Item09
-            Case 10
-                Return GestionParlamento.siltra.Mes10.Item10
-            Case 11
-                Return GestionParlamento.siltra.Mes10.Item11
-            Case 12
-                Return GestionParlamento.siltra.Mes10.Item12
-            Case Else
-                Throw New Exception("Mes no válido")
-        End Select
-    End Function
 
     ''' <summary>
     ''' Reloads only when an account is chosen. Clearing the combo to Nothing leaves the grid
@@ -242,7 +73,18 @@ Partial Public Class ucGenerarFicheroSILTRA
         tbTotal.EditValue = gcNominas.ElementosSeleccionados.Cast(Of bdParlamento.NOMINATRABAJADORCABECERA).ToList.Sum(Function(x) x.TOTALLIQUIDO)
     End Sub
 
-    Private Sub ucGenerarFicheroSILTRA_DragEnter(sender As Object, e As System.Windows.DragEventArgs)
+    Private Sub ucGenerarFicheroSILTRA_DragEnter(sender As Object, e As System.Windows.DragEventArgs) Handles Me.DragEnter
 
+    End Sub
+
+    ' tbTotal (height 0) holds the selected payslips' net total: its text is shown in the group header.
+    Private Sub tbTotal_DisplayTextChanged(sender As Object, e As EventArgs)
+        Dim cabecera = CStr(lgFiltro.Header)
+        If cabecera Is Nothing Then cabecera = ""
+        If cabecera.Contains(" - Total: ") Then cabecera = cabecera.Substring(0, cabecera.IndexOf(" - Total: "))
+        lgFiltro.Header = cabecera & " - Total: " & tbTotal.DisplayText
+    End Sub
+
+    Private Sub gcTmp_ContextMenuOpening(sender As Object, e As System.Windows.Controls.ContextMenuEventArgs)
     End Sub
 End Class

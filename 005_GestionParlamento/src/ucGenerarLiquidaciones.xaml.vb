@@ -135,7 +135,6 @@ Public Class ucGenerarLiquidaciones
                     gcPersonas.SetCellValue(rowHandle, "Generar", valorSeleccionado)
                 End If
 
-
             Next
             gcPersonas.RefreshData()
 
@@ -169,7 +168,6 @@ Public Class ucGenerarLiquidaciones
     End Sub
 
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements zendaVex.IApCabLin.ObtieneDataContext
-
 
         ' Months are listed newest first, by year and then by month.
         Dim nominas = (From n In bd.NOMINAS Where n.IDTIPO = 95 Order By n.AÑO Descending, n.MES Descending, n.DESCRIPCION).ToList

@@ -86,7 +86,6 @@ Partial Public Class ucGenerarPdfNominillas
     Public Sub CalculaTotales()
     End Sub
 
-
     Private DatacontextEstablecido As Boolean
 
     Private Sub cbTipoPersona_EditValueChanged(sender As Object, e As DevExpress.Xpf.Editors.EditValueChangedEventArgs) Handles cbTipoPersona.EditValueChanged
@@ -112,7 +111,7 @@ Partial Public Class ucGenerarPdfNominillas
             End If
 
             TP = cbTipoPersona.EditValue
-            Dim Resultado As List(Of NOMINATRABAJADORCABECERA) = Enumeraciones.FuncionesNominas.ObtieneNominaTrabajadorCabecera(bd, idNomina, TP, _EsLiquidacionDiputado)
+            Dim Resultado As List(Of NOMINATRABAJADORCABECERA) = EnumeracionesApp.FuncionesNominas.ObtieneNominaTrabajadorCabecera(bd, idNomina, TP, _EsLiquidacionDiputado)
             gcNominas.ItemsSource = Resultado
 
             Return Resultado
@@ -147,7 +146,7 @@ Partial Public Class ucGenerarPdfNominillas
         apLineas = ApLin
     End Sub
 
-    Public Sub EstableceDataContext(ByRef DataContext As Object, Optional ByVal BackGround As Boolean = False)
+    Public Sub EstableceDataContext(ByRef DataContext As Object, Optional ByVal BackGround As Boolean = False) Implements IApLineas.EstableceDataContext
         Try
 
             Dim lstAcciones As New List(Of Accion)
@@ -156,7 +155,7 @@ Partial Public Class ucGenerarPdfNominillas
             apLineas.ContenedorL.cbAcciones.ItemsSource = lstAcciones
             apLineas.ContenedorL.beAcciones.EditValue = lstAcciones.First.idAccion
 
-            cbTipoPersona.ItemsSource = Enumeraciones.Utilidades.ListadoTipoPersonasExportar
+            cbTipoPersona.ItemsSource = EnumeracionesApp.Utilidades.ListadoTipoPersonasExportar
             cbTipoPersona.EditValue = 0
 
             gcNominas.ItemsSource = ObtenerNominas()
@@ -168,13 +167,11 @@ Partial Public Class ucGenerarPdfNominillas
         End Try
     End Sub
 
-
     Public ReadOnly Property NombreTablaBase As String Implements IApLineas.NombreTablaBase
         Get
             Return "NOMINATRABAJADORCABECERA"
         End Get
     End Property
-
 
     Public Sub Nuevo() Implements IApLineas.Nuevo
 
@@ -242,6 +239,5 @@ Partial Public Class ucGenerarPdfNominillas
         End Try
 
     End Function
-
 
 End Class

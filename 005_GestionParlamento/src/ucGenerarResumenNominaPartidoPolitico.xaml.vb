@@ -12,32 +12,32 @@ Public Class ucGenerarResumenNominaPartidoPolitico
     Private WithEvents apLineas As ApLineas
     Dim ElementosSeleccionados As New SelectionHelper(Of Integer)
     Friend idNomina As Integer
-    Public ReadOnly Property NombreTablaBase As String
+    Public ReadOnly Property NombreTablaBase As String Implements IApLineas.NombreTablaBase
         Get
             Return "NOMINATRABAJADORCABECERA"
         End Get
     End Property
 
-    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         ' Other members use bd, so this must run before them.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Normal, "", "")
         Return bd
     End Function
 
-    Public Function ObtieneCampoIndice() As String
+    Public Function ObtieneCampoIndice() As String Implements IApLineas.ObtieneCampoIndice
 
         Return "IDNOMINATRABAJADOR"
     End Function
-    Public Sub Nuevo()
+    Public Sub Nuevo() Implements IApLineas.Nuevo
 
 
     End Sub
 
-    Public Sub EstableceApLin(ApLin As ApLineas)
+    Public Sub EstableceApLin(ApLin As ApLineas) Implements IApLineas.EstableceApLin
         apLineas = ApLin
     End Sub
 
-    Public Function ObtienePermisos() As Permisos
+    Public Function ObtienePermisos() As Permisos Implements IApLineas.ObtienePermisos
 
         Dim pm As Permisos
 

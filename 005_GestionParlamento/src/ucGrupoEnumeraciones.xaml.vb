@@ -23,30 +23,7 @@ Public Class ucGrupoEnumeraciones
             ' Reset on every save so a flag left from an earlier save cannot trigger a
             ' recalculation.
             RecalcularAmortizacion = False
-            If gr.GRUPO = "NOM" Then
-                Dim enum_nom_pibe As ENUMERACIONES
-                enum_nom_pibe = gr.ENUMERACIONES.First(Function(x) x.CODIGO = "NOM.PIBE")
-                ' Checked before saving because SaveChanges accepts changes and drops the original
-                ' values. The result is carried to DespuesGuardar in RecalcularAmortizacion.
-                If bd.ObjectStateManager.GetObjectStateEntry(enum_nom_pibe).State = EntityState.Modified Then
-                    Dim valorAnterior As Double = bd.ObjectStateManager.GetObjectStateEntry(enum_nom_pibe).OriginalValues("VALORNUMERICO1")
-                    Dim valorNuevo As Double? = enum_nom_pibe.VALORNUMERICO1
-                    RecalcularAmortizacion = (valorAnterior <> valorNuevo)
-                End If
-            End If
-            If gr.GRUPO = "SIND" Then
-                For Each enum_cuota_sindicato As ENUMERACIONES In gr.ENUMERACIONES.ToList
-                    If bd.ObjectStateManager.GetObjectStateEntry(enum_cuota_sindicato).State = EntityState.Modified Then
-                        ' A person has two union slots, and each matching slot gets the new fee.
-                        ' These edits are pending in the same context, so the group save writes
-                        ' them too.
-                        For Each per As PERSONAS In bd.PERSONAS.Where(Function(x) x.IDSINDICATO1 = enum_cuota_sindicato.IDENUMERACION Or x.IDSINDICATO2 = enum_cuota_sindicato.IDENUMERACION).ToList
-                            If per.IDSINDICATO1 = enum_cuota_sindicato.IDENUMERACION Then per.CUOTASINDICAL1 = enum_cuota_sindicato.VALORNUMERICO1
-                            If per.IDSINDICATO2 = enum_cuota_sindicato.IDENUMERACION Then per.CUOTASINDICAL2 = enum_cuota_sindicato.VALORNUMERICO1
-                        Next
-                    End If
-                Next
-            End If
+            RecalcularAmortizacion = ReglasGrupoEnumeraciones.CambiosAntesDeGuardar(bd, gr)
         Catch ex As Exception
             DXMessageBox.Show(ex.Message, "Error")
         End Try
@@ -55,27 +32,7 @@ Public Class ucGrupoEnumeraciones
     Private Sub apCL_DespuesGuardar(sender As Object, e As ItemClickEventArgs, Cancelar As Boolean) Handles apCL.DespuesGuardar
         Try
             If RecalcularAmortizacion Then
-                Dim gr As GRUPOSENUMERACIONES
-                gr = apCL.DataContext
-                Dim enum_nom_pibe As ENUMERACIONES = gr.ENUMERACIONES.First(Function(x) x.CODIGO = "NOM.PIBE")
-                Dim nuevofecha As Integer = CType(enum_nom_pibe.VALORNUMERICO2, Integer)
-                ' VALORNUMERICO2 is read as yyyymmdd. For example, 20240315 / 10000 = 2024.0315,
-                ' which gives year 2024 and month 3.
-                Dim nuevo_ao As Double = Math.Truncate(nuevofecha / 10000)
-                Dim nuevo_mes As Double = Math.Truncate((nuevofecha / 10000 - nuevo_ao) * 100)
-
-                ' The effective month itself is included.
-                Dim amorts As List(Of AMORTIZACIONESPRESTAMOS) = bd.AMORTIZACIONESPRESTAMOS.Where(Function(x) x.AÑO > nuevo_ao Or (x.AÑO = nuevo_ao And x.MES >= nuevo_mes)).ToList
-                For Each amort As AMORTIZACIONESPRESTAMOS In amorts
-                    amort.INTERESBANCOESPAÑA = enum_nom_pibe.VALORNUMERICO1
-                    ' Monthly payment in kind = (remaining balance + amount amortized) × rate% /
-                    ' 12, rounded to cents with halves away from zero. For example, (10000 + 500)
-                    ' × 3 / 100 / 12 = 26.25.
-                    amort.IMPORTEPAGOESPECIE = Math.Round(((amort.SALDORESTANTE + amort.CANTIDADAMORTIZADA) * enum_nom_pibe.VALORNUMERICO1 / 100) / 12, 2, MidpointRounding.AwayFromZero)
-                Next
-                ' A separate save is needed because the group has already been saved by this
-                ' point.
-                bd.SaveChanges()
+                ReglasGrupoEnumeraciones.RecalculaAmortizaciones(bd, apCL.DataContext)
             End If
         Catch ex As Exception
             Dim algo As String = ""

@@ -101,40 +101,7 @@ Public Class ucGruposEnumeraciones
             Dim maxL = ApCabLin.GetMaxlenght(bd, "GRUPOSENUMERACIONES", "DESCRIPCION")
             Dim ib As New zendaVex.tsInputBox("Nombre del nuevo tipo de ENUMERACION", "COPIA DE " & tiporowEn.DESCRIPCION, maxL)
             If ib.ShowDialog Then
-                'verificar existencia tipo
-                Dim todos = bd.GRUPOSENUMERACIONES.ToList()
-                ' This check covers hidden groups too and compares in memory, so it is
-                ' case-sensitive. Throwing here skips the save and shows the message.
-                If todos.Any(Function(x) x.DESCRIPCION = ib.Valor) Then Throw New Exception("La descripción " & ib.Valor & " propuesta ya existe")
-                Dim nuevo As New GRUPOSENUMERACIONES()
-                ' The copy gets the source GRUPO plus an eight-digit year-month-day suffix, with
-                ' month and day padded to two digits, so month 3 and day 5 become 03 and 05.
-                nuevo.GRUPO = tiporowEn.GRUPO & Now.Year.ToString & Now.Month.ToString.PadLeft(2, "0") & Now.Day.ToString.PadLeft(2, "0")
-                For Each r In tiporowEn.ENUMERACIONES
-                    Dim ne As New ENUMERACIONES
-                    ' Each source CODIGO must contain a dot. Everything from the first dot on is
-                    ' kept after the new GRUPO, so "A.01" copied into group "X" becomes "X.01". A
-                    ' code with no dot makes Substring throw, and nothing is saved.
-                    ne.CODIGO = nuevo.GRUPO + r.CODIGO.Substring(r.CODIGO.IndexOf("."))
-                    ne.DESCRIPCION = r.DESCRIPCION
-                    ne.VALORALFABETICO1 = r.VALORALFABETICO1
-                    ne.VALORALFABETICO2 = r.VALORALFABETICO2
-                    ne.VALORALFABETICO3 = r.VALORALFABETICO3
-                    ne.VALORALFABETICO4 = r.VALORALFABETICO4
-                    ne.VALORALFABETICOLARGO = r.VALORALFABETICOLARGO
-                    ne.VALORNUMERICO1 = r.VALORNUMERICO1
-                    ne.VALORNUMERICO2 = r.VALORNUMERICO2
-                    ne.VALORNUMERICO3 = r.VALORNUMERICO3
-                    ne.VALORNUMERICO4 = r.VALORNUMERICO4
-                    ne.ORDEN = r.ORDEN
-                    ne.OCULTO = r.OCULTO
-                    nuevo.ENUMERACIONES.Add(ne)
-                Next
-                nuevo.DESCRIPCION = ib.Valor
-                ' Adding the group also adds the copied ENUMERACIONES attached to it, and one
-                ' SaveChanges stores them all together.
-                bd.GRUPOSENUMERACIONES.AddObject(nuevo)
-                bd.SaveChanges()
+                ReglasGrupoEnumeraciones.CopiaGrupo(bd, tiporowEn, ib.Valor)
                 ' Re-runs the query so the new group appears in the grid.
                 EstableceDataContext(Me.DataContext)
             End If

@@ -19,6 +19,8 @@ Partial Public Class ucHijosMenoresDeUnosAnos
 	''' writes one row per person from row 2, saves it under c:\tmp and opens it.
 	''' </summary>
 	Private Shared Sub RetribucionesTotales2017(bd As bdParlamento.parlamentoEntities, año As Integer)
+		' Reference dates of the year (for 2017: 1 July 2017, 1 January 2018, 30 June 2018), so 2018 and later reuse this routine.
+		Dim dJulio As New Date(año, 7, 1), dEnero As New Date(año + 1, 1, 1), dJunio As New Date(año + 1, 6, 30)
 		Try
 			' Each lookup uses First, which throws when the code or description is missing. The
 			' exception is shown and rethrown below.
@@ -34,7 +36,7 @@ Partial Public Class ucHijosMenoresDeUnosAnos
 
 			' Rates come from the VALORESNOMINA row starting 1 Jan 2018, whatever año is. First
 			' throws if that row is missing.
-			Dim d As VALORESNOMINA = bd.VALORESNOMINA.First(Function(x) x.FECHAINCIO = New Date(2018, 1, 1))
+			Dim d As VALORESNOMINA = bd.VALORESNOMINA.First(Function(x) x.FECHAINCIO = dEnero)
 
 
 			Dim libro As New Workbook()
@@ -88,24 +90,24 @@ Partial Public Class ucHijosMenoresDeUnosAnos
 				' 2018, then any start between those dates and 30 Jun 2018. Failing that, any post
 				' in the whole table starting 1 Jul 2017 with the type of the person's last post
 				' is used.
-				IndTecnologico = If(per.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO = New Date(2017, 7, 1)), True, False)
+				IndTecnologico = If(per.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO = dJulio), True, False)
 				Dim puestoDeTrabajo As PUESTOSTRABAJO
 				If IndTecnologico Then
-					puestoDeTrabajo = per.PUESTOSTRABAJO.First(Function(x) x.FECHAINICIO = New Date(2017, 7, 1))
+					puestoDeTrabajo = per.PUESTOSTRABAJO.First(Function(x) x.FECHAINICIO = dJulio)
 				Else
-					IndTecnologico = If(per.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO = New Date(2018, 1, 1)), True, False)
+					IndTecnologico = If(per.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO = dEnero), True, False)
 					If IndTecnologico Then
-						puestoDeTrabajo = per.PUESTOSTRABAJO.First(Function(x) x.FECHAINICIO = New Date(2018, 1, 1))
+						puestoDeTrabajo = per.PUESTOSTRABAJO.First(Function(x) x.FECHAINICIO = dEnero)
 					Else
-						IndTecnologico = If(per.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO >= New Date(2017, 7, 1) And x.FECHAINICIO <= New Date(2018, 6, 30)), True, False)
+						IndTecnologico = If(per.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO >= dJulio And x.FECHAINICIO <= dJunio), True, False)
 						If IndTecnologico Then
-							puestoDeTrabajo = per.PUESTOSTRABAJO.First(Function(x) x.FECHAINICIO >= New Date(2017, 7, 1) And x.FECHAINICIO <= New Date(2018, 6, 30))
+							puestoDeTrabajo = per.PUESTOSTRABAJO.First(Function(x) x.FECHAINICIO >= dJulio And x.FECHAINICIO <= dJunio)
 						Else
 							' Last throws when the person has no posts at all.
 							Dim idTipoPuestoDeTrabajo = per.PUESTOSTRABAJO.Last.IDTIPOPUESTOTRABAJO
-							IndTecnologico = bd.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO = New Date(2017, 7, 1) And x.IDTIPOPUESTOTRABAJO = idTipoPuestoDeTrabajo)
+							IndTecnologico = bd.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO = dJulio And x.IDTIPOPUESTOTRABAJO = idTipoPuestoDeTrabajo)
 							If IndTecnologico Then
-								puestoDeTrabajo = bd.PUESTOSTRABAJO.First(Function(x) x.FECHAINICIO = New Date(2017, 7, 1) And x.IDTIPOPUESTOTRABAJO = idTipoPuestoDeTrabajo)
+								puestoDeTrabajo = bd.PUESTOSTRABAJO.First(Function(x) x.FECHAINICIO = dJulio And x.IDTIPOPUESTOTRABAJO = idTipoPuestoDeTrabajo)
 							End If
 						End If
 					End If

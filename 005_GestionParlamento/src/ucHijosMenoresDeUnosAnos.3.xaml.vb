@@ -108,7 +108,7 @@ Partial Public Class ucHijosMenoresDeUnosAnos
         Public fcd As Integer
         Public fce As Integer
         Public fcf As Integer
-        Public fcg As pz
+        Public fcg As Object
         Public fch As Func(Of bdParlamento.NOMINATRABAJADORCABECERA, Boolean)
         Public fci As Func(Of bdParlamento.NOMINATRABAJADORLINEA, Boolean)
         Public fcj As Func(Of bdParlamento.NOMINATRABAJADORCABECERA, IEnumerable(Of bdParlamento.NOMINATRABAJADORLINEA))
@@ -148,7 +148,7 @@ Partial Public Class ucHijosMenoresDeUnosAnos
         End Function
 
         Friend Function fcp(x As bdParlamento.NOMINATRABAJADORCABECERA) As IEnumerable(Of bdParlamento.NOMINATRABAJADORLINEA)
-            Dim lineas As EntityCollection(Of bdParlamento.NOMINATRABAJADORLINEA) = x.NOMINATRABAJADORLINEA
+            Dim lineas As ICollection(Of bdParlamento.NOMINATRABAJADORLINEA) = x.NOMINATRABAJADORLINEA
             ' The filter is built once and then reused. It reads fbz, fca and fcb on every call,
             ' so later changes to them still apply.
             If fci Is Nothing Then

@@ -36,7 +36,7 @@ Public Class ucHorarios
     Public Sub Nuevo() Implements IApLineas.Nuevo
         Dim uc As New ucHorario
         ' The hosting window must be a dxwInicio, since the editor opens in its grupodoc.
-        Dim wd As dxwInicio = Window.GetWindow(Me)
+        Dim wd As dxwInicio = System.Windows.Window.GetWindow(Me)
         ' Passes Nothing where Enlazar passes the selected id.
         Comun.AbrirUcCL(uc, wd.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
     End Sub
@@ -62,7 +62,7 @@ Public Class ucHorarios
         ' Only the first selected row is opened; with no selection this index throws.
         Dim id As Integer = gc.SelectedItems(0).idHorario
         Dim uc As New ucHorario
-        Dim wd As dxwInicio = Window.GetWindow(Me)
+        Dim wd As dxwInicio = System.Windows.Window.GetWindow(Me)
         Comun.AbrirUcCL(uc, wd.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, id, True)
     End Sub
 

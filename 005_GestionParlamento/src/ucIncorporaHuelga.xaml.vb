@@ -5,19 +5,16 @@ Imports norbeno.Datos
 Imports System.IO
 Imports DevExpress.Xpf.Core
 
-
 Public Class ucIncorporaHuelga
     Implements IApCabLin
 
     Dim bd As parlamentoEntities
-
 
     WithEvents apCL As ApCabLin
     Friend _idNomina As Integer
     Dim ObtieneDataContextEstablecido As Boolean
     Friend _NominaLiquidacion As String
     Dim comparacion As ComparadorNomina
-
 
     Public ReadOnly Property Titulo As String Implements ITarea.Titulo
         Get
@@ -77,7 +74,6 @@ Public Class ucIncorporaHuelga
         ' The button appears only once it is both in Items and linked into the first bar.
         apCL.ContenedorCL.BarraBotones.Bars(0).ItemLinks.Add(link)
 
-
         ' Asignar el evento Click
         AddHandler btCalcularIT.ItemClick, AddressOf IncorporaHuelga_ItemClick
 
@@ -113,7 +109,6 @@ Public Class ucIncorporaHuelga
                 Dim fichero As IO.TextReader = File.OpenText(OPFD.FileName)
 
                 Dim str As String = ""
-
 
                 Dim split As String()
                 Dim nif As String
@@ -173,7 +168,6 @@ Public Class ucIncorporaHuelga
                                 nuevahuelga.NOMINASEGURIDADSOCIAL = True
                                 persona.HUELGAS.Add(nuevahuelga)
 
-
                             End If
 
                         Else
@@ -192,13 +186,11 @@ Public Class ucIncorporaHuelga
 
             End If
 
-
         Catch ex As Exception
             DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
 
         End Try
 
     End Sub
-
 
 End Class

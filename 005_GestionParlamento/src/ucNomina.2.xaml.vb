@@ -7,47 +7,9 @@ Partial Public Class ucNomina
 
 #Region "PROPIEDADES DIRECTAS"
 
-
 #End Region
 
 #Region "CONTROLES"
-
-    Friend WithEvents cbTipoNomina As DevExpress.Xpf.Editors.ComboBoxEdit
-    Friend WithEvents cbSituacionNomina As DevExpress.Xpf.Editors.ComboBoxEdit
-    Friend WithEvents NombrePartidoActual As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents PerteneceAMesa As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents TipoPersona As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents Grupo As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents cbGrupoFuncionario As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents Observaciones As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents Nivel As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents Pluriempleo As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents NumeroPluriempleo As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents DiasEfectivos As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents DiasEnfermos As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents DiasAccidentes As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents DiasFalta As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents DiasPermisosSinRetribuir As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents DiasMaternidad As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents TotalSeguridadSocial As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents ProrrataPagaExtra As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents ProrrataProductividad As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents TotalDeducciones As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents TotalHaberes As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents TotalSeguridadSocialPagoEnEspecie As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents TotalEpigrafe126 As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents TotalMaternidadPaternidad As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents TotalPermisoSinRetribuir As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents Sindicato As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents ReduccionJornada As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents TrabajoTiempoParcial As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents Mutua As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents Visible As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents Modificable As DevExpress.Xpf.Grid.GridColumn
-    Friend WithEvents cbPersonas As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents cbConceptosIncidencias As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents cbPersonasOtraRetribucion As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents cbTipoEnfermedad As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
 
 #End Region
 
@@ -58,7 +20,7 @@ Partial Public Class ucNomina
     ''' both must be set before this is called. Any exception stops the remaining assignments, so
     ''' the lists after the failing step keep their previous sources.
     ''' </summary>
-    Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False)
+    Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements IApCabLin.EstableceOrigenDatosAuxiliares
         Try
 
             Dim lstAcciones As New List(Of zendaVex.Accion)

@@ -54,9 +54,6 @@ Partial Public Class ucNomina
 
     Private _EsLiquidacion As Boolean
 
-    Friend WithEvents gcOtrasRetribuciones As zendaVex.tsGridControl
-    Friend WithEvents gcEnfermedades As zendaVex.tsGridControl
-
 #End Region
 #Region "Inicialización"
     Public Sub EstableceApCabLin(ApCabLin As zendaVex.ApCabLin) Implements IApCabLin.EstableceApCabLin
@@ -79,7 +76,6 @@ Partial Public Class ucNomina
         Nomina = apCL.DataContext
         Return Nomina.DESCRIPCION
     End Function
-
 
 #End Region
 #Region "Eventos"

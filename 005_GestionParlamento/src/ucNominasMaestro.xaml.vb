@@ -77,14 +77,14 @@ Public Class ucNominasMaestro
     gc.SetCellValue(e.RowHandle, "GENERANOMINILLA", False)
   End Sub
 
-  Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False)
+  Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements IApCabLin.EstableceOrigenDatosAuxiliares
     ' ToList loads the TIPONOM enumeration rows once as the TIPO combo's items.
     Dim registros = (From tn In bd.ENUMERACIONES
                      Where tn.GRUPOSENUMERACIONES.GRUPO = "TIPONOM").ToList
     cbTipoNominas.ItemsSource = registros
   End Sub
 
-  Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object
+  Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
     Try
       Dim combo = (From n In bd.NOMINAS
                    Select n)

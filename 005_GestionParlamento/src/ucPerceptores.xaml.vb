@@ -11,15 +11,22 @@ Public Class ucPerceptores
 
     Dim bd As bdParlamento.parlamentoEntities
 
+    ' The grid is a resource of the XAML (x:Key="gc"), where x:Name makes no field.
+    Private ReadOnly Property gc As tsGridControl
+        Get
+            Return CType(Resources("gc"), tsGridControl)
+        End Get
+    End Property
 
-    Public ReadOnly Property Titulo As String
+
+    Public ReadOnly Property Titulo As String Implements IApLineas.Titulo
         Get
             Return "Perceptores"
         End Get
     End Property
 
 
-    Public Sub EstableceDataContext(ByRef DataContext As Object, Optional BackGround As Boolean = False)
+    Public Sub EstableceDataContext(ByRef DataContext As Object, Optional BackGround As Boolean = False) Implements IApLineas.EstableceDataContext
 
         Try
             Dim dc = From p In bd.PERCEPTORES
@@ -42,7 +49,7 @@ Public Class ucPerceptores
         End Get
     End Property
 
-    Public Sub Nuevo()
+    Public Sub Nuevo() Implements IApLineas.Nuevo
         Dim uc As New ucPerceptor
         Dim vt As dxwInicio = Window.GetWindow(Me)
         Comun.AbrirUcCL(uc, vt.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
@@ -59,7 +66,7 @@ Public Class ucPerceptores
 
     End Sub
 
-    Public Function ObtieneContexto(dcn As Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         ' bd is created only here, so this must run before EstableceDataContext, ObtienePermisos
         ' or any action.
         bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0), bdParlamento.NivelLogs.Normal, "", "")
@@ -77,84 +84,9 @@ Public Class ucPerceptores
     Private Sub ApLineas_EjecutarAccion(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idAccion As Integer) Handles ApLineas.EjecutarAccion
         Select Case idAccion
             Case 1
-                Dim OraConsexion, tabla As String
                 Try
-                    'TRAEMOS DATOS CALVAR (Cadena de conexio/Tabla)
-                    OraConsexion = (From x In bd.ENUMERACIONES Where x.CODIGO = "CONF.SICALWIN-CS").First.VALORALFABETICOLARGO
-                    tabla = (From x In bd.ENUMERACIONES Where x.CODIGO = "CONF.SICALWIN-NV").First.VALORALFABETICO1
-                    'conexion    
-                    Dim cn As OracleConnection = New OracleConnection(OraConsexion)
-                    cn.Open()
-
-                    Dim dsCore As DataSet = New DataSet
-                    Dim adpCargo As OracleDataAdapter
-                    ' The table name comes from the setting as stored.
-                    adpCargo = New OracleDataAdapter("Select * FROM " & tabla, cn)
-                    adpCargo.Fill(dsCore, "Datos190")
                     Dim contDevengo As Integer = 0, contPerceptor = 0
-                    For Each fila In dsCore.Tables(0).Rows
-                        ' Direct casts from the row, so a DBNull in any of these columns throws
-                        ' and ends the whole import.
-                        Dim nif As String = fila("DNI")
-                        Dim nombre As String = fila("NOMBRE")
-                        Dim clave As String = fila("CLAVE")
-                        Dim subclave As String = fila("SUBCLAVE")
-                        Dim concepto As String = fila("CONCEPTO")
-                        Dim ejercicio As Integer = fila("EJERCICIO")
-                        Dim mes As Integer = fila("MES")
-                        Dim fecha As Date = fila("FECHA")
-                        Dim ejercicioDevengo As Integer = fila("EJERCICIO_DEVENGO")
-                        Dim base As Double = fila("BASE")
-                        Dim cuota As Double = fila("CUOTA")
-                        Dim gastos As Double = fila("GASTOS")
-                        Dim tipoRetencion As Double = fila("TIPO_RETENCION")
-                        Dim Perceptor As bdParlamento.PERCEPTORES
-                        'COMPROBAR SI PERCEPTOR EXISTE EN EL CAMBIO, SI EXISTE COMPROBAR SI EXISTE DEVENGO SINO AÑADIR, SINO CREAR PERCEPTOR Y DEVENGO
-                        If bd.PERCEPTORES.Any(Function(x) x.NIFPERCEPTOR = nif) Then
-                            'SI EXISTE EL PERCEPTOR
-                            Perceptor = (From x In bd.PERCEPTORES Where x.NIFPERCEPTOR = nif).First
-                        Else
-                            contPerceptor += 1
-                            ' The source rows only give NIF and name, so the other required fields
-                            ' take fixed values.
-                            Perceptor = New bdParlamento.PERCEPTORES
-                            Perceptor.NIFPERCEPTOR = nif
-                            Perceptor.APELLIDOSNOMBREDENOMINACION = nombre
-                            Perceptor.CODIGOPROVINCIA = "41"
-                            Perceptor.NIFREPRESENTANTE = ""
-                            Perceptor.RENTASOBTENIDASENCEUTAOMELILLA = False
-                            bd.PERCEPTORES.AddObject(Perceptor)
-                            ' Saved at once because the Any query above reads the database, where
-                            ' unsaved added recipients do not show up; without this, a later row
-                            ' with the same NIF would create a second recipient.
-                            bd.SaveChanges()
-                        End If
-
-                        ' A payment counts as already recorded only when base, retention, date,
-                        ' key code and subkey code all match an existing one.
-                        If Not Perceptor.DEVENGOS.Any(Function(x) x.PERCEPCIONESINTEGRAS = base AndAlso x.CLAVE.CODIGO = "CLAVDEV." & clave AndAlso x.IDSUBCLAVE IsNot Nothing AndAlso x.SUBCLAVE.CODIGO = "SUBCLAVDEV." & subclave AndAlso x.RETENCIONES = cuota AndAlso x.FECHA = fecha) Then
-                            Dim dev As New bdParlamento.DEVENGOS
-                            dev.FECHA = fecha
-                            ' First throws if no enumeration has this key code. The catch then
-                            ' skips the SaveChanges after the loop, so recipients saved during the
-                            ' loop stay and this run's payments are all lost.
-                            dev.IDCLAVE = (From x In bd.ENUMERACIONES Where x.CODIGO = "CLAVDEV." & clave).First.IDENUMERACION
-                            ' An empty subkey leaves IDSUBCLAVE unset.
-                            If subclave <> "" Then
-                                dev.IDSUBCLAVE = (From x In bd.ENUMERACIONES Where x.CODIGO = "SUBCLAVDEV." & subclave).First.IDENUMERACION
-                            End If
-                            dev.PERCEPCIONESINTEGRAS = base
-                            dev.RETENCIONES = cuota
-                            dev.EJERCICIO = ejercicioDevengo
-                            dev.MES = mes
-                            dev.CONCEPTO = concepto
-                            dev.ORIGENDATO = "SICALWIN"
-                            Perceptor.DEVENGOS.Add(dev)
-                            contDevengo += 1
-                        End If
-
-                    Next
-                    bd.SaveChanges()
+                    GestionDevengos.ImportaSicalwinPerceptores(bd, contPerceptor, contDevengo)
                     DXMessageBox.Show("Nº De perceptores incorporados: " & contPerceptor.ToString & " Nº de devengos incorporados: " & contDevengo.ToString)
                     ' Rebuilds the query so the grid shows the recipients added by the import.
                     EstableceDataContext(Nothing)
@@ -172,7 +104,7 @@ Public Class ucPerceptores
 
     End Sub
 
-    Public Function ObtieneCampoIndice() As String
+    Public Function ObtieneCampoIndice() As String Implements IApLineas.ObtieneCampoIndice
         Return "IDPERCEPTOR"
     End Function
 End Class

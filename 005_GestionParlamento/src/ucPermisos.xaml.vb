@@ -41,7 +41,7 @@ Public Class ucPermisos
     End Get
   End Property
 
-  Public Sub Nuevo()
+  Public Sub Nuevo() Implements IApLineas.Nuevo
     Dim uc As New ucPermiso
     ' The host window must be a dxwInicio; its grupodoc is passed to AbrirUcCL.
     Dim dx As dxwInicio = Window.GetWindow(Me)

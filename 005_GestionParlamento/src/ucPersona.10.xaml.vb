@@ -80,7 +80,7 @@ Partial Public Class ucPersona
                             ' Expects the hosting window to be a dxwInicio. Otherwise this line or
                             ' the next throws, and the catch below reports and logs it.
                             Dim vw As dxwInicio = Window.GetWindow(Me)
-                            Comun.AbrirUcL(per, vw.grupodoc, apCL.dcfg, apCL.dcn, apCL.dsc)
+                            Comun.AbrirUcL(per, vw.grupodoc, apCL.dcfg, apCL.dcn, apCL.dsc, "")
                         End If
                     End If
                 Catch ex As Exception

@@ -44,7 +44,7 @@ Public Partial Class ucPersona
     ''' Fills every lookup list of the person editor. Each query runs at once through ToList, so
     ''' every call goes back to the database and replaces the lists the combos hold.
     ''' </summary>
-    Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False)
+    Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements IApCabLin.EstableceOrigenDatosAuxiliares
 
         ''TABLA: ENUMERACIONES
         Dim SexoEnumeracion = From enumeracion In bd.ENUMERACIONES Where enumeracion.GRUPOSENUMERACIONES.GRUPO = "SEXO"

@@ -45,7 +45,7 @@ Partial Public Class ucPersona
 
 
     End Sub
-    Private Sub tvproductividad_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs)
+    Private Sub tvproductividad_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs) Handles tvproductividad.CellValueChanged
         Try
             ' A cleared cell leaves the monthly amount unchanged.
             If Not e.Value Is Nothing Then
@@ -111,12 +111,12 @@ Partial Public Class ucPersona
         End If
     End Sub
 
-    Private Sub tvIncidenciasLiquidaciones_InitNewRow(ByVal sender As Object, ByVal e As DevExpress.Xpf.Grid.InitNewRowEventArgs)
+    Private Sub tvIncidenciasLiquidaciones_InitNewRow(ByVal sender As Object, ByVal e As DevExpress.Xpf.Grid.InitNewRowEventArgs) Handles tvIncidenciasLiquidaciones.InitNewRow
         ' New incident rows created in this grid are marked as coming from a settlement.
         gcIncidenciasLiquidaciones.SetCellValue(e.RowHandle, "ESDELIQUIDACION", True)
     End Sub
 
-    Private Sub tvLegislaturas_InitNewRow(ByVal sender As Object, ByVal e As DevExpress.Xpf.Grid.InitNewRowEventArgs)
+    Private Sub tvLegislaturas_InitNewRow(ByVal sender As Object, ByVal e As DevExpress.Xpf.Grid.InitNewRowEventArgs) Handles tvLegislaturas.InitNewRow
         Dim pfi As PERSONAS = Me.DataContext
 
         ' The defaults come from the person's term with the highest NUMERO, because Last is taken
@@ -165,7 +165,7 @@ Partial Public Class ucPersona
             ' are checked and confirmed in two separate passes.
             If per.NOMINATRABAJADORCABECERA.Any(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And Not x.ESLIQUIDACIONDIPUTADO) Then
                 If DXMessageBox.Show("Atención, existen nóminas sin incidencias posteriores a la fecha de baja de esta persona. ¿Desea eliminar estas nóminas?", "Atención", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
-                    Dim sftp As New Renci.SshNet.SftpClient("192.168.41.5", 22, "sftpusuario", "<SFTP_PASSWORD>")
+                    Dim sftp As Renci.SshNet.SftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
                     ' Each SFTP operation is limited to one second.
                     sftp.OperationTimeout = TimeSpan.FromMilliseconds(1000)
                     sftp.Connect()
@@ -204,7 +204,7 @@ Partial Public Class ucPersona
             ' confirmation.
             If per.NOMINATRABAJADORCABECERA.Any(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And x.ESLIQUIDACIONDIPUTADO) Then
                 If DXMessageBox.Show("Atención, existen dietas sin incidencias posteriores a la fecha de baja de dietas de esta persona. ¿Desea eliminar estas dietas?", "Atención", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
-                    Dim sftp As New Renci.SshNet.SftpClient("192.168.41.5", 22, "sftpusuario", "<SFTP_PASSWORD>")
+                    Dim sftp As Renci.SshNet.SftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
                     sftp.OperationTimeout = TimeSpan.FromMilliseconds(1000)
                     sftp.Connect()
                     Dim elenco As List(Of NOMINATRABAJADORCABECERA) = per.NOMINATRABAJADORCABECERA.Where(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And x.ESLIQUIDACIONDIPUTADO).ToList

@@ -218,7 +218,7 @@ Partial Public Class ucPersona
         End Try
     End Sub
 
-    Private Sub tvPrestamos_InitNewRow(sender As Object, e As InitNewRowEventArgs)
+    Private Sub tvPrestamos_InitNewRow(sender As Object, e As InitNewRowEventArgs) Handles tvPrestamos.InitNewRow
         Dim vPersona As PERSONAS = CType(Me.DataContext, PERSONAS)
 
         ' Placeholder dates for a new loan, replaced once a start payroll and a number of months

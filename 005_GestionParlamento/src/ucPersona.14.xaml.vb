@@ -26,7 +26,7 @@ Partial Public Class ucPersona
     Inherits System.Windows.Controls.UserControl
     Implements zendaVex.IApCabLin
 
-    Private Sub tvAmortizaciones_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs)
+    Private Sub tvAmortizaciones_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs) Handles tvAmortizaciones.CellValueChanged
 
         Dim r As AMORTIZACIONESPRESTAMOS = e.Row
         Dim columnName As String = e.Column.FieldName.ToLower()
@@ -62,7 +62,7 @@ Partial Public Class ucPersona
                                 If a.CANTIDADAMORTIZADA = 0 Then
                                     ' An empty later instalment gets the loan amount split evenly
                                     ' over its months: 1200 over 12 gives 100.00.
-                                    a.CANTIDADAMORTIZADA = Math.Round(r.PRESTAMOS.IMPORTE / r.PRESTAMOS.MESES, 2, MidpointRounding.AwayFromZero)
+                                    a.CANTIDADAMORTIZADA = Math.Round(CDec(r.PRESTAMOS.IMPORTE / r.PRESTAMOS.MESES), 2, MidpointRounding.AwayFromZero)
                                 End If
                                 a.IMPORTEPAGOESPECIE = (saldoactual * r.INTERESBANCOESPAÑA / 100) / 12
                                 a.IMPORTEPAGOESPECIE = Math.Round(Decimal.Parse(a.IMPORTEPAGOESPECIE), 2, MidpointRounding.AwayFromZero)
@@ -140,11 +140,10 @@ Partial Public Class ucPersona
 
         o = gcAmortizacionesPrestamos.CurrentItem
 
-        If o.AMORTIZADO Then
+        If Not AccionesPersonas.EliminaAmortizacion(bd, o) Then
             DevExpress.Xpf.Core.DXMessageBox.Show("No se puede eliminar una amortización ya amortizada", "Atención")
         Else
             ' The row is removed from the context and the grid but not saved here.
-            bd.AMORTIZACIONESPRESTAMOS.DeleteObject(o)
             tvAmortizaciones.DeleteRow(tvAmortizaciones.FocusedRowHandle)
         End If
 

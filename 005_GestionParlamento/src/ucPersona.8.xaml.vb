@@ -213,7 +213,7 @@ Partial Public Class ucPersona
                 i.IMPORTE = totSegSoc
                 ' The line total is the amount times the quantity, rounded to cents. These totals
                 ' are summed into TOTALSEGURIDADSOCIAL.
-                i.TOTALDEDUCCIONES = Math.Round(i.IMPORTE * i.CANTIDAD, 2, MidpointRounding.AwayFromZero)
+                i.TOTALDEDUCCIONES = Math.Round(CDec(i.IMPORTE * i.CANTIDAD), 2, MidpointRounding.AwayFromZero)
                 tDeden = tDeden + i.TOTALDEDUCCIONES
             Next
             nom.TOTALSEGURIDADSOCIAL = tDeden

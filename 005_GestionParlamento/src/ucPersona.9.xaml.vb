@@ -84,50 +84,7 @@ Partial Public Class ucPersona
                     gcPrestamos.View.CommitEditing(True, False)
                     PR = gcPrestamos.GetFocusedRow()
                 End If
-                ' The plan starts from the loan's stored SALDO, not from IMPORTE.
-                Dim Saldo As Double = CDbl(PR.SALDO)
-                Dim AMOR As AMORTIZACIONESPRESTAMOS
-                Dim InteresBanco As Decimal = (From x In bd.ENUMERACIONES Where x.CODIGO = "NOM.PIBE").First.VALORNUMERICO1
-                Dim NOM As NOMINAS = (From n In bd.NOMINAS Where n.IDNOMINAS = PR.IDNOMINAINICIO).First
-                Dim AñoNomina As Integer = NOM.AÑO
-                Dim MesNomina As Integer = NOM.MES
-                ' Deletes from the context from the last index down, so a removal never shifts an
-                ' index still to visit. The collection is cleared afterwards.
-                Dim TAM = PR.AMORTIZACIONESPRESTAMOS.Count - 1
-                For c As Integer = TAM To 0 Step -1
-                    bd.AMORTIZACIONESPRESTAMOS.DeleteObject(PR.AMORTIZACIONESPRESTAMOS(c))
-                Next
-                PR.AMORTIZACIONESPRESTAMOS.Clear()
-                Dim Contador As Integer = PR.MESES
-                For mc = 1 To Contador
-                    AMOR = New AMORTIZACIONESPRESTAMOS
-                    AMOR.AMORTIZADO = False
-                    AMOR.AÑO = AñoNomina
-                    AMOR.MES = MesNomina
-                    AMOR.INTERESBANCOESPAÑA = InteresBanco
-                    ' Instalments are equal and rounded to cents. For IMPORTE 1000 over 3 months,
-                    ' each is 333.33, and the last takes what remains, 333.34.
-                    AMOR.CANTIDADAMORTIZADA = Math.Round(PR.IMPORTE / PR.MESES, 2, MidpointRounding.AwayFromZero)
-                    AMOR.INTERESBANCOESPAÑA = InteresBanco
-                    ' The last instalment is the remaining balance, so rounding differences end up
-                    ' there.
-                    If mc = PR.MESES Then AMOR.CANTIDADAMORTIZADA = Math.Round(Saldo, 2, MidpointRounding.AwayFromZero)
-                    ' Interest in kind is charged on the balance before this instalment. A balance
-                    ' of 1000 at 3 gives 1000*3/100/12 = 2.50.
-                    AMOR.IMPORTEPAGOESPECIE = Math.Round(Saldo * CDbl(InteresBanco) / 100 / 12, 2, MidpointRounding.AwayFromZero)
-                    ' Math.Max keeps the balance at zero when an instalment exceeds what is left
-                    ' of SALDO.
-                    Saldo = Math.Round(Math.Max(0, Saldo - CDbl(AMOR.CANTIDADAMORTIZADA.Value)), 2, MidpointRounding.AwayFromZero)
-                    ' The first instalment falls in the starting payroll's month. Month 12 rolls
-                    ' over to month 1 of the next year.
-                    MesNomina += 1
-                    If MesNomina > 12 Then
-                        AñoNomina += 1
-                        MesNomina = 1
-                    End If
-                    AMOR.SALDORESTANTE = Saldo
-                    PR.AMORTIZACIONESPRESTAMOS.Add(AMOR)
-                Next
+                AccionesPersonas.GeneraAmortizaciones(bd, PR)
             End If
         Catch ex As Exception
 
@@ -173,7 +130,7 @@ Partial Public Class ucPersona
                     Dim IDNOMINA As Integer = CType(CType(e, CellValueChangedEventArgs).Value, Integer)
                     Dim INCID As INCIDENCIAS = CType(CType(e, RowEventArgs).Row, INCIDENCIAS)
                     ' The incident's month and year always follow the chosen payroll.
-                    Dim NOM As NOMINAS = (From x In bd.NOMINAS Where x.IDNOMINAS = IDNOMINA).First
+                    Dim NOM As bdParlamento.NOMINAS = (From x In bd.NOMINAS Where x.IDNOMINAS = IDNOMINA).First
                     INCID.MESNOMINA = NOM.MES
                     INCID.AÑONOMINA = NOM.AÑO
             End Select

@@ -108,7 +108,6 @@ Partial Public Class ucPersona
     Friend WithEvents lblEmail As tsLayoutItem
     Friend WithEvents txtPuestoTrabajo As DevExpress.Xpf.Editors.TextEdit
     Friend WithEvents beCodigoPostalNotificaciones As DevExpress.Xpf.Editors.ButtonEdit
-    Friend WithEvents DXTabPersonal As DevExpress.Xpf.Core.DXTabControl
     Friend WithEvents tiNominas As DevExpress.Xpf.Core.DXTabItem
     Friend WithEvents gcNominas As tsGridControl
     ''' <summary>
@@ -167,30 +166,5 @@ Partial Public Class ucPersona
     Friend WithEvents lblNumeroAfiliacion2 As tsLayoutItem
     Friend WithEvents txtNumeroAfiliacion2 As DevExpress.Xpf.Editors.TextEdit
     Friend WithEvents lblCuentaBancaria As tsLayoutItem
-    Friend WithEvents gcDetalleIncidenciasLiquidaciones As DevExpress.Xpf.Grid.GridControl
-    Friend WithEvents tiAsistenciaSesiones As DevExpress.Xpf.Core.DXTabItem
-    Friend WithEvents gcAsistenciaASesiones As tsGridControl
-    Friend WithEvents tiIncidenciasLiquidaciones As DevExpress.Xpf.Core.DXTabItem
-    Friend WithEvents gcIncidenciasLiquidaciones As tsGridControl
-    Friend WithEvents tvIncidenciasLiquidaciones As DevExpress.Xpf.Grid.TableView
-    Friend WithEvents cbCodigoLiquidacion As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents cbConceptosIncidenciasLiquidacion As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents cbLiquidacionOrigen As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents tiTiposSesionesPertenece As DevExpress.Xpf.Core.DXTabItem
-    Friend WithEvents gcTiposSesiones As tsGridControl
-    Friend WithEvents cbTipoSesion As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents tiLegislaturas As DevExpress.Xpf.Core.DXTabItem
-    Friend WithEvents gcLegislaturas As tsGridControl
-    Friend WithEvents cbLegislatura As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents cbPartidoPolitico As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents tvLegislaturas As DevExpress.Xpf.Grid.TableView
-    Friend WithEvents tiOtrosDatosDiputados As DevExpress.Xpf.Core.DXTabItem
-    Friend WithEvents tiAsignacionTemporalCobrada As DevExpress.Xpf.Core.DXTabItem
-    Friend WithEvents gcAsignacionTemporalCobrada As tsGridControl
-    Friend WithEvents tvAsignacionTemporalCobrada As DevExpress.Xpf.Grid.TableView
-    Friend WithEvents tiPermisos As DevExpress.Xpf.Core.DXTabItem
-    Friend WithEvents gcExcepcionesPermisos As tsGridControl
-    Friend WithEvents cbDepartamentoPermisos As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
-    Friend WithEvents tvExcepcionesPermisos As DevExpress.Xpf.Grid.TableView
 
 End Class

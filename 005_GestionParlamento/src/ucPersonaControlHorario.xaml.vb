@@ -261,7 +261,7 @@ Partial Public Class ucPersonaControlHorario
     Private Sub btNuevaExcepcionIncidencia_ItemClick(sender As Object, e As ItemClickEventArgs)
         If apCL.Guardar(Nothing, Nothing, True, True) Then Exit Sub
         Dim persona As PERSONAS = Me.DataContext
-        Dim ei As New u
+        Dim ei As New ucAsistencia
         ei.IDPERSONA = persona.IDPERSONA
         AbrirUcCL(ei, CType(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing, apCL.dcfg, apCL.dcn, 0,
                   apCL.dsc, apCL.OtrosParametros, Nothing, True)
@@ -480,4 +480,20 @@ Partial Public Class ucPersonaControlHorario
 
     Private Sub gcTeletrabajo_DataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles gcTeletrabajo.DataContextChanged
     End Sub
+
+    ''' <summary>
+    ''' Custom summary of the overtime hours: the values (TimeSpan) are added and the total is shown as "hh:mm"
+    ''' (the grid has no sum of TimeSpans).
+    ''' </summary>
+    Private Sub gcHorasExtras_CustomSummary(sender As Object, e As DevExpress.Xpf.Grid.CustomSummaryEventArgs)
+        Select Case e.SummaryProcess
+            Case DevExpress.Xpf.Grid.CustomSummaryProcess.Start
+                e.TotalValue = TimeSpan.Zero
+            Case DevExpress.Xpf.Grid.CustomSummaryProcess.Calculate
+                If TypeOf e.FieldValue Is TimeSpan Then e.TotalValue = CType(e.TotalValue, TimeSpan) + CType(e.FieldValue, TimeSpan)
+            Case DevExpress.Xpf.Grid.CustomSummaryProcess.Finalize
+                e.TotalValue = norbeno.Extensiones.TimeSpanAHoraString(CType(e.TotalValue, TimeSpan))
+        End Select
+    End Sub
+
 End Class

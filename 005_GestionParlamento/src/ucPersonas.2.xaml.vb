@@ -47,7 +47,7 @@ Partial Public Class ucPersonas
             ' Monthly cap applied to the contribution base in column P.
             repartoanuat = tabla.First(Function(x) x.CODIGO = "NOM.TMXSS").VALORNUMERICO1
 
-            Dim Workbook As New Spreadsheet.Workbook
+            Dim Workbook As New DevExpress.Spreadsheet.Workbook
             Dim FormData As New Dictionary(Of String, String)
             Dim Formato As String
             ' Two decimals with a euro sign suffix.
@@ -223,24 +223,24 @@ Partial Public Class ucPersonas
                         Select Case pe.GRUPOFUNCIONARIODESCRIPCION
 
                             Case "A1", "I"
-                                importeAntig = importeAntig + Math.Round(reg.TRIPARA1 * 12 * proporcion, 2, MidpointRounding.AwayFromZero)
+                                importeAntig = importeAntig + Math.Round(CDec(reg.TRIPARA1 * 12 * proporcion), 2, MidpointRounding.AwayFromZero)
                                 importeAntig = importeAntig + reg.TRIADMA1X * MesCumplimiento
 
                             Case "A2", "II"
-                                importeAntig = importeAntig + Math.Round(reg.TRIPARA2 * 12 * proporcion, 2, MidpointRounding.AwayFromZero)
+                                importeAntig = importeAntig + Math.Round(CDec(reg.TRIPARA2 * 12 * proporcion), 2, MidpointRounding.AwayFromZero)
                                 importeAntig = importeAntig + reg.TRIADMA2X * MesCumplimiento
 
                             Case "C1", "III"
-                                importeAntig = importeAntig + Math.Round(reg.TRIPARC1 * 12 * proporcion, 2, MidpointRounding.AwayFromZero)
+                                importeAntig = importeAntig + Math.Round(CDec(reg.TRIPARC1 * 12 * proporcion), 2, MidpointRounding.AwayFromZero)
                                 importeAntig = importeAntig + reg.TRIADMC1X * MesCumplimiento
 
 
                             Case "C2", "IV"
-                                importeAntig = importeAntig + Math.Round(reg.TRIPARC2 * 12 * proporcion, 2, MidpointRounding.AwayFromZero)
+                                importeAntig = importeAntig + Math.Round(CDec(reg.TRIPARC2 * 12 * proporcion), 2, MidpointRounding.AwayFromZero)
                                 importeAntig = importeAntig + reg.TRIADMC2X * MesCumplimiento
 
                             Case "E", "V"
-                                importeAntig = importeAntig + Math.Round(reg.TRIPARE * 12 * proporcion, 2, MidpointRounding.AwayFromZero)
+                                importeAntig = importeAntig + Math.Round(CDec(reg.TRIPARE * 12 * proporcion), 2, MidpointRounding.AwayFromZero)
                                 importeAntig = importeAntig + reg.TRIADMEX * MesCumplimiento
 
                         End Select
@@ -360,8 +360,8 @@ Partial Public Class ucPersonas
                     ' rounded to cents per row. For example, 2 triennia with extra rates 30 and 20
                     ' add 20.00. Monthly differences are later multiplied by 12 and extra-pay
                     ' differences by 2.
-                    difSaldoAdm = difSaldoAdm + Math.Round((enHipoteticoAdm - enHipoteticoCompl) * dt.NUMEROTRIENIOS, 2, MidpointRounding.AwayFromZero)
-                    dificComp = dificComp + Math.Round((importeAdm - importeCompl) * dt.NUMEROTRIENIOS, 2, MidpointRounding.AwayFromZero)
+                    difSaldoAdm = difSaldoAdm + Math.Round(CDec((enHipoteticoAdm - enHipoteticoCompl) * dt.NUMEROTRIENIOS), 2, MidpointRounding.AwayFromZero)
+                    dificComp = dificComp + Math.Round(CDec((importeAdm - importeCompl) * dt.NUMEROTRIENIOS), 2, MidpointRounding.AwayFromZero)
                 Next
 
                 'L-Antigüedad = Conceptos pendientes + Diferencias Trienios PARL + Diferencia Trienios ADM

@@ -18,8 +18,7 @@ Partial Public Class ucPersonas
     Implements IApLineas
 
     Private cargado As Boolean
-    Private Property ApLineas As ApLineas
-    Private Sub ApLineas_Enlazar(Celda As EditGridCellData, Defecto As Boolean)
+    Private Sub ApLineas_Enlazar(Celda As EditGridCellData, Defecto As Boolean) Handles ApLineas.Enlazar
         ' The parameter text is matched in lower case, and "tarjetas" is tested before
         ' "controlhorario", so a parameter containing both opens the card screen.
         If ApLineas.OtrosParametros.ToLower.Contains("tarjetas") Then
@@ -122,7 +121,7 @@ Partial Public Class ucPersonas
             Me.DataContext = nl
         End If
     End Sub
-    Private Sub ApLineas_ImprimirPlantilla(sender As Object, e As ItemClickEventArgs, idPlantilla As Integer)
+    Private Sub ApLineas_ImprimirPlantilla(sender As Object, e As ItemClickEventArgs, idPlantilla As Integer) Handles ApLineas.ImprimirPlantilla
         Try
             ' Passing True means that, outside selection mode, every visible row is used rather
             ' than only the focused one.

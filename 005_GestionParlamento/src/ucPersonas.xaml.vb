@@ -18,7 +18,7 @@ Partial Public Class ucPersonas
 
     Dim bd As parlamentoEntities
 
-    Private Sub ApLineas_EjecutarAccion(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idAccion As Integer)
+    Private Sub ApLineas_EjecutarAccion(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idAccion As Integer) Handles ApLineas.EjecutarAccion
         Try
             Select Case idAccion
                 Case 1
@@ -35,7 +35,7 @@ Partial Public Class ucPersonas
                         Dim irpf = New Calculos.IRPF(lista, ApLineas.dcn.BasesDatos(0), d.FileName)
                         If irpf.Iniciar Then
                             DevExpress.Xpf.Core.DXMessageBox.Show("Se han regularizado " & lista.Count.ToString & " IRPF's", "Regularización IRPF", MessageBoxButton.OK)
-                            ListadoRegularizacionIrpf(Me, irpf.IRPFSGenerados, bd, ApLineas.GrupoDocumentos, dm.DockController)
+                            Informes.ListadoRegularizacionIrpf(Me, irpf.IRPFSGenerados, bd, ApLineas.GrupoDocumentos, dm.DockController)
                         End If
                     End If
 
@@ -51,81 +51,14 @@ Partial Public Class ucPersonas
                 Case 3
                     Dim d As New Microsoft.Win32.OpenFileDialog
                     If d.ShowDialog Then
-                        Dim stream As TextReader = File.OpenText(d.FileName)
-                        Dim str As String = ""
-                        Dim Val = ""
-                        Do
-                            str = stream.ReadLine()
-                            If Not str Is Nothing Then
-                                Dim values = str.Split(";")
-                                Val = values(0).Trim
-                                ' Both sides are trimmed, so padding in the stored NIF or in the
-                                ' file does not stop a match. Each line is "NIF;amount".
-                                If bd.PERSONAS.Any(Function(x) x.NIF.Trim = Val) Then
-                                    Dim persona = bd.PERSONAS.First(Function(x) x.NIF.Trim = Val)
-                                    persona.SEGUROACCIDENTE = Double.Parse(values(1))
-                                Else
-                                    ' An unknown NIF is only reported, and the rest of the file is
-                                    ' still read.
-                                    MessageBox.Show("PERSONA NO ENCONTRADA EN LA BD: " & Val)
-                                End If
-                            End If
-                        Loop Until str Is Nothing
+                        AccionesPersonas.ImportaSegurosAccidente(bd, d.FileName, Sub(v) MessageBox.Show("PERSONA NO ENCONTRADA EN LA BD: " & v))
                         DevExpress.Xpf.Core.DXMessageBox.Show("Se han incorporado los Seguros de accidente", 0)
-                        stream.Close()
-                        bd.SaveChanges()
                     End If
                 Case 4
                     Dim d As New Microsoft.Win32.OpenFileDialog
                     If d.ShowDialog Then
-                        Dim stream As TextReader = File.OpenText(d.FileName)
-                        Dim str As String = ""
-                        Dim Val = ""
-                        Do
-                            str = stream.ReadLine()
-                            If Not str Is Nothing Then
-                                ' Each line is "NIF;year;month;total". A value that does not parse
-                                ' throws out of the loop before SaveChanges is reached.
-                                Dim values = str.Split(";")
-                                Val = values(0).Trim
-                                ' Unlike the accident-insurance import, the NIF here is compared
-                                ' untrimmed. A stored NIF with padding is not matched, and the
-                                ' line is reported.
-                                If bd.PERSONAS.Any(Function(x) x.NIF = Val) Then
-                                    Dim persona = bd.PERSONAS.First(Function(x) x.NIF = Val)
-                                    ' A record for the same year and month is updated, so one file
-                                    ' line never adds a duplicate month.
-                                    If persona.PRODUCTIVIDAD.Count(Function(x) x.AÑO = values(1) And x.MES = values(2)) > 0 Then
-                                        Dim productividad = persona.PRODUCTIVIDAD.First(Function(x) x.AÑO = values(1) And x.MES = values(2))
-                                        productividad.AÑO = Integer.Parse(values(1))
-                                        productividad.MES = Integer.Parse(values(2))
-                                        productividad.IMPORTETOTAL = Double.Parse(values(3))
-                                        ' The monthly amount is one twelfth of the total. For
-                                        ' example, 1200 gives 100.
-                                        productividad.IMPORTEMES = productividad.IMPORTETOTAL / 12
-                                        ' An existing paid amount is kept, and only a null is set
-                                        ' to 0. A new record starts at 0.
-                                        If productividad.IMPORTEPAGADO Is Nothing Then
-                                            productividad.IMPORTEPAGADO = 0
-                                        End If
-
-                                    Else
-                                        Dim nueva As New PRODUCTIVIDAD
-                                        nueva.AÑO = Integer.Parse(values(1))
-                                        nueva.MES = Integer.Parse(values(2))
-                                        nueva.IMPORTETOTAL = Double.Parse(values(3))
-                                        nueva.IMPORTEMES = nueva.IMPORTETOTAL / 12
-                                        nueva.IMPORTEPAGADO = 0
-                                        persona.PRODUCTIVIDAD.Add(nueva)
-                                    End If
-                                Else
-                                    MessageBox.Show(Val)
-                                End If
-                            End If
-                        Loop Until str Is Nothing
+                        AccionesPersonas.ImportaProductividades(bd, d.FileName, Sub(v) MessageBox.Show(v))
                         DevExpress.Xpf.Core.DXMessageBox.Show("Se han incorporado productividades", 0)
-                        stream.Close()
-                        bd.SaveChanges()
                     End If
                 Case 5
                     Dim d As New Microsoft.Win32.OpenFileDialog
@@ -176,27 +109,7 @@ Partial Public Class ucPersonas
                     Dim d = ObtieneListaPersonas()
                     Dim wd As New dxwCausasRegularizacion(ApLineas.dcn)
                     If wd.ShowDialog() Then
-                        For Each persona In d
-                            Dim si = persona.SITUACIONACTUALIRPF
-                            si.CAUSAREGULARIZACION1 = False
-                            si.CAUSAREGULARIZACION2 = False
-                            si.CAUSAREGULARIZACION3 = False
-                            si.CAUSAREGULARIZACION4 = False
-                            si.CAUSAREGULARIZACION5 = False
-                            si.CAUSAREGULARIZACION6 = False
-                            si.CAUSAREGULARIZACION7 = False
-                            si.CAUSAREGULARIZACION8 = False
-                            si.CAUSAREGULARIZACION9 = False
-                            si.CAUSAREGULARIZACION10 = False
-                            si.CAUSAREGULARIZACION11 = False
-                            ' Exactly one cause stays set: all eleven flags are cleared first,
-                            ' then the one named "CAUSAREGULARIZACION" plus VALORALFABETICO1 of
-                            ' the chosen cause is set, for example "3" sets CAUSAREGULARIZACION3.
-                            ' If no property has that name, GetProperty returns Nothing and the
-                            ' call throws before SaveChanges.
-                            si.GetType.GetProperty("CAUSAREGULARIZACION" & wd.Causa.VALORALFABETICO1).SetValue(si, True)
-                        Next
-                        bd.SaveChanges()
+                        AccionesPersonas.EstableceCausaRegularizacion(bd, d, wd.Causa)
                     End If
 
                 Case 7

@@ -26,7 +26,7 @@ Public Class ucPicadas : Implements IApLineas
             Case "idpicada"
                 Dim idPicada As Integer = CType(Celda.RowData.Row, PICADAS).IDPICADA
                 Dim newuc = New ucPicada
-                Dim win As dxwInicio = Window.GetWindow(Me)
+                Dim win As dxwInicio = System.Windows.Window.GetWindow(Me)
                 AbrirUcCL(newuc, win.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, idPicada, True)
 
         End Select
@@ -51,7 +51,7 @@ Public Class ucPicadas : Implements IApLineas
         Try
             If Not Background Then
                 ' Reuses a splash that is already showing rather than opening a second one.
-                If Not DevExpress.Xpf.Core.DXSplashScreen.IsActive Then DevExpress.Xpf.Core.DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)(StartupLocation:=WindowStartupLocation.CenterScreen)
+                If Not DevExpress.Xpf.Core.DXSplashScreen.IsActive Then DevExpress.Xpf.Core.DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)(StartupLocation:=System.Windows.WindowStartupLocation.CenterScreen)
                 DevExpress.Xpf.Core.DXSplashScreen.SetState("Obteniendo picadas...")
             End If
             Dim l As New List(Of PICADAS)
@@ -120,7 +120,7 @@ Public Class ucPicadas : Implements IApLineas
     Sub Nuevo() Implements IApLineas.Nuevo
 
         Dim newuc = New ucPicada
-        Dim win As dxwInicio = Window.GetWindow(Me)
+        Dim win As dxwInicio = System.Windows.Window.GetWindow(Me)
         ' Passing Nothing instead of an id opens the entry tab empty, for a new entry.
         AbrirUcCL(newuc, win.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
 
@@ -154,7 +154,7 @@ Public Class ucPicadas : Implements IApLineas
         Return "IDPICADA"
     End Function
 
-    Private Sub uc_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+    Private Sub uc_Unloaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Unloaded
         Try
             bd.Connection.Close()
         Catch ex As Exception

@@ -60,7 +60,6 @@ Public Class ucRegularizacionNomina
         apCL.ContenedorCL.btNuevo.IsVisible = False
         apCL.ContenedorCL.siEstado.IsVisible = False
 
-
         Dim btRegularizar As New BarButtonItem
         btRegularizar.Name = "btRegularizar"
         btRegularizar.Glyph = New Windows.Media.Imaging.BitmapImage(New Uri("pack://application:,,,/DevExpress.Images.v23.2;component/GrayScaleImages/Arrows/Next_16x16.png"))
@@ -102,7 +101,6 @@ Public Class ucRegularizacionNomina
             Dim idConceptoReduccionCuota As Integer = bd.CONCEPTOSGENERALES.First(Function(X) X.NOMBRE = "PREECOITACOM").IDCONCEPTOSGENERALES
             Dim idConceptoReduccionCuotaTelevenda As Integer = bd.CONCEPTOSGENERALES.First(Function(X) X.NOMBRE = "PREPORDIRREENIT").IDCONCEPTOSGENERALES
 
-
             Dim TotalCabeceraPar As Double = 0
             Dim TotalCabeceraImpar As Double = 0
             Dim TotalLineasPar As Double = 0
@@ -122,7 +120,6 @@ Public Class ucRegularizacionNomina
                 numMesDevengoOrigen = .MES
                 numAnyoDevengoOrigen = .AÑO
             End With
-
 
             ' ''Luego procedo a borrar las incidencias creadas previamente por la regularización
             Dim incidenciasExistentes = bd.INCIDENCIAS.Where(Function(na) (na.IDNOMINA = IDNominaDestino And na.IDNOMINAORIGEN = IDNominaOrigen)).ToList
@@ -167,7 +164,6 @@ Public Class ucRegularizacionNomina
                         importeCierre = listaCierre.First.NOMINATRABAJADORLINEA.Where(Function(x) x.CONCEPTOSGENERALES.TIPO = "CM").Sum(Function(x) x.TOTALDEDUCCIONES)
                     End If
 
-
                     Dim incSS As Boolean = (importeCierre <> importeMensualidad) And listaCierre.Count > 0 And listaCierre.First.TOTALDEVENGADO > 0
                     ' Or does not short-circuit in Visual Basic, so every operand here is
                     ' evaluated, including the ones on listaCierre.First.
@@ -199,7 +195,6 @@ Public Class ucRegularizacionNomina
                         bd.INCIDENCIAS.AddObject(inca)
                         listaincidencias.Add(inca)
                     End If
-
 
                     'comprobamos si en la nómina de devengo de cierre hay periodos, en caso de que no haya miramos si en la nómina de abono sí que los hay porque puede ser un trabajador reincorporado y en la nómina de devengo no hay periodos.
                     Dim incConceptosPeriodos As Boolean = (listaCierre.First.TOTALDEVENGADO > 0) And (cabE.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Enfermedad")) Or cabE.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Accidente")) Or listaCierre.First.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Enfermedad")) Or listaCierre.First.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Accidente")))
@@ -493,7 +488,6 @@ Public Class ucRegularizacionNomina
                             End If
                         End If
 
-
                     End If
 
                 End If
@@ -535,7 +529,6 @@ Public Class ucRegularizacionNomina
         cbNominaDestino.ItemsSource = listaNominasConsulta
         ' An empty list clears the grid until a regularisation is run.
         gcIncidencias.ItemsSource = New List(Of INCIDENCIAS)
-
 
         Return Nothing
     End Function

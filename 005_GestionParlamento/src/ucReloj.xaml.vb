@@ -19,7 +19,7 @@ Public Class ucReloj
         Try
             ' Only re-encrypt when the password column itself changed, so a stored value is not
             ' encrypted a second time when other fields of the account are edited.
-            For Each ose As Data.Objects.ObjectStateEntry In bdr.ObjectStateManager.GetObjectStateEntries(Data.EntityState.Modified).Where(Function(x) x.EntitySet.Name.ToLower = "cuentascorreo")
+            For Each ose As System.Data.Entity.Core.Objects.ObjectStateEntry In bdr.ObjectStateManager.GetObjectStateEntries(System.Data.Entity.EntityState.Modified).Where(Function(x) x.EntitySet.Name.ToLower = "cuentascorreo")
                 If ose.GetModifiedProperties.Contains("PasswordEnc") Then
                     With CType(ose.Entity, bdReloj.cuentascorreo)
                         .PasswordEnc = norbeno.crypt.FEncS(.PasswordEnc, "[AN]", "[AN]", 829372712L)
@@ -28,7 +28,7 @@ Public Class ucReloj
             Next
             ' New accounts always hold the typed password, so every added row is encrypted with
             ' the same arguments as edited rows.
-            For Each ose As Data.Objects.ObjectStateEntry In bdr.ObjectStateManager.GetObjectStateEntries(Data.EntityState.Added).Where(Function(x) x.EntitySet.Name.ToLower = "cuentascorreo")
+            For Each ose As System.Data.Entity.Core.Objects.ObjectStateEntry In bdr.ObjectStateManager.GetObjectStateEntries(System.Data.Entity.EntityState.Added).Where(Function(x) x.EntitySet.Name.ToLower = "cuentascorreo")
                 With CType(ose.Entity, bdReloj.cuentascorreo)
                     .PasswordEnc = norbeno.crypt.FEncS(.PasswordEnc, "[AN]", "[AN]", 829372712L)
                 End With
@@ -64,27 +64,7 @@ Public Class ucReloj
                             End If
                             DXSplashScreen.Show(Of SplashScreenJalberen)(WindowStartupLocation.CenterScreen)
                             DXSplashScreen.SetState("Conectando a servidor ...")
-                            ' These deletes run straight against the clock database, outside
-                            ' SaveChanges. They stay done even if the reload below fails partway.
-                            bdr.ExecuteStoreCommand("DELETE FROM tarjetas")
-                            bdr.ExecuteStoreCommand("DELETE FROM personas")
-                            bdr.ExecuteStoreCommand("DELETE FROM incidencias")
-
-                            ' The clock is rebuilt from the main database: every person, then
-                            ' master cards, then clock incidents only.
-                            Dim personas = bd.PERSONAS.ToList
-                            For Each p As bdParlamento.PERSONAS In personas
-                                Comun.AlmacenaPersonasTarjetas(bd, p, bdr)
-                            Next
-
-                            For Each r As bdParlamento.TARJETAS In (From x As bdParlamento.TARJETAS In bd.TARJETAS Where x.ESMAESTRA).ToList
-                                Comun.AlmacenaTarjetaMaestra(bd, r, bdr)
-                            Next
-
-                            Dim incidencias = bd.INCIDENCIASCONTROLHORARIO.Where(Function(x) x.ESINCIDENCIADERELOJ).ToList
-                            For Each i As bdParlamento.INCIDENCIASCONTROLHORARIO In incidencias
-                                Comun.AlmacenaIncidencias(bd, i, bdr)
-                            Next
+                            Comun.ReseteaReloj(bd, bdr)
 
                             ' Reconnect so the grids show the freshly loaded rows.
                             ConectarReloj(CType(apCL.DataContext, bdParlamento.RELOJES))

@@ -23,14 +23,6 @@ Partial Public Class ucResumenNominaAnual
     Private WithEvents apLineas As ApLineas
     Friend _idNomina As Integer
 
-    Friend WithEvents contenido As System.Windows.Controls.Grid
-    Friend WithEvents lgFiltro As Global.DevExpress.Xpf.LayoutControl.LayoutGroup
-    Friend WithEvents cbTipoNomina As Global.DevExpress.Xpf.Editors.ComboBoxEdit
-    Friend WithEvents teAño As Global.DevExpress.Xpf.Editors.TextEdit
-    Friend WithEvents teMesIni As Global.DevExpress.Xpf.Editors.TextEdit
-    Friend WithEvents teMesFin As Global.DevExpress.Xpf.Editors.TextEdit
-    Friend WithEvents gcTipo As Global.zendaVex.tsGridControl
-    Friend WithEvents tvTipo As Global.DevExpress.Xpf.Grid.TableView
 
     Public ReadOnly Property NombreTablaBase As String Implements IApLineas.NombreTablaBase
         Get

@@ -15,6 +15,8 @@ Partial Public Class ucRetribuciones100x100fondo
     ''' ordered by surname and name, saves the workbook and opens it.
     ''' </summary>
     Private Shared Sub RetribucionesTotales2017(bd As bdParlamento.parlamentoEntities, año As Integer)
+        ' Reference dates of the year (for 2017: 1 July 2017, 1 January 2018, 30 June 2018), so 2018 and later reuse this routine.
+        Dim dJulio As New Date(año, 7, 1), dEnero As New Date(año + 1, 1, 1), dJunio As New Date(año + 1, 6, 30)
         Dim ff As Boolean
 
         Try
@@ -36,7 +38,7 @@ Partial Public Class ucRetribuciones100x100fondo
 
             ' Every seniority rate comes from the payroll values row starting 1 January 2018,
             ' whatever año is passed in.
-            pb = bd.VALORESNOMINA.First(Function(x) x.FECHAINCIO = New Date(2018, 1, 1))
+            pb = bd.VALORESNOMINA.First(Function(x) x.FECHAINCIO = dEnero)
 
             pe = New Workbook()
 
@@ -106,18 +108,18 @@ Partial Public Class ucRetribuciones100x100fondo
                 ' exactly 1 January 2018, then any start from 1 July 2017 to 30 June 2018. Failing
                 ' those, any post in the whole table of the same type as the person's last post
                 ' that starts 1 July 2017. ff ends True only if a post was found.
-                ff = persona.PUESTOSTRABAJO.Any(Function(x) CDate(x.FECHAINICIO) = #7/1/2017#)
+                ff = persona.PUESTOSTRABAJO.Any(Function(x) CDate(x.FECHAINICIO) = dJulio)
 
                 If ff = True Then
-                    pc = persona.PUESTOSTRABAJO.First(Function(x) CDate(x.FECHAINICIO) = #7/1/2017#)
+                    pc = persona.PUESTOSTRABAJO.First(Function(x) CDate(x.FECHAINICIO) = dJulio)
                 Else
-                    ff = persona.PUESTOSTRABAJO.Any(Function(x) CDate(x.FECHAINICIO) = #1/1/2018#)
+                    ff = persona.PUESTOSTRABAJO.Any(Function(x) CDate(x.FECHAINICIO) = dEnero)
                     If ff Then
-                        pc = persona.PUESTOSTRABAJO.First(Function(x) CDate(x.FECHAINICIO) = #1/1/2018#)
+                        pc = persona.PUESTOSTRABAJO.First(Function(x) CDate(x.FECHAINICIO) = dEnero)
                     Else
-                        ff = persona.PUESTOSTRABAJO.Any(Function(x) CDate(x.FECHAINICIO) >= #7/1/2017# AndAlso CDate(x.FECHAINICIO) <= #6/30/2018#)
+                        ff = persona.PUESTOSTRABAJO.Any(Function(x) CDate(x.FECHAINICIO) >= dJulio AndAlso CDate(x.FECHAINICIO) <= dJunio)
                         If ff Then
-                            pc = persona.PUESTOSTRABAJO.First(Function(x) CDate(x.FECHAINICIO) >= #7/1/2017# AndAlso CDate(x.FECHAINICIO) <= #6/30/2018#)
+                            pc = persona.PUESTOSTRABAJO.First(Function(x) CDate(x.FECHAINICIO) >= dJulio AndAlso CDate(x.FECHAINICIO) <= dJunio)
                         Else
                             Dim idpt As Integer?
 
@@ -125,10 +127,10 @@ Partial Public Class ucRetribuciones100x100fondo
                             ' whole report through the Catch.
                             idpt = persona.PUESTOSTRABAJO.Last.IDTIPOPUESTOTRABAJO
 
-                            ff = bd.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO = New Date(2017, 7, 1) And x.IDTIPOPUESTOTRABAJO = idpt)
+                            ff = bd.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO = dJulio And x.IDTIPOPUESTOTRABAJO = idpt)
 
                             If ff Then
-                                pc = bd.PUESTOSTRABAJO.First(Function(x) x.FECHAINICIO = New Date(2017, 7, 1) And x.IDTIPOPUESTOTRABAJO = idpt)
+                                pc = bd.PUESTOSTRABAJO.First(Function(x) x.FECHAINICIO = dJulio And x.IDTIPOPUESTOTRABAJO = idpt)
                             End If
                         End If
                     End If

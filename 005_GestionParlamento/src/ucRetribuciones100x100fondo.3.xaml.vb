@@ -3,7 +3,6 @@ Partial Public Class ucRetribuciones100x100fondo
     Implements zendaVex.IApLineas
 
 #Region "Controles"
-    Private _contentLoaded As Boolean
 #End Region
 
 End Class

@@ -20,11 +20,6 @@ Partial Public Class ucRetribuciones100x100fondo
     Private bd As bdParlamento.parlamentoEntities
 
     Friend _idNomina As Integer
-    Friend WithEvents contenido As System.Windows.Controls.Grid
-    Friend WithEvents lgFiltro As DevExpress.Xpf.LayoutControl.LayoutGroup
-    Friend WithEvents teAño As DevExpress.Xpf.Editors.TextEdit
-    Friend WithEvents gcTipo As zendaVex.tsGridControl
-    Friend WithEvents tvTipo As DevExpress.Xpf.Grid.TableView
 
 #Region "Implementación IApLineas"
 

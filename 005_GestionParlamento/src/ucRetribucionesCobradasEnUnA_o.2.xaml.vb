@@ -32,6 +32,8 @@ Partial Public Class ucRetribucionesCobradasEnUnAño
     ''' again.
     ''' </summary>
     Private Shared Sub RetribucionesTotales2017(bd As bdParlamento.parlamentoEntities, año As Integer)
+        ' Reference dates of the year (for 2017: 1 July 2017, 1 January 2018, 30 June 2018), so 2018 and later reuse this routine.
+        Dim dJulio As New Date(año, 7, 1), dEnero As New Date(año + 1, 1, 1), dJunio As New Date(año + 1, 6, 30)
 
         Try
 
@@ -51,7 +53,7 @@ Partial Public Class ucRetribucionesCobradasEnUnAño
 
             ' Every seniority rate below comes from this single row, whatever año is. First throws
             ' if the row is missing, which ends the whole report.
-            Dim valoresinicioanual As bdParlamento.VALORESNOMINA = (From x In bd.VALORESNOMINA Where x.FECHAINCIO = New Date(2018, 1, 1)).First
+            Dim valoresinicioanual As bdParlamento.VALORESNOMINA = (From x In bd.VALORESNOMINA Where x.FECHAINCIO = dEnero).First
 
             Dim oExcel As New Workbook
             ' This is a number format with thousands separators, two decimals and a euro sign. It
@@ -119,19 +121,19 @@ Partial Public Class ucRetribucionesCobradasEnUnAño
                 ' any position in the database with the same type as this person's last one that
                 ' starts 1 Jul 2017. These dates do not follow año. When none is found, esiae
                 ' stays False and G, I, J and K are written as 0.
-                esiae = coordinador.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO = New Date(2017, 7, 1))
+                esiae = coordinador.PUESTOSTRABAJO.Any(Function(x) x.FECHAINICIO = dJulio)
                 Dim gtb As bdParlamento.PUESTOSTRABAJO
 
                 If esiae Then
-                    gtb = (From x In coordinador.PUESTOSTRABAJO Where x.FECHAINICIO = New Date(2017, 7, 1)).First
+                    gtb = (From x In coordinador.PUESTOSTRABAJO Where x.FECHAINICIO = dJulio).First
                 Else
-                    esiae = (From x In coordinador.PUESTOSTRABAJO Where x.FECHAINICIO = New Date(2018, 1, 1)).Any
+                    esiae = (From x In coordinador.PUESTOSTRABAJO Where x.FECHAINICIO = dEnero).Any
                     If esiae Then
-                        gtb = (From x In coordinador.PUESTOSTRABAJO Where x.FECHAINICIO = New Date(2018, 1, 1)).First
+                        gtb = (From x In coordinador.PUESTOSTRABAJO Where x.FECHAINICIO = dEnero).First
                     Else
-                        esiae = (From x In coordinador.PUESTOSTRABAJO Where (x.FECHAINICIO >= New Date(2017, 7, 1) And x.FECHAINICIO <= New Date(2018, 6, 30))).Any
+                        esiae = (From x In coordinador.PUESTOSTRABAJO Where (x.FECHAINICIO >= dJulio And x.FECHAINICIO <= dJunio)).Any
                         If esiae Then
-                            gtb = (From x In coordinador.PUESTOSTRABAJO Where (x.FECHAINICIO >= New Date(2017, 7, 1) And x.FECHAINICIO <= New Date(2018, 6, 30))).First
+                            gtb = (From x In coordinador.PUESTOSTRABAJO Where (x.FECHAINICIO >= dJulio And x.FECHAINICIO <= dJunio)).First
                         Else
 
                             Dim idsituacion As Integer
@@ -139,11 +141,11 @@ Partial Public Class ucRetribucionesCobradasEnUnAño
                             ' report.
                             idsituacion = coordinador.PUESTOSTRABAJO.Last.IDTIPOPUESTOTRABAJO
 
-                            esiae = (From x In bd.PUESTOSTRABAJO Where x.FECHAINICIO = New Date(2017, 7, 1) And x.IDTIPOPUESTOTRABAJO = idsituacion).Any
+                            esiae = (From x In bd.PUESTOSTRABAJO Where x.FECHAINICIO = dJulio And x.IDTIPOPUESTOTRABAJO = idsituacion).Any
                             If esiae Then
                                 ' This searches every row of PUESTOSTRABAJO, not only this
                                 ' person's positions.
-                                gtb = (From x In bd.PUESTOSTRABAJO Where x.FECHAINICIO = New Date(2017, 7, 1) And x.IDTIPOPUESTOTRABAJO = idsituacion).First
+                                gtb = (From x In bd.PUESTOSTRABAJO Where x.FECHAINICIO = dJulio And x.IDTIPOPUESTOTRABAJO = idsituacion).First
                             End If
                         End If
                     End If

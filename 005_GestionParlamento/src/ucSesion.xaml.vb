@@ -27,26 +27,7 @@ Public Class ucSesion
                     diputadosssesion.TipoSesion = oSesion.IDTIPO.Value
                     diputadosssesion.Asistentes = oSesion.ASISTENCIASSESIONES.ToList
                     If diputadosssesion.ShowDialog Then
-                        ' Counts down so that, if deleting an attendee also drops it from the
-                        ' collection, the entries still to visit keep their index.
-                        For j As Integer = oSesion.ASISTENCIASSESIONES.Count - 1 To 0 Step -1
-                            Dim x = oSesion.ASISTENCIASSESIONES(j)
-                            ' Attendees the dialog no longer lists are deleted from the context;
-                            ' saving is left to the surrounding screen.
-                            If Not diputadosssesion.lp.Any(Function(p) p.IDPERSONA = x.IDPERSONA) Then
-                                bd.ASISTENCIASSESIONES.DeleteObject(x)
-                            End If
-                        Next
-
-                        For Each persona In diputadosssesion.lp
-                            ' Only deputies not already attending get a new row, so existing rows
-                            ' are kept and none is added twice.
-                            If Not oSesion.ASISTENCIASSESIONES.Any(Function(x) x.IDPERSONA = persona.IDPERSONA) Then
-                                oSesion.ASISTENCIASSESIONES.Add(New ASISTENCIASSESIONES() With {
-                                    .PERSONAS = bd.PERSONAS.First(Function(x) x.IDPERSONA = persona.IDPERSONA)
-                                })
-                            End If
-                        Next
+                        GestionSesiones.ActualizaAsistentes(bd, oSesion, diputadosssesion.lp)
                     End If
 
                 Else

@@ -82,7 +82,7 @@ Public Class ucSesiones
 
     'Fin----------------------------------------------------------------------------------------------------------------
 
-    Public Function ObtieneCampoIndice() As String
+    Public Function ObtieneCampoIndice() As String Implements IApLineas.ObtieneCampoIndice
         Return "IDSESION"
     End Function
 

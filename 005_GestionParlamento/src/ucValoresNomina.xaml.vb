@@ -54,7 +54,7 @@ Public Class ucValoresNomina
         ' The hosting window must be dxwInicio or the cast throws. No index is passed, so the
         ' editor opens a new record.
         Dim dx = DirectCast(Window.GetWindow(Me), dxwInicio)
-        Comun.AbrirUcCL(uc, dx.grupodoc, , ApLineas.dcfg, ApLineas.dcn, , ApLineas.dsc, ApLineas.OtrosParametros)
+        Comun.AbrirUcCL(uc, dx.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing)
     End Sub
 
     Public Sub EstableceApLin(ApLin As ApLineas) Implements IApLineas.EstableceApLin
@@ -82,7 +82,7 @@ Public Class ucValoresNomina
         Dim idvalnomina As Integer = Me.gc.SelectedItems(0).IDVALNOMINA
         Dim uc As New ucValorNomina
         Dim dx = DirectCast(Window.GetWindow(Me), dxwInicio)
-        Comun.AbrirUcCL(uc, dx.grupodoc, , ApLineas.dcfg, ApLineas.dcn, , ApLineas.dsc, ApLineas.OtrosParametros, idvalnomina)
+        Comun.AbrirUcCL(uc, dx.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, idvalnomina)
     End Sub
 
     Public Function ObtieneCampoIndice() As String Implements IApLineas.ObtieneCampoIndice

@@ -13,7 +13,6 @@ Imports DevExpress.Xpf.NavBar
 Imports bdParlamento
 Imports zendaVex
 
-
 Public Class ucVuelcaProductividad
     Implements IApCabLin
 
@@ -181,7 +180,5 @@ Public Class ucVuelcaProductividad
             DXMessageBox.Show(ex.Message, "Error")
         End Try
     End Sub
-
-
 
 End Class

@@ -16,11 +16,6 @@ Partial Public Class ucRetribucionesCobradasEnUnAño
 
 #Region "Declaraciones"
 
-    Friend WithEvents contenido As System.Windows.Controls.Grid
-    Friend WithEvents lgFiltro As DevExpress.Xpf.LayoutControl.LayoutGroup
-    Friend WithEvents teAño As DevExpress.Xpf.Editors.TextEdit
-    Friend WithEvents gcTipo As zendaVex.tsGridControl
-    Friend WithEvents tvTipo As DevExpress.Xpf.Grid.TableView
 
 #End Region
 

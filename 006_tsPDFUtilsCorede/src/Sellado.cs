@@ -36,7 +36,8 @@ namespace tsPDFUtilsCore_de
             INFERIOR_IZQUIERDA = 0,
             INFERIOR_DERECHA = 1,
             SUPERIOR_IZQUIERDA = 2,
-            SUPERIOR_DERECHA = 3
+            SUPERIOR_DERECHA = 3,
+            InferiorIzquierdaVisor = 4 // bottom-left corner as the viewer shows a page turned by its /Rotate
         }
 
         /// <summary>
@@ -78,7 +79,8 @@ namespace tsPDFUtilsCore_de
         {
             NORMAL,
             NUMERO_PAGINA,
-            NUMERO_PAGINA_TOTAL_PAGINAS
+            NUMERO_PAGINA_TOTAL_PAGINAS,
+            Subrayado // underlined text
         }
 
         #endregion
@@ -244,6 +246,7 @@ namespace tsPDFUtilsCore_de
                             canvas.SetFontSize(TextosAInsertar[j].TamañoFuente);
                             canvas.SetFontColor(new DeviceRgb(TextosAInsertar[j].Color.R, TextosAInsertar[j].Color.G, TextosAInsertar[j].Color.B));
 
+                            if (TextosAInsertar[j].TipoTexto == TipoTextoEnum.Subrayado) canvas.SetUnderline();
                             switch (TextosAInsertar[j].TipoTexto)
                             {
 
@@ -261,8 +264,8 @@ namespace tsPDFUtilsCore_de
 
                             }
                             canvas.ShowTextAligned(TextosAInsertar[j].Texto, calcularDistanciaX((int)TextosAInsertar[j].EsquinaReferencia,
-                               tamanoPagina, TextosAInsertar[j].DistanciaDesdeX), calcularDistanciaY((int)TextosAInsertar[j].EsquinaReferencia,
-                               tamanoPagina, TextosAInsertar[j].DistanciaDesdeY), devolverAlineamiento((int)TextosAInsertar[j].Alineamiento),
+                               tamanoPagina, TextosAInsertar[j].DistanciaDesdeX, page.GetRotation(), TextosAInsertar[j].DistanciaDesdeY), calcularDistanciaY((int)TextosAInsertar[j].EsquinaReferencia,
+                               tamanoPagina, TextosAInsertar[j].DistanciaDesdeY, page.GetRotation(), TextosAInsertar[j].DistanciaDesdeX), devolverAlineamiento((int)TextosAInsertar[j].Alineamiento),
                                TextosAInsertar[j].AnguloRotacion * 0.017453f);
 
                             pdfCanvas.EndText();
@@ -293,8 +296,8 @@ namespace tsPDFUtilsCore_de
                              // ScaleToFit keeps the aspect ratio inside an EscalaHorizontal by
                              // EscalaVertical box, in PDF points.
                              canvas.Add(imagenInsertar.ScaleToFit(ImagenesAInsertar[j].EscalaHorizontal, ImagenesAInsertar[j].EscalaVertical).SetFixedPosition(calcularDistanciaX((int)ImagenesAInsertar[j].EsquinaReferencia,
-                                tamanoPagina, ImagenesAInsertar[j].CoordenadaX), calcularDistanciaY((int)ImagenesAInsertar[j].EsquinaReferencia, tamanoPagina,
-                                ImagenesAInsertar[j].CoordenadaY)).SetRotationAngle((ImagenesAInsertar[j].AnguloRotacion * 0.017453f)));
+                                tamanoPagina, ImagenesAInsertar[j].CoordenadaX, page.GetRotation(), ImagenesAInsertar[j].CoordenadaY), calcularDistanciaY((int)ImagenesAInsertar[j].EsquinaReferencia, tamanoPagina,
+                                ImagenesAInsertar[j].CoordenadaY, page.GetRotation(), ImagenesAInsertar[j].CoordenadaX)).SetRotationAngle(((ImagenesAInsertar[j].AnguloRotacion + (ImagenesAInsertar[j].EsquinaReferencia == EsquinaEnum.InferiorIzquierdaVisor ? page.GetRotation() : 0)) * 0.017453f)));
                             pdfCanvas.EndText();
                         }
                      
@@ -368,7 +371,7 @@ namespace tsPDFUtilsCore_de
         /// <param name="tamañoPagina"></param>
         /// <param name="coordenada"></param>
         /// <returns></returns>
-        private static float calcularDistanciaX(int esquina, Rectangle tamañoPagina, float coordenada)
+        private static float calcularDistanciaX(int esquina, Rectangle tamañoPagina, float coordenada, int rotacion = 0, float otra = 0)
         {
             float distanciaDesdeX = 0;
             // The enum is matched by its integer value, so the numbers given to EsquinaEnum
@@ -386,6 +389,9 @@ namespace tsPDFUtilsCore_de
                     break;
                 case (int)EsquinaEnum.SUPERIOR_DERECHA:
                     distanciaDesdeX = tamañoPagina.GetWidth() - coordenada;
+                    break;
+                case (int)EsquinaEnum.InferiorIzquierdaVisor: // coordenada, otra: viewer's x, y; tamañoPagina as shown
+                    distanciaDesdeX = rotacion == 90 ? tamañoPagina.GetHeight() - otra : rotacion == 180 ? tamañoPagina.GetWidth() - coordenada : rotacion == 270 ? otra : coordenada;
                     break;
             }
 
@@ -447,7 +453,7 @@ namespace tsPDFUtilsCore_de
         /// <param name="tamañoPagina"></param>
         /// <param name="coordenada"></param>
         /// <returns></returns>
-        private static float calcularDistanciaY(int esquina, Rectangle tamañoPagina, float coordenada)
+        private static float calcularDistanciaY(int esquina, Rectangle tamañoPagina, float coordenada, int rotacion = 0, float otra = 0)
         {
             float distanciaDesdeY = 0;
 
@@ -464,6 +470,9 @@ namespace tsPDFUtilsCore_de
                     break;
                 case (int)EsquinaEnum.SUPERIOR_DERECHA:
                     distanciaDesdeY = (float)tamañoPagina.GetHeight() - coordenada;
+                    break;
+                case (int)EsquinaEnum.InferiorIzquierdaVisor: // coordenada, otra: viewer's y, x
+                    distanciaDesdeY = rotacion == 90 ? otra : rotacion == 180 ? tamañoPagina.GetHeight() - coordenada : rotacion == 270 ? tamañoPagina.GetWidth() - otra : coordenada;
                     break;
             }
 

@@ -110,4 +110,57 @@ public class SelladoTests
         Assert.Equal("dos", devolverDatos("uno dos tres", 2));
         Assert.Equal("", devolverDatos("uno dos tres", 4));
     }
+    // InferiorIzquierdaVisor: on a page shown turned by /Rotate 90 the QR goes at (80, 32) from the corner the viewer
+    // sees at the bottom left (user space x = 595 - 32, y = 80), turned with the page so it reads upright.
+    [Fact]
+    public void QrEnLaEsquinaInferiorIzquierdaQueVeElLectorDeUnaPaginaGirada()
+    {
+        string dir = Path.Combine(Path.GetTempPath(), "sellado" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(dir);
+        string origen = Path.Combine(dir, "o.pdf"), destino = Path.Combine(dir, "d.pdf");
+        var doc = PdfSharp.Pdf.IO.PdfReader.Open(new MemoryStream(MakePdf(1)), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Modify);
+        doc.Pages[0].Elements.SetInteger("/Rotate", 90);
+        doc.Save(origen);
+        var qr = new QR
+        {
+            url = "https://example.org/validarCSV.aspx?csv=ABC123", urlGuardarImgQr = Path.Combine(dir, "qr.png"),
+            colorFondo = System.Drawing.Color.White, colorFigura = System.Drawing.Color.Black,
+            esquinaReferencia = EsquinaEnum.InferiorIzquierdaVisor, ejeX = 80, ejeY = 32,
+            alturaImagen = 50, anchoImagen = 50, paginaInicio = 1, paginaFin = 1
+        };
+
+        SellaPDF(origen, destino, null, new List<ImagenEnPdf>(), qr);
+
+        using (var pdf = UglyToad.PdfPig.PdfDocument.Open(destino))
+        {
+            // PdfPig gives positions as the viewer sees the turned page (842 x 595): an upright 50 x 50 square at (80, 32).
+            var b = pdf.GetPage(1).GetImages().Single().Bounds;
+            Assert.Equal(80, b.Left, 0);
+            Assert.Equal(32, b.Bottom, 0);
+            Assert.Equal(130, b.Right, 0);
+            Assert.Equal(82, b.Top, 0);
+        }
+        Directory.Delete(dir, true);
+    }
+
+    [Fact]
+    public void TextoSubrayado()
+    {
+        var texto = new TextoEnPdf
+        {
+            Texto = "Subrayado", Fuente = FuenteEnum.HELVETICA_BOLD, TamañoFuente = 10, Color = System.Drawing.Color.Black, Transparencia = 1,
+            EsquinaReferencia = EsquinaEnum.INFERIOR_IZQUIERDA, DistanciaDesdeX = 100, DistanciaDesdeY = 100, PaginaInicio = 1, PaginaFin = 1,
+            TipoTexto = TipoTextoEnum.Subrayado
+        };
+        var salida = SellaPDF(new MemoryStream(MakePdf(1)), new List<TextoEnPdf> { texto }, null);
+        using (var pdf = UglyToad.PdfPig.PdfDocument.Open(salida))
+        {
+            var page = pdf.GetPage(1);
+            Assert.Contains("Subrayado", page.Text);
+            // The underline: a filled or stroked path just below the word's baseline.
+            var w = page.GetWords().Single(x => x.Text == "Subrayado");
+            Assert.Contains(page.ExperimentalAccess.Paths, p => p.GetBoundingRectangle() is UglyToad.PdfPig.Core.PdfRectangle r
+                && r.Bottom < w.BoundingBox.Bottom && r.Bottom > w.BoundingBox.Bottom - 4 && r.Width > w.BoundingBox.Width * 0.8);
+        }
+    }
 }

@@ -21,6 +21,22 @@ Namespace Extensiones
             Return Resultado.ToString
         End Function
 
+        ''' <summary>"[-]h:mm[:ss]" as a TimeSpan ("-1:30" is minus 90 minutes); empty text gives zero.</summary>
+        <Extension()>
+        Public Function HoraStringATimeSpan(ByVal Texto As String) As TimeSpan
+            If String.IsNullOrWhiteSpace(Texto) Then Return TimeSpan.Zero
+            Dim t = Texto.Trim, negativo = t.StartsWith("-")
+            Dim p = t.TrimStart("-"c).Split(":"c)
+            Dim r = New TimeSpan(CInt(p(0)), If(p.Length > 1, CInt(p(1)), 0), If(p.Length > 2, CInt(p(2)), 0))
+            Return If(negativo, r.Negate, r)
+        End Function
+
+        ''' <summary>A date written as digits: "yyyyMMdd" when AñoPrimero (every caller: "20210630"), else "ddMMyyyy".</summary>
+        <Extension()>
+        Public Function FechaStringADate(ByVal Texto As String, ByVal AñoPrimero As Boolean) As Date
+            Return Date.ParseExact(Texto.Trim, If(AñoPrimero, "yyyyMMdd", "ddMMyyyy"), Globalization.CultureInfo.InvariantCulture)
+        End Function
+
     End Module
 
 End Namespace

@@ -146,6 +146,9 @@ namespace TSpdf.Kernel.Pdf
 
         public Rectangle GetPageSize() => new Rectangle(0, 0, (float)Page.Width.Point, (float)Page.Height.Point);
 
+        /// <summary>The page's /Rotate (0, 90, 180 or 270: the viewer turns the page clockwise by it).</summary>
+        public int GetRotation() => Page.Rotate;
+
         /// <summary>Page size with the page's /Rotate applied (width and height swap at 90 and 270).</summary>
         public Rectangle GetPageSizeWithRotation()
         {
@@ -277,6 +280,8 @@ namespace TSpdf.Layout
         public Canvas SetFont(PdfFont font) { this.font = font; return this; }
         public Canvas SetFontSize(float fontSize) { this.fontSize = fontSize; return this; }
         public Canvas SetFontColor(DeviceRgb fontColor) { color = fontColor; return this; }
+        bool underline;
+        public Canvas SetUnderline() { underline = true; return this; }
 
         /// <summary>
         /// Writes one line whose bottom lies on y; x is its left end, centre or right end as
@@ -285,7 +290,7 @@ namespace TSpdf.Layout
         public Canvas ShowTextAligned(string text, float x, float y, TextAlignment textAlign, float angle)
         {
             var g = canvas.Page.Graphics;
-            var style = (font.Bold ? XFontStyleEx.Bold : 0) | (font.Italic ? XFontStyleEx.Italic : 0);
+            var style = (font.Bold ? XFontStyleEx.Bold : 0) | (font.Italic ? XFontStyleEx.Italic : 0) | (underline ? XFontStyleEx.Underline : 0);
             var xf = new XFont(font.Family, fontSize, style);
             var brush = new XSolidBrush(XColor.FromArgb((int)Math.Round(Math.Max(0, Math.Min(1, canvas.FillOpacity)) * 255), color.R, color.G, color.B));
             var at = new XPoint(x, canvas.Page.Height - y);

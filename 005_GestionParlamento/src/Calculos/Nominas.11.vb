@@ -56,13 +56,15 @@ Partial Public Class Nominas
                 Dim per As PERSONAS = bdp.PERSONAS.First(Function(x) x.IDPERSONA = idPersona)
                 If Worker IsNot Nothing Then Informa(Worker, contador, ListaPersonas.Count, "Generando Nómina " & nomina.DESCRIPCION & " de " & per.APELLIDOSNOMBRE, 0)
 
-                ' An accumulated payslip is closed: the person is skipped. Any other earlier payslip
-                ' of this payroll is replaced.
-                Dim anteriores = bdp.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina AndAlso Not x.ESLIQUIDACIONDIPUTADO).ToList
-                If anteriores.Any(Function(x) x.ACUMULADA) Then Continue For
-                For Each anterior In anteriores
-                    EliminaNominaTrabajador(bdp, anterior)
-                Next
+                ' When saving, an accumulated payslip is closed (the person is skipped) and any other
+                ' earlier payslip of this payroll is replaced; a calculation in memory leaves them alone.
+                If GuardarEnBD Then
+                    Dim anteriores = bdp.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina AndAlso Not x.ESLIQUIDACIONDIPUTADO).ToList
+                    If anteriores.Any(Function(x) x.ACUMULADA) Then Continue For
+                    For Each anterior In anteriores
+                        EliminaNominaTrabajador(bdp, anterior)
+                    Next
+                End If
 
                 Dim nc As NOMINATRABAJADORCABECERA = NuevaCabecera(bdp, per, nomina)
                 Dim irpf As Double = If(per.SITUACIONACTUALIRPF Is Nothing, 0, CDbl(If(per.SITUACIONACTUALIRPF.TIPODERETENCIONAAPLICAR, 0)))
@@ -120,6 +122,7 @@ Partial Public Class Nominas
                 ' Incidences: earnings, then deductions.
                 Dim periodosAntes = nc.PERIODOSSILTRA.ToList
                 LeeAplicaIncidencia(conceptos, nc, per, nomina, grupo, "R", Tmiss, Tmxss, puestosMes.puestos.Count, bdp, GrupoTarifa)
+                AsignaConceptos(nc, conceptos)
                 LeeAplicaIncidencia(conceptos, nc, per, nomina, grupo, "D", Tmiss, Tmxss, puestosMes.puestos.Count, bdp, GrupoTarifa)
                 QuitaDesligados(bdp, nc.PERIODOSSILTRA, periodosAntes)
                 AsignaConceptos(nc, conceptos)
@@ -188,6 +191,8 @@ Partial Public Class Nominas
                 Dim retencion As Double = AñadeLineasIRPF(nc, conceptos)
 
                 ' Header totals.
+                ' Lines from incidences and groupings carry person type 0: the header keeps the person's.
+                If If(nc.IDTIPOPERSONA, 0) = 0 Then nc.IDTIPOPERSONA = per.IDTIPO
                 nc.TOTALHABERES = Math.Round(nc.NOMINATRABAJADORLINEA.Where(Function(x) x.CONCEPTOSGENERALES IsNot Nothing AndAlso x.CONCEPTOSGENERALES.COTIZAIRPF).Sum(Function(x) CDbl(x.TOTALRETRIBUCIONES)), 2, MidpointRounding.AwayFromZero)
                 nc.TOTALIRPF = retencion
                 nc.TOTALSEGURIDADSOCIAL = cotizacion

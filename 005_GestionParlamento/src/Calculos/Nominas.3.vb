@@ -51,10 +51,10 @@ Partial Public Class Nominas
 								' the loop. Breakdown rows are detached while they can still be
 								' reached through the parent line.
 								For Each ldeses In liNomina.NOMINATRABAJADORLINEADESGLOSE.ToList
-									bd.ObjectStateManager.ChangeObjectState(ldeses, EntityState.Detached)
+									bd.ObjectStateManager.ChangeObjectState(ldeses, System.Data.Entity.EntityState.Detached)
 								Next
 							End If
-							bd.ObjectStateManager.ChangeObjectState(liNomina, EntityState.Detached)
+							bd.ObjectStateManager.ChangeObjectState(liNomina, System.Data.Entity.EntityState.Detached)
 						Else
 
 							' EXTRA lines stay unchanged, but their amount was already added to
@@ -100,10 +100,10 @@ Partial Public Class Nominas
 									Else
 										If liNomina.NOMINATRABAJADORLINEADESGLOSE.Count > 0 Then
 											For Each Add In liNomina.NOMINATRABAJADORLINEADESGLOSE.ToList
-												bd.ObjectStateManager.ChangeObjectState(Add, EntityState.Detached)
+												bd.ObjectStateManager.ChangeObjectState(Add, System.Data.Entity.EntityState.Detached)
 											Next
 										End If
-										bd.ObjectStateManager.ChangeObjectState(liNomina, EntityState.Detached)
+										bd.ObjectStateManager.ChangeObjectState(liNomina, System.Data.Entity.EntityState.Detached)
 										TotalPageDirect = TotalPageDirect + liNomina.TOTALRETRIBUCIONES - ImporteCOMPLEMENTO
 
 									End If
@@ -113,10 +113,10 @@ Partial Public Class Nominas
 									If DiferenciaPagoDirecto = 0 Then
 										If liNomina.NOMINATRABAJADORLINEADESGLOSE.Count > 0 Then
 											For Each Add In liNomina.NOMINATRABAJADORLINEADESGLOSE.ToList
-												bd.ObjectStateManager.ChangeObjectState(Add, EntityState.Detached)
+												bd.ObjectStateManager.ChangeObjectState(Add, System.Data.Entity.EntityState.Detached)
 											Next
 										End If
-										bd.ObjectStateManager.ChangeObjectState(liNomina, EntityState.Detached)
+										bd.ObjectStateManager.ChangeObjectState(liNomina, System.Data.Entity.EntityState.Detached)
 										TotalPageDirect = TotalPageDirect + liNomina.TOTALRETRIBUCIONES - ImporteCOMPLEMENTO
 									End If
 								End If

@@ -47,7 +47,7 @@ Public Class Utilidades
 
         ' OverwriteChanges makes the query replace cached template entities with database values,
         ' so template edits saved elsewhere are picked up.
-        bd.PLANTILLAS.MergeOption = Objects.MergeOption.OverwriteChanges
+        bd.PLANTILLAS.MergeOption = System.Data.Entity.Core.Objects.MergeOption.OverwriteChanges
         ' First throws if no template has this code.
         Dim plt As PLANTILLAS = (From x In bd.PLANTILLAS Where x.CODIGO = Plantilla).First
 
@@ -63,7 +63,7 @@ Public Class Utilidades
     Friend Shared Sub PlantillaFusionadaAPDF(ByVal bd As parlamentoEntities, idPlantilla As Long, Datos As Object, FicheroPDFDestino As String)
 
 
-        bd.PLANTILLAS.MergeOption = Objects.MergeOption.OverwriteChanges
+        bd.PLANTILLAS.MergeOption = System.Data.Entity.Core.Objects.MergeOption.OverwriteChanges
         Dim plt As PLANTILLAS = (From x In bd.PLANTILLAS Where x.IDPLANTILLA = idPlantilla).First
 
         If plt.IDFICHERO Is Nothing OrElse plt.FICHEROS.FICHERO Is Nothing OrElse plt.FICHEROS.FICHERO.Length = 0 Then
@@ -91,7 +91,7 @@ Public Class Utilidades
     Friend Shared Sub ImprimePlantillaFusionada(ByVal bd As parlamentoEntities, ByVal idPlantilla As Long, Datos As Object, ImpresoraPredeterminada As Boolean)
 
 
-        bd.PLANTILLAS.MergeOption = Objects.MergeOption.OverwriteChanges
+        bd.PLANTILLAS.MergeOption = System.Data.Entity.Core.Objects.MergeOption.OverwriteChanges
         Dim plt As PLANTILLAS = (From x In bd.PLANTILLAS Where x.IDPLANTILLA = idPlantilla).First
 
         If plt.IDFICHERO Is Nothing OrElse plt.FICHEROS.FICHERO Is Nothing OrElse plt.FICHEROS.FICHERO.Length = 0 Then

@@ -1,0 +1,104 @@
+Imports System.ComponentModel
+Imports bdParlamento
+Imports zendaVex
+
+' ucNomina's pieces no file of the first commit provides (issue 11): the record, the Acts and the links.
+Partial Public Class ucNomina
+
+    ''' <summary>The menu entry's PARAMETROS "liquidacion" opens the screen for the deputies' liquidations.</summary>
+    Public Sub New()
+        _EsLiquidacion = String.Equals(Comun.OtrosParametros, "liquidacion", StringComparison.OrdinalIgnoreCase)
+        InitializeComponent()
+    End Sub
+
+    ''' <summary>The payroll (NOMINAS by IDNOMINAS; a new one when Nothing) and its grids: payslips, incidences, other retributions, sick leave.</summary>
+    Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
+        Dim n As NOMINAS
+        If ValorCampoIndice Is Nothing Then
+            n = New NOMINAS With {.AÑO = Today.Year, .MES = Today.Month, .ABIERTA = True}
+            bd.NOMINAS.AddObject(n)
+        Else
+            Dim id As Integer = CInt(ValorCampoIndice)
+            n = bd.NOMINAS.First(Function(x) x.IDNOMINAS = id)
+        End If
+        blnc = New BindingList(Of NOMINATRABAJADORCABECERA)(n.NOMINATRABAJADORCABECERA.Where(Function(x) x.ESLIQUIDACIONDIPUTADO = _EsLiquidacion).OrderBy(Function(x) If(x.PERSONAS Is Nothing, "", x.PERSONAS.APELLIDOSNOMBRE)).ToList)
+        bli = New BindingList(Of INCIDENCIAS)(n.INCIDENCIAS.Where(Function(x) x.ESDELIQUIDACION = _EsLiquidacion).ToList)
+        Dim año As Integer = n.AÑO.GetValueOrDefault, mes As Integer = n.MES.GetValueOrDefault
+        blo = New BindingList(Of OTRASRETRIBUCIONES)(bd.OTRASRETRIBUCIONES.Where(Function(x) x.AÑO = año And x.MES = mes).ToList)
+        Dim inicio As New Date(If(año > 0, año, Today.Year), If(mes > 0, mes, 1), 1)
+        Dim fin As Date = inicio.AddMonths(1).AddDays(-1)
+        gcNominas.ItemsSource = blnc
+        gcIncidencias.ItemsSource = bli
+        gcOtrasRetribuciones.ItemsSource = blo
+        gcEnfermedades.ItemsSource = bd.ENFERMEDADES.Where(Function(x) x.FECHAINICIO <= fin And (x.FECHAFIN Is Nothing Or x.FECHAFIN >= inicio)).ToList
+        Return n
+    End Function
+
+    Private Sub IncidenciasAddingNew(sender As Object, e As AddingNewEventArgs)
+        Dim n As NOMINAS = apCL.DataContext
+        Dim i As New INCIDENCIAS With {.IDNOMINA = n.IDNOMINAS, .AÑONOMINA = n.AÑO, .MESNOMINA = n.MES, .ESDELIQUIDACION = _EsLiquidacion, .CANTIDAD = 1}
+        n.INCIDENCIAS.Add(i)
+        e.NewObject = i
+    End Sub
+
+    Private Sub OtraRetribucionAddingNew(sender As Object, e As AddingNewEventArgs)
+        Dim n As NOMINAS = apCL.DataContext
+        Dim o As New OTRASRETRIBUCIONES With {.AÑO = n.AÑO, .MES = n.MES}
+        bd.OTRASRETRIBUCIONES.AddObject(o)
+        e.NewObject = o
+    End Sub
+
+    ''' <summary>Acts 2-14 (jobs.md J02): open the payroll's job screen with this payroll's id.</summary>
+    Private Sub apCL_EjecutarAccion(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idAccion As Integer) Handles apCL.EjecutarAccion
+        Try
+            Dim n As NOMINAS = apCL.DataContext
+            If n Is Nothing OrElse n.IDNOMINAS = 0 Then Throw New Exception("Guarde primero la nómina")
+            Dim grupo = apCL.GrupoDocumentos
+            Select Case idAccion
+                Case 2
+                    Dim uc As New ucGenerarFicheroSEPA(_EsLiquidacion) With {.idNomina = n.IDNOMINAS}
+                    Comun.AbrirUcL(uc, grupo, apCL.dcfg, apCL.dcn, apCL.dsc, apCL.OtrosParametros)
+                Case 3
+                    Dim uc As New ucGenerarFicheroGestionEconomica With {.idNomina = n.IDNOMINAS}
+                    Comun.AbrirUcL(uc, grupo, apCL.dcfg, apCL.dcn, apCL.dsc, apCL.OtrosParametros)
+                Case 4
+                    Dim uc As New ucGenerarFicheroSILTRA With {.idNomina = n.IDNOMINAS}
+                    Comun.AbrirUcL(uc, grupo, apCL.dcfg, apCL.dcn, apCL.dsc, apCL.OtrosParametros)
+                Case 7
+                    Dim uc As New ucAcumulaNomina With {.idNomina = n.IDNOMINAS}
+                    Comun.AbrirUcL(uc, grupo, apCL.dcfg, apCL.dcn, apCL.dsc, apCL.OtrosParametros)
+                Case 8
+                    Dim uc As New ucGenerarCorreosNominas(_EsLiquidacion) With {.idNomina = n.IDNOMINAS}
+                    Comun.AbrirUcL(uc, grupo, apCL.dcfg, apCL.dcn, apCL.dsc, apCL.OtrosParametros)
+                Case 9, 11
+                    ' 11 = the same screen; its own Act writes the PDFs to a folder.
+                    Dim uc As New ucGenerarPdfNominillas(_EsLiquidacion) With {.idNomina = n.IDNOMINAS}
+                    Comun.AbrirUcL(uc, grupo, apCL.dcfg, apCL.dcn, apCL.dsc, apCL.OtrosParametros)
+                Case 10
+                    Dim uc As New ucGenerarResumenNominaPartidoPolitico With {.idNomina = n.IDNOMINAS}
+                    Comun.AbrirUcL(uc, grupo, apCL.dcfg, apCL.dcn, apCL.dsc, apCL.OtrosParametros)
+                Case 12, 13, 14
+                    ' J14: no code or column says how DEVENGOS are built from a payroll (see /work/notes/issue11.md).
+                    Throw New NotImplementedException("Generación de devengos (J14) no disponible")
+            End Select
+        Catch ex As Exception
+            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Atención")
+        End Try
+    End Sub
+
+    ''' <summary>Double click on a payslip opens it (ucNominaPersona).</summary>
+    Private Sub apCL_Enlazar(Celda As DevExpress.Xpf.Grid.EditGridCellData, Defecto As Boolean) Handles apCL.Enlazar
+        Dim c = TryCast(gcNominas.CurrentItem, NOMINATRABAJADORCABECERA)
+        If c Is Nothing Then Exit Sub
+        Comun.AbrirUcCL(New ucNominaPersona, apCL.GrupoDocumentos, Nothing, apCL.dcfg, apCL.dcn, 0, apCL.dsc, apCL.OtrosParametros, c.IDNOMINATRABAJADOR, True)
+    End Sub
+
+    ''' <summary>Prints the payslips of the payroll through the chosen template (GRUPLA.RESUMENLIQUIDACIONES for liquidations).</summary>
+    Private Sub apCL_ImprimirPlantilla(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idPlantilla As Integer) Handles apCL.ImprimirPlantilla
+        Try
+            Comun.MuestraImpresos(bd, idPlantilla, blnc.ToList, apCL.GrupoDocumentos, zendaVex.Comun.dm.DockController, "", Nothing, False)
+        Catch ex As Exception
+            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Atención")
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,67 @@
+Imports bdParlamento
+Imports zendaVex
+
+''' <summary>
+''' A SILTRA period of a payslip (PERIODOSSILTRA), opened from the person file's periods grid
+''' (ucPersona.13 hlFechaInicio_Click); a new period belongs to the payslip given to New.
+''' </summary>
+Public Class ucPeriodoSiltra
+    Implements IApCabLin
+    Private bd As parlamentoEntities
+    Private WithEvents apCL As ApCabLin
+    Private ReadOnly IDNOMINATRABAJADORCABECERA As Integer?
+
+    Public Sub New(IDNOMINATRABAJADORCABECERA As Integer?)
+        InitializeComponent()
+        Me.IDNOMINATRABAJADORCABECERA = IDNOMINATRABAJADORCABECERA
+    End Sub
+
+    Public ReadOnly Property Titulo As String Implements IApCabLin.Titulo
+        Get
+            Return "Periodo SILTRA"
+        End Get
+    End Property
+
+    Public ReadOnly Property CampoIndice As String Implements IApCabLin.CampoIndice
+        Get
+            Return "IDPERIODOSILTRA"
+        End Get
+    End Property
+
+    Public ReadOnly Property NombreTablaBase As String Implements IApCabLin.NombreTablaBase
+        Get
+            Return "PERIODOSSILTRA"
+        End Get
+    End Property
+
+    Public Sub EstableceApCabLin(ApCabLin As ApCabLin) Implements IApCabLin.EstableceApCabLin
+        apCL = ApCabLin
+    End Sub
+
+    Public Function ObtieneContexto(dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+        bd = Utilidades.NuevaConexion(dcn.BasesDatos(0), NivelLogs.Normal, "", "")
+        Return bd
+    End Function
+
+    Public Function ObtienePermisos() As Permisos Implements IApCabLin.ObtienePermisos
+        Return Comun.ObtienePermisos(bd, "AP.PERSONAL", apCL.dsc.idUsuario)
+    End Function
+
+    Public Function ObtieneTituloPestaña() As String Implements IApCabLin.ObtieneTituloPestaña
+        Dim p As PERIODOSSILTRA = apCL.DataContext
+        Return "Periodo SILTRA " & If(p.FECHAINICIO.HasValue, p.FECHAINICIO.Value.ToShortDateString, "")
+    End Function
+
+    Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements IApCabLin.EstableceOrigenDatosAuxiliares
+        cbTipoPeriodoTramo.ItemsSource = (From x In bd.ENUMERACIONES Where x.GRUPOSENUMERACIONES.GRUPO = "TIPPERTRAM").ToList
+        cbTipoLiquidacion.ItemsSource = (From x In bd.ENUMERACIONES Where x.GRUPOSENUMERACIONES.GRUPO = "TIPLIQ").ToList
+        cbContrato.ItemsSource = bd.CONTRATOS.ToList
+    End Sub
+
+    Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
+        If ValorCampoIndice Is Nothing Then Return New PERIODOSSILTRA With {.IDNOMINATRABAJADORCABECERA = IDNOMINATRABAJADORCABECERA}
+        Dim id = CInt(ValorCampoIndice)
+        Return bd.PERIODOSSILTRA.First(Function(x) x.IDPERIODOSILTRA = id)
+    End Function
+
+End Class

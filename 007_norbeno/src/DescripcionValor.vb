@@ -1,0 +1,7 @@
+''' <summary>
+''' A description and its value, for lookup lists (005 ucPersona.10, ucPersonaControlHorario: List(Of DescripcionValor)).
+''' </summary>
+Public Class DescripcionValor
+    Public Property Descripcion As String
+    Public Property Valor As Object
+End Class
