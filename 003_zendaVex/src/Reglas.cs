@@ -92,6 +92,8 @@ namespace zendaVex
         {
             MensajesError = new Hashtable();
             bool Cancelar = false;
+            // POCO entities are tracked by snapshot: the states the Antes handlers read are brought up to date first.
+            Contexto?.DetectChanges();
             Antes?.Invoke(ref Cancelar, ref MensajesError);
             if (MensajesError == null) MensajesError = new Hashtable();
             if (Cancelar || MensajesError.Count > 0) return true;

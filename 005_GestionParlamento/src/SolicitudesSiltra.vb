@@ -28,9 +28,9 @@ Public Module SolicitudesSiltra
 
 
         ' From and to are the same month, so the request covers a single period.
-        Dim fechDesde = New siltra.Periodo7
+        Dim fechDesde = New siltra.Periodo9
         fechDesde.Anho = nominaN.AÑO.ToString
-        fechDesde.Mes = ObtieneMesSiltra7(nominaN.MES)
+        fechDesde.Mes = ObtieneMesSiltra10(nominaN.MES)
 
 
         ' The first entry needs a SILTRA period with a settlement type set. Without one,
@@ -39,9 +39,9 @@ Public Module SolicitudesSiltra
         Dim ValorenNomina = bd.ENUMERACIONES.Where(Function(x) x.IDENUMERACION = idTipoLiquidacion).First().VALORALFABETICO1
 
 
-        Dim fechHasta = New siltra.Periodo7
+        Dim fechHasta = New siltra.Periodo9
         fechHasta.Anho = nominaN.AÑO.ToString
-        fechHasta.Mes = ObtieneMesSiltra7(nominaN.MES)
+        fechHasta.Mes = ObtieneMesSiltra10(nominaN.MES)
 
         Dim tipoSiltra = ValorenNomina
 
@@ -56,7 +56,7 @@ Public Module SolicitudesSiltra
         newLiq.Items = arrayNI.ToArray
         ' The serializer names each Items entry by the element at the same index here, so
         ' both arrays must keep the same length and this order.
-        newLiq.ItemsElementName = CType(New siltra.ItemsChoiceType() {siltra.ItemsChoiceType.PeriodoDesde, siltra.ItemsChoiceType.PeriodoHasta, siltra.ItemsChoiceType.Tipo, siltra.ItemsChoiceType.AceptarBasesAnteriores}, siltra.ItemsChoiceType2())
+        newLiq.ItemsElementName = New siltra.ItemsChoiceType2() {siltra.ItemsChoiceType2.PeriodoDesde, siltra.ItemsChoiceType2.PeriodoHasta, siltra.ItemsChoiceType2.Tipo, siltra.ItemsChoiceType2.AceptarBasesAnteriores}
 
 
         liqBuil.Add(newLiq)

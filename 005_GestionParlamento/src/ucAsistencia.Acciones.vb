@@ -6,10 +6,16 @@ Imports DevExpress.Xpf.Core
 ''' </summary>
 Partial Public Class ucAsistencia
 
-    ''' <summary>The record's own dates are checked; a conflict cancels the save and is shown.</summary>
+    ''' <summary>The record's own dates are checked; a conflict (or a check that cannot be made) cancels the save and is shown.</summary>
     Private Sub apCL_AntesGuardar(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, ByRef Cancelar As Boolean, ByRef MensajesError As System.Collections.Hashtable) Handles apCL.AntesGuardar
         Dim r As bdParlamento.ASISTENCIAS = apCL.DataContext
-        Dim m As String = CompruebaAsistenciaEntreFechas(False, r.FECHAOCURRENCIA.Value, If(r.FECHAOCURRENCIAFIN, r.FECHAOCURRENCIA).Value)
+        If Not r.FECHAOCURRENCIA.HasValue Then Exit Sub
+        Dim m As String
+        Try
+            m = CompruebaAsistenciaEntreFechas(False, r.FECHAOCURRENCIA.Value, If(r.FECHAOCURRENCIAFIN, r.FECHAOCURRENCIA).Value)
+        Catch ex As Exception
+            m = ex.Message
+        End Try
         If m <> "" Then
             Cancelar = True
             DXMessageBox.Show(m, "Atención")

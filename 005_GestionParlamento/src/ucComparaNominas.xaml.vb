@@ -351,14 +351,14 @@ Public Class ucComparaNominas
                                                 Dim desg As New DesgloseConceptos
                                                 desg.NombreNomina = CabNomOri.NOMINAS.DESCRIPCION
                                                 desg.CausaDesglose = LineaDesgloseTrabajadorOrigen.DESCRIPCIONCONCEPTO & "(" & LineaDesgloseTrabajadorOrigen.CANTIDAD.ToString & " x " &
-                                            Math.Round(LineaDesgloseTrabajadorOrigen.IMPORTE, 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorOrigen.TOTALRETRIBUCIONES.ToString & ")"
+                                            Math.Round(CDec(LineaDesgloseTrabajadorOrigen.IMPORTE), 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorOrigen.TOTALRETRIBUCIONES.ToString & ")"
                                                 diferencia.CausasDesglose.Add(desg)
                                             End If
                                             If LineaDesgloseTrabajadorOrigen.TOTALDEDUCCIONES <> 0 Then
                                                 Dim desg As New DesgloseConceptos
                                                 desg.NombreNomina = CabNomOri.NOMINAS.DESCRIPCION
                                                 desg.CausaDesglose = LineaDesgloseTrabajadorOrigen.DESCRIPCIONCONCEPTO & "(" & LineaDesgloseTrabajadorOrigen.CANTIDAD.ToString & " x " &
-                                                       Math.Round(LineaDesgloseTrabajadorOrigen.IMPORTE, 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorOrigen.TOTALDEDUCCIONES.ToString & ")" & vbCrLf
+                                                       Math.Round(CDec(LineaDesgloseTrabajadorOrigen.IMPORTE), 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorOrigen.TOTALDEDUCCIONES.ToString & ")" & vbCrLf
                                                 diferencia.CausasDesglose.Add(desg)
                                             End If
                                         Next
@@ -372,14 +372,14 @@ Public Class ucComparaNominas
                                                 Dim desg As New DesgloseConceptos
                                                 desg.NombreNomina = CabNomOri.NOMINAS.DESCRIPCION
                                                 desg.CausaDesglose = LineaDesgloseTrabajadorOrigen.DESCRIPCIONCONCEPTO & "(" & LineaDesgloseTrabajadorOrigen.CANTIDAD.ToString & " x " &
-                                                    Math.Round(LineaDesgloseTrabajadorOrigen.IMPORTE, 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorOrigen.TOTALRETRIBUCIONES.ToString & ")"
+                                                    Math.Round(CDec(LineaDesgloseTrabajadorOrigen.IMPORTE), 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorOrigen.TOTALRETRIBUCIONES.ToString & ")"
                                                 diferencia.CausasDesglose.Add(desg)
                                             End If
                                             If LineaDesgloseTrabajadorOrigen.TOTALDEDUCCIONES <> 0 Then
                                                 Dim desg As New DesgloseConceptos
                                                 desg.NombreNomina = CabNomOri.NOMINAS.DESCRIPCION
                                                 desg.CausaDesglose = LineaDesgloseTrabajadorOrigen.DESCRIPCIONCONCEPTO & "(" & LineaDesgloseTrabajadorOrigen.CANTIDAD.ToString & " x " &
-                                                       Math.Round(LineaDesgloseTrabajadorOrigen.IMPORTE, 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorOrigen.TOTALDEDUCCIONES.ToString & ")" & vbCrLf
+                                                       Math.Round(CDec(LineaDesgloseTrabajadorOrigen.IMPORTE), 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorOrigen.TOTALDEDUCCIONES.ToString & ")" & vbCrLf
                                                 diferencia.CausasDesglose.Add(desg)
                                             End If
                                         Next
@@ -413,14 +413,14 @@ Public Class ucComparaNominas
                                                 Dim desg As New DesgloseConceptos
                                                 desg.NombreNomina = CabNomDes.NOMINAS.DESCRIPCION
                                                 desg.CausaDesglose = LineaDesgloseTrabajadorDestino.DESCRIPCIONCONCEPTO & "(" & LineaDesgloseTrabajadorDestino.CANTIDAD.ToString & " x " &
-                                                    Math.Round(LineaDesgloseTrabajadorDestino.IMPORTE, 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorDestino.TOTALRETRIBUCIONES.ToString & ")"
+                                                    Math.Round(CDec(LineaDesgloseTrabajadorDestino.IMPORTE), 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorDestino.TOTALRETRIBUCIONES.ToString & ")"
                                                 diferencia.CausasDesglose.Add(desg)
                                             End If
                                             If LineaDesgloseTrabajadorDestino.TOTALDEDUCCIONES <> 0 Then
                                                 Dim desg As New DesgloseConceptos
                                                 desg.NombreNomina = CabNomDes.NOMINAS.DESCRIPCION
                                                 desg.CausaDesglose = LineaDesgloseTrabajadorDestino.DESCRIPCIONCONCEPTO & "(" & LineaDesgloseTrabajadorDestino.CANTIDAD.ToString & " x " &
-                                                       Math.Round(LineaDesgloseTrabajadorDestino.IMPORTE, 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorDestino.TOTALDEDUCCIONES.ToString & ")" & vbCrLf
+                                                       Math.Round(CDec(LineaDesgloseTrabajadorDestino.IMPORTE), 2, MidpointRounding.AwayFromZero).ToString & "=" & LineaDesgloseTrabajadorDestino.TOTALDEDUCCIONES.ToString & ")" & vbCrLf
                                                 diferencia.CausasDesglose.Add(desg)
                                             End If
                                         Next
@@ -686,9 +686,9 @@ Public Class ucComparaNominas
                                 ' The amount is CANTIDAD times IMPORTE, rounded to 2 decimals away
                                 ' from zero, for example 2 × 15.50 = 31.00. Destination is always
                                 ' 0, so the difference equals that amount.
-                                difLinea.ImporteOrigen = Convert.ToDouble(Math.Round(incidencia.CANTIDAD * incidencia.IMPORTE, 2, MidpointRounding.AwayFromZero))
+                                difLinea.ImporteOrigen = Convert.ToDouble(Math.Round(CDec(incidencia.CANTIDAD * incidencia.IMPORTE), 2, MidpointRounding.AwayFromZero))
                                 difLinea.ImporteDestino = 0
-                                difLinea.DiferenciaConcepto = Convert.ToDouble(Math.Round(incidencia.CANTIDAD * incidencia.IMPORTE, 2, MidpointRounding.AwayFromZero))
+                                difLinea.DiferenciaConcepto = Convert.ToDouble(Math.Round(CDec(incidencia.CANTIDAD * incidencia.IMPORTE), 2, MidpointRounding.AwayFromZero))
                                 difLinea.Causa = incidencia.TEXTO
                                 difLinea.idconceptogeneral = incidencia.CONCEPTOSGENERALES.IDCONCEPTOSGENERALES
                                 lineaCabecera.Conceptos.Add(difLinea)

@@ -54,7 +54,7 @@ Public Class ucCopiasIncidencias
         Return Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", apCL.dsc.idUsuario)
     End Function
 
-    Function ObtieneTituloPestaña() As String
+    Function ObtieneTituloPestaña() As String Implements IApCabLin.ObtieneTituloPestaña
         Return "Copia Incidencias"
     End Function
 
@@ -172,35 +172,6 @@ Public Class ucCopiasIncidencias
             ObtieneDataContext(Nothing)
 
         End If
-    End Sub
-
-    Public Shared Sub CopiarIncidencias(bd As parlamentoEntities, IdNominaActual As Integer, IdNominaDestino As Integer, ListaIncidencias As List(Of INCIDENCIAS))
-        Try
-            Dim NominaDestino = (From N In bd.NOMINAS Where N.IDNOMINAS = IdNominaDestino).First
-
-            ' The selected entities themselves become the new rows. After each save they carry the
-            ' destination values, and the next destination re-adds them from there.
-            For Each Incidencia In ListaIncidencias
-                ' The state change must come before the key and foreign-key edits, because
-                ' ObjectContext rejects changes to the key of an Unchanged entity. Marking the
-                ' entity Added makes SaveChanges insert a new row, and the source row in the
-                ' database is left as it is.
-                bd.ObjectStateManager.ChangeObjectState(Incidencia, EntityState.Added)
-
-                ' The IDNOMINACABECERA link is not carried into the copy.
-                Incidencia.IDNOMINACABECERA = Nothing
-                Incidencia.IDNOMINA = IdNominaDestino
-                Incidencia.MESNOMINA = NominaDestino.MES
-                Incidencia.AÑONOMINA = NominaDestino.AÑO
-                ' The key is reset so the inserted row does not reuse the source entry's key.
-                Incidencia.IDINCIDENCIA = 0
-            Next
-
-            bd.SaveChanges()
-
-        Catch ex As Exception
-            Throw New Exception(ex.Message)
-        End Try
     End Sub
 
 End Class

@@ -7,9 +7,8 @@ Imports System.CodeDom.Compiler
 Imports DevExpress.XtraPrinting
 Imports norbeno.Extensiones
 
-Partial Public Class ucDocumentosFirmadoc
-    Inherits System.Windows.Controls.UserControl
-    Implements zendaVex.IApLineas
+''' <summary>Moved from class ucDocumentosFirmadoc (unchanged bodies) so that the Firmadoc pack runs without WPF.</summary>
+Public Module FirmadocCabecera
 
     ''' <summary>
     ''' Builds the single transfer header from the payroll headers in ns, which must not be empty:
@@ -17,7 +16,7 @@ Partial Public Class ucDocumentosFirmadoc
     ''' InvalidOperationException if its configuration row is missing, and the Catch rethrows it
     ''' unchanged.
     ''' </summary>
-    Friend Shared Function ObtieneClaseFirmadocs(bd As parlamentoEntities, idcuenta As Integer, NumeroEnvioMuface As String, ns As IEnumerable(Of NOMINATRABAJADORCABECERA), ds As List(Of ENUMERACIONES), sDirectorio As String) As List(Of CabeceraFirmadoc)
+    Friend Function ObtieneClaseFirmadocs(bd As parlamentoEntities, idcuenta As Integer, NumeroEnvioMuface As String, ns As IEnumerable(Of NOMINATRABAJADORCABECERA), ds As List(Of ENUMERACIONES), sDirectorio As String) As List(Of CabeceraFirmadoc)
         Try
             Dim iddominioCpd = bd.ENUMERACIONES.First(Function(x) x.IDENUMERACION = idcuenta).VALORALFABETICO1
             ' The IBAN is found through a code built from the VALORALFABETICO1 of idcuenta plus
@@ -379,4 +378,4 @@ Partial Public Class ucDocumentosFirmadoc
     End Function
 
 
-End Class
+End Module

@@ -15,16 +15,15 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Media.Animation
 
-Partial Public Class ucDocumentosFirmadoc
-    Inherits UserControl
-    Implements IApLineas
+''' <summary>Moved from class ucDocumentosFirmadoc (unchanged bodies) so that the Firmadoc pack runs without WPF.</summary>
+Public Module FirmadocSepaRetenciones
 
 
     ''' <summary>
     ''' Builds the SEPA 34.14 payer header from configuration records and writes one transfer per
     ''' withholding concept of the first signed document to sFicheroXML.
     ''' </summary>
-    Friend Shared Sub GeneraSepaRetenciones(bd As parlamentoEntities, ns As List(Of NOMINATRABAJADORCABECERA), fds As List(Of CabeceraFirmadoc), idCuenta As Integer, FechaEmision As Date, FechaEjecucion As Date, sFicheroXML As String)
+    Friend Sub GeneraSepaRetenciones(bd As parlamentoEntities, ns As List(Of NOMINATRABAJADORCABECERA), fds As List(Of CabeceraFirmadoc), idCuenta As Integer, FechaEmision As Date, FechaEjecucion As Date, sFicheroXML As String)
         Dim beneficiarios As New List(Of SEPA3414.Beneficiario)
 
         Dim Cabecera As New SEPA3414.Ordenante
@@ -72,4 +71,4 @@ Partial Public Class ucDocumentosFirmadoc
 
         End If
     End Sub
-End Class
+End Module

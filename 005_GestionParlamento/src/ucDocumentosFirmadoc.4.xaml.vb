@@ -24,14 +24,13 @@ Imports DevExpress.Spreadsheet
 Imports norbeno.SEPA3414
 Imports Renci.SshNet
 
-Partial Public Class ucDocumentosFirmadoc
-    Inherits System.Windows.Controls.UserControl
-    Implements zendaVex.IApLineas
+''' <summary>Moved from class ucDocumentosFirmadoc (unchanged bodies) so that the Firmadoc pack runs without WPF.</summary>
+Public Module FirmadocSepaMuface
     ''' <summary>
     ''' Writes a SEPA 34.14 file holding exactly one transfer to the mutual fund. The payer comes
     ''' from configuration rows, and the amount comes from the first header.
     ''' </summary>
-    Friend Overloads Shared Sub GeneraSepaMuface(ByVal bd As bdParlamento.parlamentoEntities, ns As List(Of bdParlamento.NOMINATRABAJADORCABECERA), fds As List(Of CabeceraFirmadoc), idCuenta As Integer, FechaEmision As DateTime, FechaEjecucion As DateTime, ByVal sFicheroXML As String)
+    Friend Sub GeneraSepaMuface(ByVal bd As bdParlamento.parlamentoEntities, ns As List(Of bdParlamento.NOMINATRABAJADORCABECERA), fds As List(Of CabeceraFirmadoc), idCuenta As Integer, FechaEmision As DateTime, FechaEjecucion As DateTime, ByVal sFicheroXML As String)
         ' Crear instancia
         Dim Beneficiarios As New List(Of Beneficiario)
         Dim Beneficiario As Beneficiario
@@ -73,4 +72,4 @@ Partial Public Class ucDocumentosFirmadoc
         '==============================================
         If sFicheroXML = "" Then DevExpress.Xpf.Core.DXMessageBox.Show(String.Concat("Se han  generado ", Beneficiarios.Count.ToString, " transferencias de nominas en el fichero: ", sFicheroXML), "Generación Fichero SEPA 34.14")
     End Sub
-End Class
+End Module

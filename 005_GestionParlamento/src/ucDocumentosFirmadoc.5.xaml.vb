@@ -20,16 +20,15 @@ Imports Microsoft.SqlServer.Server
 Imports System.Data.Entity
 Imports System.Runtime.CompilerServices
 
-Partial Public Class ucDocumentosFirmadoc
-    Inherits System.Windows.Controls.UserControl
-    Implements IApLineas
+''' <summary>Moved from class ucDocumentosFirmadoc (unchanged bodies) so that the Firmadoc pack runs without WPF.</summary>
+Public Module FirmadocSepaMugeju
 
 
     ''' <summary>
     ''' Builds a SEPA 34.14 file with exactly one transfer to the judicial mutual fund, taken from
     ''' the first payroll document.
     ''' </summary>
-    Friend Shared Sub GeneraSepaMugeju(bd As bdParlamento.parlamentoEntities, ns As List(Of bdParlamento.NOMINATRABAJADORCABECERA), fds As List(Of CabeceraFirmadoc), idCuenta As Integer, FechaEmision As Date, FechaEjecucion As Date, sFicheroXML As String)
+    Friend Sub GeneraSepaMugeju(bd As bdParlamento.parlamentoEntities, ns As List(Of bdParlamento.NOMINATRABAJADORCABECERA), fds As List(Of CabeceraFirmadoc), idCuenta As Integer, FechaEmision As Date, FechaEjecucion As Date, sFicheroXML As String)
 
         Dim ListaBeneficiarios As New List(Of SEPA3414.Beneficiario)
         Dim Beneficiario As SEPA3414.Beneficiario
@@ -72,4 +71,4 @@ Partial Public Class ucDocumentosFirmadoc
     End Sub
 
 
-End Class
+End Module

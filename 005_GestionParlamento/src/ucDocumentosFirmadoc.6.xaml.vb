@@ -5,16 +5,15 @@ Imports DevExpress.XtraRichEdit.API.Native
 Imports norbeno
 
 Imports System.Data.Entity
-Partial Public Class ucDocumentosFirmadoc
-    Inherits UserControl
-    Implements zendaVex.IApLineas
+''' <summary>Moved from class ucDocumentosFirmadoc (unchanged bodies) so that the Firmadoc pack runs without WPF.</summary>
+Public Module FirmadocSepaIsfas
 
 
     ''' <summary>
     ''' Writes a SEPA 34.14 file to sFicheroXML with one transfer to the armed forces' social
     ''' insurance institute, taken from fds(0).
     ''' </summary>
-    Friend Shared Sub GeneraSepaIsfas(bd As bdParlamento.parlamentoEntities, ns As List(Of bdParlamento.NOMINATRABAJADORCABECERA),
+    Friend Sub GeneraSepaIsfas(bd As bdParlamento.parlamentoEntities, ns As List(Of bdParlamento.NOMINATRABAJADORCABECERA),
                                 fds As List(Of CabeceraFirmadoc),
                                 idCuenta As Integer,
                                 FechaEmision As Date,
@@ -63,4 +62,4 @@ Partial Public Class ucDocumentosFirmadoc
 
 
 
-End Class
+End Module

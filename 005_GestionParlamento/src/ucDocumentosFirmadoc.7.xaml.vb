@@ -20,11 +20,25 @@ Imports norbeno.TSutilidades.Archivos
 Partial Public Class ucDocumentosFirmadoc
     Inherits Global.System.Windows.Controls.UserControl
     Implements zendaVex.IApLineas
+    Private Sub teEnvioMUFACE_Validate(sender As Object, e As ValidationEventArgs) Handles teEnvioMUFACE.Validate
+        ' Accepts 1 to 99 inclusive. Or evaluates both conversions, so e.Value is converted twice.
+        If CInt(e.Value) < 1 Or CInt(e.Value) > 99 Then
+            e.IsValid = False
+        Else
+            e.IsValid = True
+
+        End If
+
+    End Sub
+End Class
+
+''' <summary>Moved from class ucDocumentosFirmadoc (unchanged body) so that the Firmadoc pack runs without WPF.</summary>
+Public Module FirmadocSepaDerechosPasivos
     ''' <summary>
     ''' Builds a SEPA 34.14 file with the configured account as payer and a single MUGEJU transfer.
     ''' The ns list is not read here.
     ''' </summary>
-    Friend Shared Sub GeneraSepaDerechosPasivos(bd As bdParlamento.parlamentoEntities, ns As List(Of bdParlamento.NOMINATRABAJADORCABECERA), fds As List(Of CabeceraFirmadoc), ByVal idCuenta As Integer, FechaEmision As Date, FechaEjecucion As Date, sFicheroXML As String)
+    Friend Sub GeneraSepaDerechosPasivos(bd As bdParlamento.parlamentoEntities, ns As List(Of bdParlamento.NOMINATRABAJADORCABECERA), fds As List(Of CabeceraFirmadoc), ByVal idCuenta As Integer, FechaEmision As Date, FechaEjecucion As Date, sFicheroXML As String)
         Dim bens As New List(Of norbeno.SEPA3414.Beneficiario)
         Dim be As norbeno.SEPA3414.Beneficiario
         Dim ord As New norbeno.SEPA3414.Ordenante
@@ -55,14 +69,4 @@ Partial Public Class ucDocumentosFirmadoc
         norbeno.SEPA3414.Utilidades.GeneraXML(ord, bens, sFicheroXML, FechaEmision, FechaEjecucion)
         If sFicheroXML = "" Then DXMessageBox.Show("Se han  generado " & bens.Count.ToString & " transferencias de nominas en el fichero: " & sFicheroXML, "Generación Fichero SEPA 34.14")
     End Sub
-    Private Sub teEnvioMUFACE_Validate(sender As Object, e As ValidationEventArgs) Handles teEnvioMUFACE.Validate
-        ' Accepts 1 to 99 inclusive. Or evaluates both conversions, so e.Value is converted twice.
-        If CInt(e.Value) < 1 Or CInt(e.Value) > 99 Then
-            e.IsValid = False
-        Else
-            e.IsValid = True
-
-        End If
-
-    End Sub
-End Class
+End Module

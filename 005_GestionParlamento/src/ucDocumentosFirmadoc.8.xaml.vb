@@ -21,6 +21,11 @@ Partial Public Class ucDocumentosFirmadoc
         End Try
     End Sub
 
+End Class
+
+''' <summary>The Firmadoc pack without WPF (ucDocumentosFirmadoc action 1).</summary>
+Public Module FirmadocFicheros
+
     ''' <summary>
     ''' Inferred pack: the header from ObtieneClaseFirmadocs, then one SEPA 34.14 file per selected document
     ''' by its VALORALFABETICO1: RELRET withholdings (unions, court orders, party contributions), MUFACE,
@@ -28,7 +33,7 @@ Partial Public Class ucDocumentosFirmadoc
     ''' the party-contribution PDFs inside ObtieneClaseFirmadocs). File: folder + document description +
     ''' " " + payroll description + ".xml". Returns the files written.
     ''' </summary>
-    Friend Shared Function GeneraFicherosFirmadoc(bd As parlamentoEntities, idNomina As Integer, tipos As List(Of Integer), documentos As List(Of ENUMERACIONES),
+    Public Function GeneraFicherosFirmadoc(bd As parlamentoEntities, idNomina As Integer, tipos As List(Of Integer), documentos As List(Of ENUMERACIONES),
                                                   idCuenta As Integer, NumeroEnvioMuface As String, FechaEmision As Date, FechaEjecucion As Date,
                                                   sDirectorio As String) As List(Of String)
         If Not sDirectorio.EndsWith(IO.Path.DirectorySeparatorChar) Then sDirectorio &= IO.Path.DirectorySeparatorChar
@@ -52,4 +57,4 @@ Partial Public Class ucDocumentosFirmadoc
         Return ficheros
     End Function
 
-End Class
+End Module

@@ -108,74 +108,7 @@ Public Class ucIncorporaHuelga
 
                 Dim fichero As IO.TextReader = File.OpenText(OPFD.FileName)
 
-                Dim str As String = ""
-
-                Dim split As String()
-                Dim nif As String
-
-                ' str starts as "" so the loop is entered. ReadLine returns Nothing at end of
-                ' file.
-                While str IsNot Nothing
-                    str = fichero.ReadLine
-
-                    If str IsNot Nothing Then
-                        split = str.Split(";")
-
-                        ' Each line needs at least four semicolon-separated fields: the tax ID in
-                        ' the second, the date in the third and the hours in the fourth. A shorter
-                        ' line throws, so the catch block runs and nothing from the file is saved.
-                        nif = split(1).Trim
-
-                        ' An unknown tax ID shows one message box per line, and that line is
-                        ' skipped.
-                        If bd1.PERSONAS.Any(Function(x) x.NIF = nif) Then
-
-                            Dim persona As PERSONAS = bd1.PERSONAS.First(Function(x) x.NIF = nif)
-                            ' Only a strike that starts and ends on the file's date is reused. The
-                            ' date text is converted to Date implicitly, so it must parse under
-                            ' the current culture.
-                            If persona.HUELGAS.Any(Function(x) x.FECHAINICIO = split(2) AndAlso x.FECHAFIN = split(2)) Then
-
-                                Dim huelga As HUELGAS = persona.HUELGAS.First(Function(x) x.FECHAINICIO = split(2) AndAlso x.FECHAFIN = split(2))
-                                huelga.FECHAINICIO = split(2)
-                                huelga.FECHAFIN = split(2)
-                                ' Any "2" in the hours field gives 2 hours, otherwise 0. For
-                                ' example, "2" gives 2 and "4" gives 0.
-                                If split(3).Contains("2") Then
-                                    huelga.HORAS = 2
-                                Else
-                                    huelga.HORAS = 0
-                                End If
-                                huelga.IDNOMINAAPLICACION = idNomina
-                                huelga.IDNOMINAORIGENDATOS = idNomina
-                                ' The strike counts for both the regular payroll and social
-                                ' security.
-                                huelga.NOMINANORMAL = True
-                                huelga.NOMINASEGURIDADSOCIAL = True
-                            Else
-
-                                Dim nuevahuelga As New HUELGAS()
-                                nuevahuelga.FECHAINICIO = split(2)
-                                nuevahuelga.FECHAFIN = split(2)
-                                If split(3).Contains("2") Then
-                                    nuevahuelga.HORAS = 2
-                                Else
-                                    nuevahuelga.HORAS = 0
-                                End If
-                                nuevahuelga.IDNOMINAAPLICACION = idNomina
-                                nuevahuelga.IDNOMINAORIGENDATOS = idNomina
-                                nuevahuelga.NOMINANORMAL = True
-                                nuevahuelga.NOMINASEGURIDADSOCIAL = True
-                                persona.HUELGAS.Add(nuevahuelga)
-
-                            End If
-
-                        Else
-                            System.Windows.MessageBox.Show(nif)
-
-                        End If
-                    End If
-                End While
+                AccionesNominas.IncorporaHuelgas(bd1, idNomina, fichero, Sub(t) System.Windows.MessageBox.Show(t))
                 DevExpress.Xpf.Core.DXMessageBox.Show("Se han incorporado huelgas", 0)
 
                 fichero.Close()

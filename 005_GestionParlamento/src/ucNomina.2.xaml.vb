@@ -11,6 +11,12 @@ Partial Public Class ucNomina
 
 #Region "CONTROLES"
 
+    ' Named in grid Resources: no generated field; ucNomina.New takes them from the Resources.
+    Friend WithEvents cbPersonas As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
+    Friend WithEvents cbConceptosIncidencias As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
+    Friend WithEvents cbPersonasOtraRetribucion As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
+    Friend WithEvents cbTipoEnfermedad As DevExpress.Xpf.Editors.Settings.ComboBoxEditSettings
+
 #End Region
 
 #Region "INSTRUCCIONES CPU DE INICIALIZACIÓN"

@@ -9,6 +9,10 @@ Partial Public Class ucNomina
     Public Sub New()
         _EsLiquidacion = String.Equals(Comun.OtrosParametros, "liquidacion", StringComparison.OrdinalIgnoreCase)
         InitializeComponent()
+        cbPersonas = gcIncidencias.Resources("cbPersonas")
+        cbConceptosIncidencias = gcIncidencias.Resources("cbConceptosIncidencias")
+        cbPersonasOtraRetribucion = gcOtrasRetribuciones.Resources("cbPersonasOtraRetribucion")
+        cbTipoEnfermedad = gcEnfermedades.Resources("cbTipoEnfermedad")
     End Sub
 
     ''' <summary>The payroll (NOMINAS by IDNOMINAS; a new one when Nothing) and its grids: payslips, incidences, other retributions, sick leave.</summary>

@@ -12,7 +12,7 @@ Namespace Ficheros
         Public Sub LaSolicitudDeBorradorLlevaLaCuentaElMesYElTipoDeLiquidacion()
             Dim n = New Random().Next(100000000, 999999999).ToString
             Using bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)
-                Dim grupo = bd.GRUPOSENUMERACIONES.First(Function(x) x.GRUPO = "TIPCUEN")
+                Dim grupo = bd.GRUPOSENUMERACIONES.First(Function(g) g.GRUPO = "TIPCUEN")
                 Dim tipoLiq As New ENUMERACIONES With {.CODIGO = "TIPLIQ." & n, .DESCRIPCION = "LIQUIDACION " & n, .VALORALFABETICO1 = "L03", .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}
                 bd.ENUMERACIONES.AddObject(tipoLiq)
                 bd.SaveChanges()

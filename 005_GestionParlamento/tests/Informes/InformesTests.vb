@@ -68,27 +68,86 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J37: the maternity, reduced-day and unpaid-leave periods that touch the range, per person.
+    ' J46: one CORREOS row per payslip, body from CUNOMI, attachment path of the PDF on the file store
+    ' (ordinary payslips under nominas/ordinarias, settlements under nominas/dietas).
     <Fact>
-    Public Sub LosPeriodosDeMaternidadReduccionYPermisoQueTocanElRango()
-        Using bd = Conexion()
-            Dim a As New PERSONAS With {.NOMBRE = "MATERNIDAD", .APELLIDOS = Guid.NewGuid.ToString("N"), .NIF = "13000001A"}
-            Dim b As New PERSONAS With {.NOMBRE = "PERMISO", .APELLIDOS = Guid.NewGuid.ToString("N"), .NIF = "13000002B"}
-            Dim c As New PERSONAS With {.NOMBRE = "FUERA", .APELLIDOS = Guid.NewGuid.ToString("N"), .NIF = "13000003C"}
-            bd.PERSONAS.AddObject(a) : bd.PERSONAS.AddObject(b) : bd.PERSONAS.AddObject(c)
+    Public Sub LosCorreosDeNominasLlevanLaRutaDelPdfAdjunto()
+        Using bd = Conexion(), bdDestino = Conexion()
+            Dim p As New PERSONAS With {.NOMBRE = "NOMINA", .APELLIDOS = Guid.NewGuid.ToString("N"), .NIF = "13000004D", .CORREOELECTRONICO = "persona@correo.example"}
+            Dim n As New NOMINAS With {.DESCRIPCION = "MARZO 2031 " & p.APELLIDOS, .AÑO = 2031, .MES = 3}
+            bd.PERSONAS.AddObject(p) : bd.NOMINAS.AddObject(n)
             bd.SaveChanges()
-            bd.MATERNIDADES.AddObject(New bdParlamento.MATERNIDADES With {.IDPERSONA = a.IDPERSONA, .FECHAINICIO = #5/20/2033#, .FECHAFIN = #6/10/2033#})
-            bd.REDUCCIONDEJORNADA.AddObject(New REDUCCIONDEJORNADA With {.IDPERSONA = a.IDPERSONA, .FECHAINICIO = #1/1/2033#, .FECHAFIN = #2/1/2033#})
-            bd.PERMISOSSINRETRIBUCION.AddObject(New PERMISOSSINRETRIBUCION With {.IDPERSONA = b.IDPERSONA, .FECHAINICIO = #6/15/2033#})
-            bd.MATERNIDADES.AddObject(New bdParlamento.MATERNIDADES With {.IDPERSONA = c.IDPERSONA, .FECHAINICIO = #7/1/2033#, .FECHAFIN = #7/31/2033#})
+            Dim c As New NOMINATRABAJADORCABECERA With {.IDNOMINA = n.IDNOMINAS, .IDPERSONA = p.IDPERSONA}
+            bd.NOMINATRABAJADORCABECERA.AddObject(c)
             bd.SaveChanges()
 
-            Dim r = GestionParlamento.ucListadoMatRedPer.ObtieneMaternidades(#6/1/2033#, #6/30/2033#, bd).
-                Where(Function(x) {a.IDPERSONA, b.IDPERSONA, c.IDPERSONA}.Contains(x.idPersona)).OrderBy(Function(x) x.PERSONA.NOMBRE).ToList
-            Assert.Equal({"MATERNIDAD", "PERMISO"}, r.Select(Function(x) x.PERSONA.NOMBRE))
-            Assert.Equal(1, r(0).MATERNIDADES.Count)
-            Assert.Empty(r(0).REDUCCIONJORNADA)
-            Assert.Equal(1, r(1).PERMISOSSINRETRIBUCION.Count)
+            GestionParlamento.CorreosNominas.GeneraCorreos(bd, bdDestino, New List(Of NOMINATRABAJADORCABECERA) From {c}, False)
+            GestionParlamento.CorreosNominas.GeneraCorreos(bd, bdDestino, New List(Of NOMINATRABAJADORCABECERA) From {c}, True)
+
+            Dim correos = bdDestino.CORREOS.Where(Function(x) x.CODIGOAPLICACION = "CORREOSNOMINAS" And x.IDAPLICACION = c.IDNOMINATRABAJADOR).OrderBy(Function(x) x.IDCORREOS).ToList
+            Assert.Equal(2, correos.Count)
+            Assert.Equal("Nómina Mes " & n.DESCRIPCION, correos(0).ASUNTO)
+            Assert.Equal("nominas/ordinarias/2031/03/203103-" & p.IDPERSONA & ".pdf", correos(0).RUTAFICHEROADJUNTO)
+            Assert.Contains("Adjunto remitimos recibo de nómina correspondiente a " & n.DESCRIPCION, correos(0).CUERPO)
+            Assert.Equal("persona@correo.example", correos(0).DESTINATARIO)
+            Assert.Equal(bd.CUENTASCORREO.First(Function(x) x.CODIGO = "DEFECTO").IDCUENTA, correos(0).IDCUENTA)
+            Assert.Equal("Liquidación Mes " & n.DESCRIPCION, correos(1).ASUNTO)
+            Assert.Equal("nominas/dietas/2031/03/203103-" & p.IDPERSONA & ".pdf", correos(1).RUTAFICHEROADJUNTO)
+        End Using
+    End Sub
+
+    ' J34: the social fund's yearly sheet (the 2017 routine, which 2018 and later reuse with their own
+    ' reference dates): one row per person who joined by the end of the year, with the post of 1 July
+    ' (12 ordinary + 2 extra amounts) and the administration seniority. Year 1991 keeps other tests' persons out.
+    <Fact>
+    Public Sub LaHojaDelFondoSocialSumaElPuestoDeJulioYLaAntiguedad()
+        Const Año = 1991
+        Dim carpeta = IO.Path.Combine(IO.Path.GetTempPath(), "i13" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(carpeta)
+        Dim anterior = Environment.CurrentDirectory
+        Using bd = Conexion()
+            For Each d In {"PRODUCTIVIDAD", "FONDO ACCION SOCIAL"}
+                If Not bd.CONCEPTOSGENERALES.Any(Function(x) x.DESCRIPCION = d) Then bd.CONCEPTOSGENERALES.AddObject(New CONCEPTOSGENERALES With {.DESCRIPCION = d})
+            Next
+            ' the payroll values of 1 January of the next year: every rate 0 (the routine multiplies them)
+            Dim valores = bd.VALORESNOMINA.Where(Function(x) x.FECHAINCIO = New Date(Año + 1, 1, 1)).ToList
+            If valores.Count = 0 Then valores.Add(New VALORESNOMINA With {.FECHAINCIO = New Date(Año + 1, 1, 1)}) : bd.VALORESNOMINA.AddObject(valores(0))
+            For Each v In valores
+                For Each pr In GetType(VALORESNOMINA).GetProperties().Where(Function(x) x.PropertyType Is GetType(Decimal?))
+                    If pr.GetValue(v) Is Nothing Then pr.SetValue(v, CType(0D, Decimal?))
+                Next
+            Next
+            Dim sexo As New ENUMERACIONES With {.CODIGO = "T13.SEXO", .DESCRIPCION = "MUJER"}
+            Dim tipo As New ENUMERACIONES With {.CODIGO = "T13.TIPO", .DESCRIPCION = "FUNCIONARIO"}
+            Dim grupo As New ENUMERACIONES With {.CODIGO = "T13.GRUPO", .DESCRIPCION = "A1"}
+            bd.ENUMERACIONES.AddObject(sexo) : bd.ENUMERACIONES.AddObject(tipo) : bd.ENUMERACIONES.AddObject(grupo)
+            bd.SaveChanges()
+            Dim p As New PERSONAS With {.NOMBRE = "FONDO", .APELLIDOS = "AAA" & Guid.NewGuid.ToString("N"), .NIF = "13000005E", .FECHAALTA = New Date(1990, 1, 1),
+                .IDSEXO = sexo.IDENUMERACION, .IDTIPO = tipo.IDENUMERACION, .IDGRUPOFUNCIONARIO = grupo.IDENUMERACION,
+                .IMPORTETRIENIOADMINISTRACION = 100, .IMPORTETRIENIOADMINISTRACIONPAGAEXTRA = 50}
+            bd.PERSONAS.AddObject(p)
+            bd.SaveChanges()
+            Dim puesto As New PUESTOSTRABAJO With {.IDPERSONA = p.IDPERSONA, .FECHAINICIO = New Date(Año, 7, 1)}
+            bd.PUESTOSTRABAJO.AddObject(puesto)
+            bd.SaveChanges()
+            bd.CONCEPTOSPUESTOSDETRABAJO.AddObject(New CONCEPTOSPUESTOSDETRABAJO With {.IDPUESTOSTRABAJO = puesto.IDPUESTOSTRABAJO, .IMPORTE = 1000, .EXTRA = False})
+            bd.CONCEPTOSPUESTOSDETRABAJO.AddObject(New CONCEPTOSPUESTOSDETRABAJO With {.IDPUESTOSTRABAJO = puesto.IDPUESTOSTRABAJO, .IMPORTE = 500, .EXTRA = True})
+            bd.SaveChanges()
+            Try
+                Environment.CurrentDirectory = carpeta
+                GestionParlamento.RetribucionesFondo.RetribucionesTotales2017(bd, Año)
+            Finally
+                Environment.CurrentDirectory = anterior
+            End Try
+            ' the code writes "c:\tmp\..." as given: a file of that name in the working folder here
+            Dim libro As New DevExpress.Spreadsheet.Workbook
+            libro.LoadDocument(IO.File.ReadAllBytes(IO.Path.Combine(carpeta, "c:\tmp\RETRIBUCIONESPARAELFONDO2017.xls")), DevExpress.Spreadsheet.DocumentFormat.Xls)
+            Dim h = libro.Worksheets(0)
+            Assert.Equal("RETRIBUCIONES  AÑO1991", h.Name)
+            Dim fila = Enumerable.Range(2, 200).First(Function(f) h.Cells("A" & f).Value.ToString = "13000005E" AndAlso h.Cells("B" & f).Value.ToString.Contains(p.APELLIDOS))
+            Assert.Equal("MUJER", h.Cells("C" & fila).Value.ToString)
+            Assert.Equal(13000.0, h.Cells("G" & fila).Value.NumericValue)
+            Assert.Equal(1300.0, h.Cells("I" & fila).Value.NumericValue)
         End Using
     End Sub
 

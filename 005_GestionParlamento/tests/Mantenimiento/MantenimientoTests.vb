@@ -77,11 +77,11 @@ Namespace Mantenimiento
                 bd.SaveChanges()
 
                 ReglasGrupoEnumeraciones.CopiaGrupo(bd, origen, "COPIA DEL GRUPO")
-                Dim grupo = "PRUCOPIA" & Now.ToString("yyyyMMdd")
-                Dim copia = Grupo(bd, grupo)
+                Dim nombre = "PRUCOPIA" & Now.ToString("yyyyMMdd")
+                Dim copia = Grupo(bd, nombre)
                 Assert.Equal("COPIA DEL GRUPO", copia.DESCRIPCION)
                 Dim e = copia.ENUMERACIONES.Single
-                Assert.Equal(grupo & ".01", e.CODIGO)
+                Assert.Equal(nombre & ".01", e.CODIGO)
                 Assert.Equal(1.5D, CDec(e.VALORNUMERICO1))
                 Assert.Equal(1, origen.ENUMERACIONES.Count)
                 ' a description that exists (in any group) is refused

@@ -1,0 +1,68 @@
+Imports System.IO
+Imports System.Xml.Linq
+Imports bdParlamento
+Imports Xunit
+
+Namespace Ficheros
+
+    Public Class FirmadocTests
+
+        Private Shared Sub Concepto(bd As parlamentoEntities, nombre As String, descripcion As String)
+            If Not bd.CONCEPTOSGENERALES.Any(Function(x) x.NOMBRE = nombre) Then
+                bd.CONCEPTOSGENERALES.AddObject(New CONCEPTOSGENERALES With {.NOMBRE = nombre, .DESCRIPCION = descripcion})
+            End If
+        End Sub
+
+        ' J19: the Firmadoc pack of a payroll: the withholdings document writes one SEPA transfer per union.
+        <Fact>
+        Public Sub ElPaqueteFirmadocEscribeLaTransferenciaDeLasCuotasSindicales()
+            Dim n = New Random().Next(100000000, 999999999).ToString
+            Dim clave = "F" & n
+            Using bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)
+                For Each c In {({"RTJU", "RETENCION JUDICIAL"}), ({"CUAPFOPO", "CUOTA APORTACION FORMACION POLITICA"}), ({"COTMUTMUF", "COTIZACION MUTUALIDAD MUFACE"}),
+                               ({"COTMUTMUG", "COTIZACION MUGEJU"}), ({"COTPHU", "COTIZACION PHU"}), ({"COTDERPAS", "COTIZACION DERECHOS PASIVOS"}), ({"CUOSIN", "CUOTA SINDICATO"})}
+                    Concepto(bd, c(0), c(1))
+                Next
+                bd.SaveChanges()
+                Dim sindicato = bd.CONCEPTOSGENERALES.First(Function(x) x.DESCRIPCION = "CUOTA SINDICATO")
+                Dim grupo = bd.GRUPOSENUMERACIONES.First(Function(g) g.GRUPO = "TIPCUEN")
+                Dim cuenta As New ENUMERACIONES With {.CODIGO = "TIPCUEN." & n, .DESCRIPCION = "CUENTA " & n, .VALORALFABETICO1 = clave, .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}
+                bd.ENUMERACIONES.AddObject(cuenta)
+                For Each d In {({"IBAN", "ES9121000418450200051332"}), ({"BIC", "CAIXESBBXXX"}), ({"CIF", "S3000000A"}), ({"DOMICILIO", "PASEO"}),
+                               ({"CPO", "30203"}), ({"NUMDOMICILIO", "53"}), ({"CIUDAD", "CARTAGENA"}), ({"RAZONSOCIAL", "ASAMBLEA"})}
+                    bd.ENUMERACIONES.AddObject(New ENUMERACIONES With {.CODIGO = clave & "." & d(0), .DESCRIPCION = d(0), .VALORALFABETICO1 = d(1), .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION})
+                Next
+                Dim union As New ENUMERACIONES With {.CODIGO = "SIND." & n, .DESCRIPCION = "SINDICATO " & n, .VALORALFABETICOLARGO = "SINDICATO " & n, .VALORALFABETICO1 = "ES7921000813610123456789", .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}
+                bd.ENUMERACIONES.AddObject(union)
+                bd.SaveChanges()
+                Dim funcionario = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO")
+                Dim nomina As New NOMINAS With {.DESCRIPCION = "NOMINA " & n, .AÑO = 2024, .MES = 3, .FECHAINICIO = New Date(2024, 3, 1)}
+                ' Every person has an employer account (the Social Security part reads it for all payslips).
+                Dim ccc As New CUENTASCOTIZACIONPATRONAL With {.CODIGO = "30" & n}
+                For Each importe In {10D, 12.5D}
+                    Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2024, .MESNOMINA = 3, .ENUMERACIONES3 = funcionario, .IDSINDICATO1 = union.IDENUMERACION,
+                        .PERSONAS = New PERSONAS With {.NIF = "N" & importe.ToString("0") & n, .NOMBRE = "ANA", .APELLIDOS = "SOCIA", .IDSINDICATO1 = union.IDENUMERACION, .CUENTASCOTIZACIONPATRONAL = ccc}}
+                    c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.IDCONCEPTOSGENERALES = sindicato.IDCONCEPTOSGENERALES, .TOTALDEDUCCIONES = importe, .IMPORTE = importe})
+                    bd.NOMINATRABAJADORCABECERA.AddObject(c)
+                Next
+                bd.SaveChanges()
+
+                Dim dir = Path.Combine(Path.GetTempPath(), "firmadoc_" & n)
+                Directory.CreateDirectory(dir)
+                Dim documentos = bd.ENUMERACIONES.Where(Function(x) x.CODIGO = "FIRMADOC.RELRET").ToList
+                Dim ficheros = GestionParlamento.FirmadocFicheros.GeneraFicherosFirmadoc(bd, nomina.IDNOMINAS, New List(Of Integer), documentos, cuenta.IDENUMERACION, "1",
+                                                                                         New Date(2024, 3, 25), New Date(2024, 3, 28), dir)
+
+                Dim f = Assert.Single(ficheros)
+                Assert.Equal("RELACION RETENCIONES NOMINA " & n & ".xml", Path.GetFileName(f))
+                Dim xml = XDocument.Load(f)
+                Dim valor = Function(nombre As String) xml.Descendants().First(Function(e) e.Name.LocalName = nombre).Value
+                Assert.Equal("1", valor("NbOfTxs"))
+                Assert.Equal(22.5D, Decimal.Parse(valor("CtrlSum"), Globalization.CultureInfo.InvariantCulture))
+                Assert.Equal({"ES9121000418450200051332", "ES7921000813610123456789"}, xml.Descendants().Where(Function(e) e.Name.LocalName = "IBAN").Select(Function(e) e.Value))
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace
