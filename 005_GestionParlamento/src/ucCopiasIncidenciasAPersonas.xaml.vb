@@ -219,31 +219,5 @@ Public Class ucCopiasIncidenciasAPersonas : Implements zendaVex.IApCabLin
         End If
         gcPersonas.ItemsSource = Personas
     End Sub
-    ''' <summary>
-    ''' Copies every listed incidence to one person in one destination payroll, taking month and
-    ''' year from that payroll, and saves once.
-    ''' </summary>
-    Shared Sub CopiarIncidenciasAPersonas(bd As bdParlamento.parlamentoEntities, IdNominaActual As Integer, IdNominaDestino As Integer, ListaIncidencias As List(Of bdParlamento.INCIDENCIAS), IDPERSONA As Integer)
-        Try
-            Dim NominaDestino As bdParlamento.NOMINAS = (From x In bd.NOMINAS
-                               Where x.IDNOMINA = IdNominaDestino).First
-            For Each Incidencia As bdParlamento.INCIDENCIAS In ListaIncidencias
-                ' The state must be Added before the key is reset, since the context rejects key
-                ' changes on unchanged tracked entities. The listed objects themselves are
-                ' re-added, so after the loop they hold the last destination and person.
-                bd.ObjectStateManager.ChangeObjectState(Incidencia, EntityState.Added)
-                Incidencia.IDNOMINACABECERA = Nothing
-                Incidencia.IDNOMINA = IdNominaDestino
-                Incidencia.MESNOMINA = NominaDestino.MES
-                Incidencia.AÑONOMINA = NominaDestino.AÑO
-                Incidencia.IDINCIDENCIA = 0
-                Incidencia.IDPERSONA = IDPERSONA
-            Next
-            bd.SaveChanges()
-        Catch ex As Exception
-            ' Only the message reaches the caller, which shows it in an error box.
-            Throw New Exception(ex.Message)
-        End Try
-    End Sub
 
 End Class

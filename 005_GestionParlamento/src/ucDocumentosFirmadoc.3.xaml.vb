@@ -67,7 +67,7 @@ Public Module FirmadocSepaRetenciones
 
         If sFicheroXML = "" Then
 
-            DevExpress.Xpf.Core.DXMessageBox.Show("Se han  generado " & beneficiarios.Count.ToString & " transferencias de nominas en el fichero: " & sFicheroXML, "Generación Fichero SEPA 34.14")
+            Avisos.Muestra("Se han  generado " & beneficiarios.Count.ToString & " transferencias de nominas en el fichero: " & sFicheroXML, "Generación Fichero SEPA 34.14")
 
         End If
     End Sub

@@ -70,6 +70,6 @@ Public Module FirmadocSepaMuface
         '==============================================
         norbeno.SEPA3414.Utilidades.GeneraXML(Ordenante, Beneficiarios, sFicheroXML, FechaEmision, FechaEjecucion)
         '==============================================
-        If sFicheroXML = "" Then DevExpress.Xpf.Core.DXMessageBox.Show(String.Concat("Se han  generado ", Beneficiarios.Count.ToString, " transferencias de nominas en el fichero: ", sFicheroXML), "Generación Fichero SEPA 34.14")
+        If sFicheroXML = "" Then Avisos.Muestra(String.Concat("Se han  generado ", Beneficiarios.Count.ToString, " transferencias de nominas en el fichero: ", sFicheroXML), "Generación Fichero SEPA 34.14")
     End Sub
 End Module

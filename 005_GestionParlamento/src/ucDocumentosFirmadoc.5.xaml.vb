@@ -66,7 +66,7 @@ Public Module FirmadocSepaMugeju
 
         SEPA3414.Utilidades.GeneraXML(Ordenante, ListaBeneficiarios, sFicheroXML, FechaEmision, FechaEjecucion)
         If sFicheroXML = "" Then
-            DXMessageBox.Show("Se han  generado " & ListaBeneficiarios.Count.ToString & " transferencias de nominas en el fichero: " & sFicheroXML, "Generación Fichero SEPA 34.14")
+            Avisos.Muestra("Se han  generado " & ListaBeneficiarios.Count.ToString & " transferencias de nominas en el fichero: " & sFicheroXML, "Generación Fichero SEPA 34.14")
         End If
     End Sub
 

@@ -56,7 +56,7 @@ Public Module FirmadocSepaIsfas
         lId.Add(Identificador)
         SEPA3414.Utilidades.GeneraXML(emisor, lId, sFicheroXML, FechaEmision, FechaEjecucion)
         If sFicheroXML = "" Then
-            DXMessageBox.Show("Se han  generado " + lId.Count.ToString + " transferencias de nominas en el fichero: " + sFicheroXML, "Generación Fichero SEPA 34.14")
+            Avisos.Muestra("Se han  generado " + lId.Count.ToString + " transferencias de nominas en el fichero: " + sFicheroXML, "Generación Fichero SEPA 34.14")
         End If
     End Sub
 

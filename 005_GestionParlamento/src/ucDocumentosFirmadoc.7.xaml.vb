@@ -67,6 +67,6 @@ Public Module FirmadocSepaDerechosPasivos
         be.IdentificacionPago = fds(0).Nomina.DESCRIPCION
         bens.Add(be)
         norbeno.SEPA3414.Utilidades.GeneraXML(ord, bens, sFicheroXML, FechaEmision, FechaEjecucion)
-        If sFicheroXML = "" Then DXMessageBox.Show("Se han  generado " & bens.Count.ToString & " transferencias de nominas en el fichero: " & sFicheroXML, "Generación Fichero SEPA 34.14")
+        If sFicheroXML = "" Then Avisos.Muestra("Se han  generado " & bens.Count.ToString & " transferencias de nominas en el fichero: " & sFicheroXML, "Generación Fichero SEPA 34.14")
     End Sub
 End Module

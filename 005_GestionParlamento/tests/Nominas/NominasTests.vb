@@ -81,6 +81,28 @@ Namespace PantallasNominas
             End Using
         End Sub
 
+        <Fact>
+        Public Sub J08_CopiarIncidenciasAUnaPersonaLasPoneASuNombreEnLaNominaDestino()
+            Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim origen = Nomina(bd, "TIPONOM.N", 4), destino = Nomina(bd, "TIPONOM.N", 5)
+                Dim p1 As New PERSONAS With {.NOMBRE = "ORIGEN"}, p2 As New PERSONAS With {.NOMBRE = "DESTINO"}
+                bd.PERSONAS.AddObject(p1) : bd.PERSONAS.AddObject(p2)
+                bd.SaveChanges()
+                destino.IDNOMINA = destino.IDNOMINAS                      ' the screen finds the destination by NOMINAS.IDNOMINA
+                Dim i1 As New INCIDENCIAS With {.IDNOMINA = origen.IDNOMINAS, .AÑONOMINA = 2099, .MESNOMINA = 4, .IDPERSONA = p1.IDPERSONA, .CANTIDAD = 1, .IMPORTE = 40D}
+                bd.INCIDENCIAS.AddObject(i1)
+                bd.SaveChanges()
+
+                AccionesNominas.CopiarIncidenciasAPersonas(bd, origen.IDNOMINAS, destino.IDNOMINAS, New List(Of INCIDENCIAS) From {i1}, p2.IDPERSONA)
+
+                Dim idDes = destino.IDNOMINAS, idP1 = p1.IDPERSONA
+                Dim copia = bd.INCIDENCIAS.Where(Function(x) x.IDNOMINA = idDes).ToList.Single
+                Assert.Equal(p2.IDPERSONA, copia.IDPERSONA) : Assert.Equal(5, copia.MESNOMINA)
+                Assert.Equal(1, bd.INCIDENCIAS.Count(Function(x) x.IDPERSONA = idP1))  ' the origin row stays
+                tx.Rollback()
+            End Using
+        End Sub
+
         Private Shared Function Nif() As String
             Return "T" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
         End Function
