@@ -736,7 +736,9 @@ Partial Public Class NOMINAS
     Public Overridable Property ENUMERACIONES As ENUMERACIONES
     Public Overridable Property ENUMERACIONES1 As ENUMERACIONES
     Public Property FECHAFIN As Date?
+    Public Property FECHAFINLIQUIDACIONDIETA As Date?
     Public Property FECHAINICIO As Date?
+    Public Property FECHAINICIOLIQUIDACIONDIETA As Date?
     Public Property FECHAPAGO As Date?
     Public Property GENERANOMINILLA As Boolean
     Public Property IDNOMINA As Integer?

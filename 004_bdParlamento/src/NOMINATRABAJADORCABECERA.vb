@@ -12,6 +12,14 @@ Partial Public Class NOMINATRABAJADORCABECERA
             Otra.IDNOMINA <> IDNOMINA AndAlso Otra.NOMINAS.AÑO = NOMINAS.AÑO AndAlso Otra.NOMINAS.MES = NOMINAS.MES
     End Function
 
+    ''' <summary>NIF of the payslip's person (liquidaciones.CompletaPeriodosSiltra matches sick-leave stretches by it).</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public ReadOnly Property DNITRABAJADOR As String
+        Get
+            Return If(PERSONAS Is Nothing, Nothing, PERSONAS.NIF)
+        End Get
+    End Property
+
     ''' <summary>As ING (used for the solidarity contribution lines).</summary>
     Public Function inh(ByVal Otra As NOMINATRABAJADORCABECERA) As Boolean
         Return ING(Otra)

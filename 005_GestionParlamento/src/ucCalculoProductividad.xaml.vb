@@ -15,13 +15,6 @@ Partial Public Class ucCalculoProductividad
     Friend _NominaLiquidacion As String
     Dim comparacion As ComparadorNomina
 
-    Friend WithEvents contenido As System.Windows.Controls.Grid
-    Friend WithEvents lgDatosClase As DevExpress.Xpf.LayoutControl.LayoutGroup
-    Friend WithEvents cbNominaProductividad As DevExpress.Xpf.Editors.ComboBoxEdit
-    Friend WithEvents deFechaInicio As DevExpress.Xpf.Editors.DateEdit
-    Friend WithEvents deFechaFin As DevExpress.Xpf.Editors.DateEdit
-    Friend WithEvents teImporteSemestreProductividad As DevExpress.Xpf.Editors.TextEdit
-
     Public Sub New()
         InitializeComponent()
     End Sub
@@ -31,7 +24,6 @@ Partial Public Class ucCalculoProductividad
             Return "Calculo Productividad"
         End Get
     End Property
-
 
     Public ReadOnly Property CampoIndice As String Implements IApCabLin.CampoIndice
         Get
@@ -58,7 +50,6 @@ Partial Public Class ucCalculoProductividad
         ' This uses the bd that ObtieneContexto creates, so it only works after that call.
         Return Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", apCL.dsc.idUsuario)
     End Function
-
 
     Public Function ObtieneTituloPestaña() As String Implements IApCabLin.ObtieneTituloPestaña
         Return ""
@@ -110,6 +101,5 @@ Partial Public Class ucCalculoProductividad
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
         Return Nothing
     End Function
-
 
 End Class

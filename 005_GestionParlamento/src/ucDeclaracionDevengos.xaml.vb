@@ -172,14 +172,7 @@ Public Class ucDeclaracionDevengos
                     ' A declaration still being created has no linked payments to remove.
                     If apCL.Estado <> EstadosCablin.Alta Then
                         Dim d As DECLARACIONESDEVENGOS = apCL.DataContext
-                        Dim lin As Integer = 0
-                        For Each fila In apCL.Lineas(0).SelectedItems
-                            ' Clearing the link returns the payment to the pool of undeclared
-                            ' payments. The declaration's FECHADECLARACION is left unchanged.
-                            fila.IDDECLARACION = Nothing
-                            lin += 1
-                        Next
-                        bd.SaveChanges()
+                        Dim lin As Integer = DeclaracionModelo111.QuitaDeLaDeclaracion(bd, apCL.Lineas(0).SelectedItems)
                         ' Reloaded so the grid no longer shows the removed payments.
                         ObtieneDataContext(d.IDDECLARACION, False)
                         DXMessageBox.Show(" Nº de devengos sacados de la declaración: " & lin.ToString)
@@ -290,11 +283,7 @@ Public Class ucDeclaracionDevengos
                             If DXMessageBox.Show("¿Desea marcar los devengos como declarados?", "Atención", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
                                 ' Once FECHADECLARACION is set, actions 2 and 3 refuse to run and
                                 ' the grid shows only the linked payments.
-                                d.FECHADECLARACION = Now.Date
-                                For Each dv As DEVENGOS In listaDevengos
-                                    dv.IDDECLARACION = d.IDDECLARACION
-                                Next
-                                bd.SaveChanges()
+                                DeclaracionModelo111.MarcaDeclarados(bd, d, listaDevengos)
                                 ObtieneDataContext(d.IDDECLARACION, False)
                             End If
                         End If

@@ -58,10 +58,3 @@ Public Module FirmadocFicheros
     End Function
 
 End Module
-
-''' <summary>Messages of the Firmadoc builders, kept apart so that the builders themselves run without WPF.</summary>
-Friend Module Avisos
-    Friend Sub Muestra(Texto As String, Titulo As String)
-        DXMessageBox.Show(Texto, Titulo)
-    End Sub
-End Module

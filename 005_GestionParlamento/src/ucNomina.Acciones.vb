@@ -31,6 +31,10 @@ Partial Public Class ucNomina
         blo = New BindingList(Of OTRASRETRIBUCIONES)(bd.OTRASRETRIBUCIONES.Where(Function(x) x.AÑO = año And x.MES = mes).ToList)
         Dim inicio As New Date(If(año > 0, año, Today.Year), If(mes > 0, mes, 1), 1)
         Dim fin As Date = inicio.AddMonths(1).AddDays(-1)
+        ' Cargado adds the AddingNew handlers once, to the first lists; a reload (RefrescaUC) builds new lists, so they get
+        ' them here too (the handlers do nothing when the other one already made the row).
+        AddHandler bli.AddingNew, AddressOf IncidenciasAddingNew
+        AddHandler blo.AddingNew, AddressOf OtraRetribucionAddingNew
         gcNominas.ItemsSource = blnc
         gcIncidencias.ItemsSource = bli
         gcOtrasRetribuciones.ItemsSource = blo
@@ -39,6 +43,7 @@ Partial Public Class ucNomina
     End Function
 
     Private Sub IncidenciasAddingNew(sender As Object, e As AddingNewEventArgs)
+        If e.NewObject IsNot Nothing Then Exit Sub
         Dim n As NOMINAS = apCL.DataContext
         Dim i As New INCIDENCIAS With {.IDNOMINA = n.IDNOMINAS, .AÑONOMINA = n.AÑO, .MESNOMINA = n.MES, .ESDELIQUIDACION = _EsLiquidacion, .CANTIDAD = 1}
         n.INCIDENCIAS.Add(i)
@@ -46,6 +51,7 @@ Partial Public Class ucNomina
     End Sub
 
     Private Sub OtraRetribucionAddingNew(sender As Object, e As AddingNewEventArgs)
+        If e.NewObject IsNot Nothing Then Exit Sub
         Dim n As NOMINAS = apCL.DataContext
         Dim o As New OTRASRETRIBUCIONES With {.AÑO = n.AÑO, .MES = n.MES}
         bd.OTRASRETRIBUCIONES.AddObject(o)

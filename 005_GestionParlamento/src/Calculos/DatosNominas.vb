@@ -19,6 +19,10 @@ Public Class enfermedades
     Public DiasSinSalario As Double
     Public Importe75Accidente As Double
     Public BaseMensualOriginal As Double
+    ' Person, SILTRA period type and full base of the stretch (read by liquidaciones.CompletaPeriodosSiltra).
+    Public DNITRABAJADOR As String
+    Public IDTIPOPERIODOTRAMO As Integer
+    Public BaseEnfermedad100x100 As Double
 
     Public Sub New(FechaInicio As Date?, FechaFin As Date?, idEnfermedad As Integer, Dias As Double, DiasNormalizada30 As Double, Cuantia As Double,
                    Dias60 As Double, Importe60 As Double, Dias75 As Double, Importe75 As Double, DiasAccidente As Double, DiasMesAccidente As Double,

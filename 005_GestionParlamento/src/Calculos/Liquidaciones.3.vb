@@ -212,7 +212,7 @@ Namespace Calculos
                             Dim BaseEnfermedadPeriodoSiltraALiquidar As Double = listaDeEnfermedadesEnUnMes.enfermedad.First(Function(x) x.DNITRABAJADOR = nc.DNITRABAJADOR And x.IDTIPOPERIODOTRAMO = 208).BaseEnfermedad100x100
                             PeriodoTramo.DIAS = PeriodoTramo.DIAS - 1
                             For Each tramo In PeriodoTramo.TRAMOSSILTRA.ToList
-                                tramo.IMPORTE = Math.Round(BaseEnfermedadPeriodoSiltraALiquidar / 30 * PeriodoTramo.DIAS, 2, MidpointRounding.AwayFromZero)
+                                tramo.IMPORTE = Math.Round(CDbl(BaseEnfermedadPeriodoSiltraALiquidar / 30 * PeriodoTramo.DIAS), 2, MidpointRounding.AwayFromZero)
                             Next
                         End If
 

@@ -313,7 +313,7 @@ Partial Public Class Nominas
 
     ''' <summary>Deletes a payslip with its lines, breakdowns, pay in kind and SILTRA periods; its
     ''' incidences are released.</summary>
-    Private Shared Sub EliminaNominaTrabajador(bdp As parlamentoEntities, nc As NOMINATRABAJADORCABECERA)
+    Friend Shared Sub EliminaNominaTrabajador(bdp As parlamentoEntities, nc As NOMINATRABAJADORCABECERA)
         For Each incidencia In nc.INCIDENCIAS.ToList
             incidencia.IDNOMINACABECERA = Nothing
             nc.INCIDENCIAS.Remove(incidencia)

@@ -277,7 +277,7 @@ Partial Public Class Nominas
         End Try
     End Sub
 
-    Private Shared Sub AñadeNominaTrabajadorPagoEspecie(ByVal nc As NOMINATRABAJADORCABECERA, ByVal per As PERSONAS, ByVal Descripcion As String, ByVal Importe As Double, ByVal CotSS As Boolean, ByVal PorRedJorTotal As Double)
+    Friend Shared Sub AñadeNominaTrabajadorPagoEspecie(ByVal nc As NOMINATRABAJADORCABECERA, ByVal per As PERSONAS, ByVal Descripcion As String, ByVal Importe As Double, ByVal CotSS As Boolean, ByVal PorRedJorTotal As Double)
         Try
             Dim nl As New NOMINATRABAJADORPAGOESPECIE
             nl.DESCRIPCION = Descripcion

@@ -14,7 +14,7 @@ Partial Public Class Nominas
     ''' with a single line, or with any line whose description contains "COTIZACION", are left as
     ''' they are.
     ''' </summary>
-    Private Shared Sub AgrupaNominaTrabajadorLinea(nc As NOMINATRABAJADORCABECERA, per As PERSONAS, Todoslosconceptosgenerales As List(Of CONCEPTOSGENERALES), bd As bdParlamento.parlamentoEntities, FechaInicioPuestoAgrupado As Date, FechaFinPuestoAgrupado As Date, DiasTotalesPermisosSinRetribuir As Integer, DiasHuelga As Integer)
+    Friend Shared Sub AgrupaNominaTrabajadorLinea(nc As NOMINATRABAJADORCABECERA, per As PERSONAS, Todoslosconceptosgenerales As List(Of CONCEPTOSGENERALES), bd As bdParlamento.parlamentoEntities, FechaInicioPuestoAgrupado As Date, FechaFinPuestoAgrupado As Date, DiasTotalesPermisosSinRetribuir As Integer, DiasHuelga As Integer)
         Try
             Dim nimpncfila As NOMINATRABAJADORLINEA = Nothing
             Dim numlineas As Integer = nc.NOMINATRABAJADORLINEA.GroupBy(Function(x) x.IDCONCEPTOGENERAL).Count

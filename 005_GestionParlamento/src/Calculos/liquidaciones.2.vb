@@ -29,11 +29,11 @@ Namespace Calculos
                     Dim lstConceptos As List(Of CONCEPTOSGENERALES) = (From n In bdp.CONCEPTOSGENERALES Select n).ToList
                     Dim sftp As SftpClient
                     ' First throws when idNomina does not exist.
-                    Dim nomina As NOMINAS = (From n In bdp.NOMINAS Where n.IDNOMINAS = idNomina).First
+                    Dim nomina As bdParlamento.NOMINAS = (From n In bdp.NOMINAS Where n.IDNOMINAS = idNomina).First
                     ' Connects once before the loop, so a failed connection aborts before any
                     ' member is processed.
                     sftp = ConectaServidorSftp(bdp)
-                    sftp.Connect()
+                    If GuardarEnBD AndAlso nomina.GENERANOMINILLA Then sftp.Connect() ' only a payslip PDF uploads
                     Dim DiasMesInteger As Integer = 0
                     'Haremos un bucle para los 31 dias del mes y si tiene incidencias
                     Dim Mes(42) As Integer
@@ -115,7 +115,7 @@ Namespace Calculos
                             Dim DietasAnteriores As List(Of NOMINATRABAJADORCABECERA) = (From na In bdp.NOMINATRABAJADORCABECERA Where na.IDPERSONA = Persona.IDPERSONA And na.IDNOMINA = nomina.IDNOMINAS And na.ESLIQUIDACIONDIPUTADO = True).ToList
                             If DietasAnteriores.Count > 0 Then
                                 For Each dieta As NOMINATRABAJADORCABECERA In DietasAnteriores
-                                    bdp.DeleteObject(dieta)
+                                    Nominas.EliminaNominaTrabajador(bdp, dieta)
                                 Next
                             End If
                             DietasTotales = New NOMINATRABAJADORCABECERA
@@ -145,7 +145,7 @@ Namespace Calculos
                             ' otherwise. The "/" gives a Double that is rounded to Integer: 1 of 3
                             ' gives 33.
                             If GuardarEnBD Then Worker.ReportProgress(contador * 100 / cantidad, pp)
-                            Dim asistencias = (From x In Persona.ASISTENCIASSESIONES Where x.IDASISTENCIASSESION Is Nothing = False And x.SESIONES.FECHAHORAINICIO >= nomina.FECHAINICIO And x.SESIONES.FECHAHORAINICIO <= nomina.FECHAFIN).OrderBy(Function(x) x.SESIONES.FECHAHORAINICIO).ToList
+                            Dim asistencias = (From x In Persona.ASISTENCIASSESIONES Where IsNothing(x.IDASISTENCIASSESION) = False And x.SESIONES.FECHAHORAINICIO >= nomina.FECHAINICIO And x.SESIONES.FECHAHORAINICIO <= nomina.FECHAFIN).OrderBy(Function(x) x.SESIONES.FECHAHORAINICIO).ToList
                             'recorremos los días del mes
                             Dim i As Integer
                             For Each ASISTENCIA As ASISTENCIASSESIONES In asistencias
@@ -369,12 +369,12 @@ Namespace Calculos
                             Dim importeSeguro As Double = Math.Round(CDbl(Persona.SEGUROACCIDENTE) / dias * DiasMesInteger, 2, MidpointRounding.AwayFromZero)
 
                             Dim IDConceptoSeguro As Integer = (From n In lstConceptos Where n.NOMBRE = "PAGO ESPECIE SEGURO").First.IDCONCEPTOSGENERALES
-                            Dim conInc = Persona.INCIDENCIAS.Where(Function(x) x.TIPOSINCIDENCIA.CODIGO = "TI.SEG.ACC").Count
+                            Dim conInc = Persona.INCIDENCIAS.Where(Function(x) x.TIPOSINCIDENCIA IsNot Nothing AndAlso x.TIPOSINCIDENCIA.CODIGO = "TI.SEG.ACC").Count
 
                             ' A TI.SEG.ACC incident replaces the prorated amount with the IMPORTE
                             ' of the first such incident.
                             If conInc > 0 Then
-                                Dim incid As INCIDENCIAS = Persona.INCIDENCIAS.Where(Function(x) x.TIPOSINCIDENCIA.CODIGO = "TI.SEG.ACC").First
+                                Dim incid As INCIDENCIAS = Persona.INCIDENCIAS.Where(Function(x) x.TIPOSINCIDENCIA IsNot Nothing AndAlso x.TIPOSINCIDENCIA.CODIGO = "TI.SEG.ACC").First
                                 importeSeguro = incid.IMPORTE
                             End If
 
@@ -434,7 +434,7 @@ Namespace Calculos
                             DietasTotales.MESNOMINA = nomina.MES
                             DietasTotales.AÑONOMINA = nomina.AÑO
                             DietasTotales.TOTALHABERES = Math.Round(DietasTotales.NOMINATRABAJADORLINEA.Where(Function(x) Convert.ToInt64(x.TOTALRETRIBUCIONES) And x.CONCEPTOSGENERALES.COTIZAIRPF).Sum(Function(x) x.TOTALRETRIBUCIONES), 2, MidpointRounding.AwayFromZero)
-                            DietasTotales.TOTALDEDUCCIONES = Math.Round(DietasTotales.NOMINATRABAJADORLINEA.Sum(Function(x) x.TOTALDEDUCCIONES), 2, MidpointRounding.AwayFromZero)
+                            DietasTotales.TOTALDEDUCCIONES = Math.Round(CDec(DietasTotales.NOMINATRABAJADORLINEA.Sum(Function(x) x.TOTALDEDUCCIONES)), 2, MidpointRounding.AwayFromZero)
                             ' Net equals earned minus deductions: 680.5 − 0 = 680.5.
                             DietasTotales.TOTALLIQUIDO = DietasTotales.TOTALDEVENGADO - DietasTotales.TOTALDEDUCCIONES
                             DietasLiquidadasGenerada.Add(DietasTotales)
@@ -463,7 +463,7 @@ Namespace Calculos
                             Dim DietasMensuales = (From na In bdp.NOMINATRABAJADORCABECERA Where na.IDPERSONA = Persona.IDPERSONA And na.IDNOMINA = nomina.IDNOMINAS And na.ESLIQUIDACIONDIPUTADO = True).ToList
                             If DietasMensuales.Count > 0 Then
                                 For Each dieta As NOMINATRABAJADORCABECERA In DietasMensuales
-                                    bdp.DeleteObject(dieta)
+                                    Nominas.EliminaNominaTrabajador(bdp, dieta)
                                 Next
                             End If
                             ' A member with no compensation gets a header only when they have
@@ -521,7 +521,7 @@ Namespace Calculos
                                 DietasTotales.AÑONOMINA = nomina.AÑO
 
                                 DietasTotales.TOTALHABERES = Math.Round(DietasTotales.NOMINATRABAJADORLINEA.Where(Function(x) Convert.ToInt64(x.TOTALRETRIBUCIONES) And x.CONCEPTOSGENERALES.COTIZAIRPF).Sum(Function(x) x.TOTALRETRIBUCIONES), 2, MidpointRounding.AwayFromZero)
-                                DietasTotales.TOTALDEDUCCIONES = Math.Round(DietasTotales.NOMINATRABAJADORLINEA.Sum(Function(x) x.TOTALDEDUCCIONES), 2, MidpointRounding.AwayFromZero)
+                                DietasTotales.TOTALDEDUCCIONES = Math.Round(CDec(DietasTotales.NOMINATRABAJADORLINEA.Sum(Function(x) x.TOTALDEDUCCIONES)), 2, MidpointRounding.AwayFromZero)
                                 DietasTotales.TOTALLIQUIDO = DietasTotales.TOTALDEVENGADO - DietasTotales.TOTALDEDUCCIONES
                                 DietasTotales.ESLIQUIDACIONDIPUTADO = True
                                 DietasLiquidadasGenerada.Add(DietasTotales)

@@ -102,12 +102,12 @@ Partial Public Class liquidaciones
                         ' Those two parts are prorated by days alone. For example, with Base 3000,
                         ' proration 300, in-kind 0, DiasMes 30, 15 days and 50%: 2700/30*15*0.5 =
                         ' 675, plus 300/30*15 = 150, gives 825.00.
-                        ts.IMPORTE = Math.Round((Base - nc.PRORRATAPRODUCTIVIDAD - nc.TOTALSEGURIDADSOCIALPAGOENESPECIE) / DiasMes * Diasenfermedad * ReduccionDeJornada / 100 + nc.PRORRATAPRODUCTIVIDAD / DiasMes * Diasenfermedad + nc.TOTALSEGURIDADSOCIALPAGOENESPECIE / DiasMes * Diasenfermedad, 2, MidpointRounding.AwayFromZero)
+                        ts.IMPORTE = Math.Round(CDbl((Base - nc.PRORRATAPRODUCTIVIDAD - nc.TOTALSEGURIDADSOCIALPAGOENESPECIE) / DiasMes * Diasenfermedad * ReduccionDeJornada / 100 + nc.PRORRATAPRODUCTIVIDAD / DiasMes * Diasenfermedad + nc.TOTALSEGURIDADSOCIALPAGOENESPECIE / DiasMes * Diasenfermedad), 2, MidpointRounding.AwayFromZero)
                         p.TRAMOSSILTRA.Add(ts)
 
                         ts = New bdParlamento.TRAMOSSILTRA
                         ts.IDTIPOTRAMO = 10
-                        ts.IMPORTE = Math.Round((Base - nc.PRORRATAPRODUCTIVIDAD - nc.TOTALSEGURIDADSOCIALPAGOENESPECIE) / DiasMes * Diasenfermedad * ReduccionDeJornada / 100 + nc.PRORRATAPRODUCTIVIDAD / DiasMes * Diasenfermedad + nc.TOTALSEGURIDADSOCIALPAGOENESPECIE / DiasMes * Diasenfermedad, 2, MidpointRounding.AwayFromZero)
+                        ts.IMPORTE = Math.Round(CDbl((Base - nc.PRORRATAPRODUCTIVIDAD - nc.TOTALSEGURIDADSOCIALPAGOENESPECIE) / DiasMes * Diasenfermedad * ReduccionDeJornada / 100 + nc.PRORRATAPRODUCTIVIDAD / DiasMes * Diasenfermedad + nc.TOTALSEGURIDADSOCIALPAGOENESPECIE / DiasMes * Diasenfermedad), 2, MidpointRounding.AwayFromZero)
                         p.TRAMOSSILTRA.Add(ts)
 
                         ts = New bdParlamento.TRAMOSSILTRA
@@ -167,11 +167,11 @@ Partial Public Class liquidaciones
                     ts.IDTIPOTRAMO = 1
                     ' This is the same prorated formula as the partial ACTI branch. Keep the two
                     ' in step.
-                    ts.IMPORTE = Math.Round((Base - nc.PRORRATAPRODUCTIVIDAD - nc.TOTALSEGURIDADSOCIALPAGOENESPECIE) / DiasMes * Diasenfermedad * ReduccionDeJornada / 100 + nc.PRORRATAPRODUCTIVIDAD / DiasMes * Diasenfermedad + nc.TOTALSEGURIDADSOCIALPAGOENESPECIE / DiasMes * Diasenfermedad, 2, MidpointRounding.AwayFromZero)
+                    ts.IMPORTE = Math.Round(CDbl((Base - nc.PRORRATAPRODUCTIVIDAD - nc.TOTALSEGURIDADSOCIALPAGOENESPECIE) / DiasMes * Diasenfermedad * ReduccionDeJornada / 100 + nc.PRORRATAPRODUCTIVIDAD / DiasMes * Diasenfermedad + nc.TOTALSEGURIDADSOCIALPAGOENESPECIE / DiasMes * Diasenfermedad), 2, MidpointRounding.AwayFromZero)
                     p.TRAMOSSILTRA.Add(ts)
                     ts = New bdParlamento.TRAMOSSILTRA
                     ts.IDTIPOTRAMO = 10
-                    ts.IMPORTE = Math.Round((Base - nc.PRORRATAPRODUCTIVIDAD - nc.TOTALSEGURIDADSOCIALPAGOENESPECIE) / DiasMes * Diasenfermedad * ReduccionDeJornada / 100 + nc.PRORRATAPRODUCTIVIDAD / DiasMes * Diasenfermedad + nc.TOTALSEGURIDADSOCIALPAGOENESPECIE / DiasMes * Diasenfermedad, 2, MidpointRounding.AwayFromZero)
+                    ts.IMPORTE = Math.Round(CDbl((Base - nc.PRORRATAPRODUCTIVIDAD - nc.TOTALSEGURIDADSOCIALPAGOENESPECIE) / DiasMes * Diasenfermedad * ReduccionDeJornada / 100 + nc.PRORRATAPRODUCTIVIDAD / DiasMes * Diasenfermedad + nc.TOTALSEGURIDADSOCIALPAGOENESPECIE / DiasMes * Diasenfermedad), 2, MidpointRounding.AwayFromZero)
                     p.TRAMOSSILTRA.Add(ts)
                     ts = New bdParlamento.TRAMOSSILTRA
                     ts.IDTIPOTRAMO = 33

@@ -98,7 +98,7 @@ Public Class InformesTests
 
     ' J34: the social fund's yearly sheet (the 2017 routine, which 2018 and later reuse with their own
     ' reference dates): one row per person who joined by the end of the year, with the post of 1 July
-    ' (12 ordinary + 2 extra amounts) and the administration seniority. Year 1991 keeps other tests' persons out.
+    ' (12 ordinary + 2 extra amounts) and the administration trienios at the rates of VALORESNOMINA (12 + 2 times). Year 1991 keeps other tests' persons out.
     <Fact>
     Public Sub LaHojaDelFondoSocialSumaElPuestoDeJulioYLaAntiguedad()
         Const Año = 1991
@@ -116,6 +116,7 @@ Public Class InformesTests
                 For Each pr In GetType(VALORESNOMINA).GetProperties().Where(Function(x) x.PropertyType Is GetType(Decimal?))
                     If pr.GetValue(v) Is Nothing Then pr.SetValue(v, CType(0D, Decimal?))
                 Next
+                v.TRIADMA1 = 40 : v.TRIADMA1X = 30
             Next
             Dim sexo As New ENUMERACIONES With {.CODIGO = "T13.SEXO", .DESCRIPCION = "MUJER"}
             Dim tipo As New ENUMERACIONES With {.CODIGO = "T13.TIPO", .DESCRIPCION = "FUNCIONARIO"}
@@ -123,9 +124,12 @@ Public Class InformesTests
             bd.ENUMERACIONES.AddObject(sexo) : bd.ENUMERACIONES.AddObject(tipo) : bd.ENUMERACIONES.AddObject(grupo)
             bd.SaveChanges()
             Dim p As New PERSONAS With {.NOMBRE = "FONDO", .APELLIDOS = "AAA" & Guid.NewGuid.ToString("N"), .NIF = "13000005E", .FECHAALTA = New Date(1990, 1, 1),
-                .IDSEXO = sexo.IDENUMERACION, .IDTIPO = tipo.IDENUMERACION, .IDGRUPOFUNCIONARIO = grupo.IDENUMERACION,
-                .IMPORTETRIENIOADMINISTRACION = 100, .IMPORTETRIENIOADMINISTRACIONPAGAEXTRA = 50, .TRIENIOSPARLAMENTOA1 = 0, .TRIENIOSPARLAMENTOA2 = 0,
-                .TRIENIOSPARLAMENTOB = 0, .TRIENIOSPARLAMENTOC1 = 0, .TRIENIOSPARLAMENTOC2 = 0, .TRIENIOSPARLAMENTOE = 0}
+                .IDSEXO = sexo.IDENUMERACION, .IDTIPO = tipo.IDENUMERACION, .IDGRUPOFUNCIONARIO = grupo.IDENUMERACION}
+            ' two administration trienios of group A1, no other (the routine multiplies every counter)
+            For Each pr In GetType(PERSONAS).GetProperties().Where(Function(x) x.Name.StartsWith("TRIENIOS") AndAlso x.PropertyType Is GetType(Integer?) AndAlso x.CanWrite)
+                pr.SetValue(p, CType(0, Integer?))
+            Next
+            p.TRIENIOSADMINISTRACIONA1 = 2
             bd.PERSONAS.AddObject(p)
             bd.SaveChanges()
             Dim puesto As New PUESTOSTRABAJO With {.IDPERSONA = p.IDPERSONA, .FECHAINICIO = New Date(Año, 7, 1)}
@@ -148,8 +152,117 @@ Public Class InformesTests
             Dim fila = Enumerable.Range(2, 200).First(Function(f) h.Cells("A" & f).Value.ToString = "13000005E" AndAlso h.Cells("B" & f).Value.ToString.Contains(p.APELLIDOS))
             Assert.Equal("MUJER", h.Cells("C" & fila).Value.ToString)
             Assert.Equal(13000.0, h.Cells("G" & fila).Value.NumericValue)
-            Assert.Equal(1300.0, h.Cells("I" & fila).Value.NumericValue)
+            Assert.Equal(2 * 40 * 12 + 2 * 30 * 2, h.Cells("I" & fila).Value.NumericValue)
         End Using
+    End Sub
+
+    ' J39: the loan balances of a payroll: one row per loan payment line with the balance left that month
+    ' (template LISAPR); loans started this year after January are also listed apart (E:F, current year).
+    <Fact>
+    Public Sub ElSaldoDePrestamosDaElSaldoRestanteYLosDelEjercicioCorriente()
+        Dim carpeta = IO.Path.Combine(IO.Path.GetTempPath(), "i13" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(carpeta)
+        Dim anterior = Environment.CurrentDirectory
+        Using bd = Conexion()
+            Dim p As New PERSONAS With {.NOMBRE = "PRESTAMO", .APELLIDOS = Guid.NewGuid.ToString("N"), .NIF = "13000006F"}
+            Dim n As New NOMINAS With {.DESCRIPCION = "MARZO 2032", .AÑO = 2032, .MES = 3, .FECHAINICIO = #3/1/2032#, .FECHAFIN = #3/31/2032#}
+            bd.PERSONAS.AddObject(p) : bd.NOMINAS.AddObject(n)
+            bd.SaveChanges()
+            Dim c As New NOMINATRABAJADORCABECERA With {.IDNOMINA = n.IDNOMINAS, .IDPERSONA = p.IDPERSONA, .MESNOMINA = 3, .AÑONOMINA = 2032}
+            Dim pr As New PRESTAMOS With {.IDPERSONA = p.IDPERSONA, .FECHAINICIO = #2/1/2032#, .IMPORTE = 3000}
+            bd.NOMINATRABAJADORCABECERA.AddObject(c) : bd.PRESTAMOS.AddObject(pr)
+            bd.SaveChanges()
+            bd.NOMINATRABAJADORPAGOESPECIE.AddObject(New NOMINATRABAJADORPAGOESPECIE With {.IDNOMINATRABAJADOR = c.IDNOMINATRABAJADOR, .DESCRIPCION = "PRESTAMO VIVIENDA"})
+            bd.AMORTIZACIONESPRESTAMOS.AddObject(New AMORTIZACIONESPRESTAMOS With {.IDPRESTAMO = pr.IDPRESTAMOS, .MES = 3, .AÑO = 2032, .SALDORESTANTE = 2500})
+            bd.SaveChanges()
+            Dim fichero As String
+            Try
+                Environment.CurrentDirectory = carpeta
+                fichero = GestionParlamento.SaldoPrestamos.GeneraSaldoPrestamos(bd, n.IDNOMINAS)
+            Finally
+                Environment.CurrentDirectory = anterior
+            End Try
+            Assert.Equal("c:\tmp\SaldoPrestamosAMarzo2032.xls", fichero)
+            Dim libro As New DevExpress.Spreadsheet.Workbook
+            libro.LoadDocument(IO.File.ReadAllBytes(IO.Path.Combine(carpeta, fichero)), DevExpress.Spreadsheet.DocumentFormat.Xls)
+            Dim h = libro.Worksheets(0)
+            Assert.Equal("13000006F", h.Cells("A7").Value.ToString)
+            Assert.Equal(2500.0, h.Cells("C7").Value.NumericValue)
+            Assert.Equal(2500.0, h.Cells("F7").Value.NumericValue)
+        End Using
+    End Sub
+
+    ' J42: persons whose post ends on the chosen day are listed (template FINPUESTO) and that post's end date is
+    ' cleared (saved by the screen after the file); a post ending another day is left alone.
+    <Fact>
+    Public Sub ElListadoDeFinDePuestoListaYLiberaLosPuestosQueAcabanEseDia()
+        Dim carpeta = IO.Path.Combine(IO.Path.GetTempPath(), "i13" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(carpeta)
+        Dim anterior = Environment.CurrentDirectory
+        Using bd = Conexion()
+            Dim tipo As New ENUMERACIONES With {.CODIGO = "T13.TIPOFIN", .DESCRIPCION = "EVENTUAL"}
+            bd.ENUMERACIONES.AddObject(tipo)
+            bd.SaveChanges()
+            Dim p As New PERSONAS With {.NOMBRE = "FINPUESTO", .APELLIDOS = Guid.NewGuid.ToString("N"), .NIF = "13000007G", .FECHAALTA = #1/1/2030#, .IDTIPO = tipo.IDENUMERACION}
+            bd.PERSONAS.AddObject(p)
+            bd.SaveChanges()
+            Dim acaba As New PUESTOSTRABAJO With {.IDPERSONA = p.IDPERSONA, .FECHAINICIO = #1/1/2030#, .FECHAFIN = #5/31/2034#}
+            Dim otro As New PUESTOSTRABAJO With {.IDPERSONA = p.IDPERSONA, .FECHAINICIO = #6/1/2034#, .FECHAFIN = #6/30/2034#}
+            bd.PUESTOSTRABAJO.AddObject(acaba) : bd.PUESTOSTRABAJO.AddObject(otro)
+            bd.SaveChanges()
+            Try
+                Environment.CurrentDirectory = carpeta
+                GestionParlamento.FinPuesto.GeneraListadoFinPuesto(bd, #5/31/2034#)
+            Finally
+                Environment.CurrentDirectory = anterior
+            End Try
+            bd.SaveChanges()
+            Dim libro As New DevExpress.Spreadsheet.Workbook
+            libro.LoadDocument(IO.File.ReadAllBytes(IO.Path.Combine(carpeta, "c:\tmp\LISTADOFINPUESTO.xls")), DevExpress.Spreadsheet.DocumentFormat.Xls)
+            Dim h = libro.Worksheets(0)
+            Assert.Equal("13000007G", h.Cells("A2").Value.ToString)
+            Assert.Equal("EVENTUAL", h.Cells("G2").Value.ToString)
+            Assert.True(h.Cells("A3").Value.IsEmpty)
+            Using otra = Conexion()
+                Assert.Null(otra.PUESTOSTRABAJO.First(Function(x) x.IDPUESTOSTRABAJO = acaba.IDPUESTOSTRABAJO).FECHAFIN)
+                Assert.Equal(#6/30/2034#, otra.PUESTOSTRABAJO.First(Function(x) x.IDPUESTOSTRABAJO = otro.IDPUESTOSTRABAJO).FECHAFIN.Value)
+            End Using
+        End Using
+    End Sub
+
+    ' J46/J48: PERSONAS.CORREOELECTRONICOLDAP reads the mail of the directory entry whose employeeID is the NIF
+    ' (here a stand-in directory on a free local port); an unknown person gives the error text the screens check.
+    <Fact>
+    Public Sub ElCorreoDelDirectorioSeLeePorElNif()
+        Using ldap As New ServidorLdap(New Dictionary(Of String, String) From {{"13000008H", "nuevo@correo.example"}})
+            AjusteLdap(ldap.Ruta)
+            Try
+                Assert.Equal(ldap.Ruta, Configuration.ConfigurationManager.AppSettings("LDAP.Servidor")) 'DEPURA
+                Try 'DEPURA
+                    Using raiz As New DirectoryServices.DirectoryEntry(ldap.Ruta) 'DEPURA
+                        Using b As New DirectoryServices.DirectorySearcher(raiz, "(employeeID=13000008H)", {"mail"}) 'DEPURA
+                            Assert.Equal("x", b.FindOne().Properties("mail")(0).ToString) 'DEPURA
+                        End Using 'DEPURA
+                    End Using 'DEPURA
+                Catch ex As Exception 'DEPURA
+                    Assert.Equal("", ex.ToString) 'DEPURA
+                End Try 'DEPURA
+                Assert.Equal("nuevo@correo.example", New PERSONAS With {.NIF = "13000008H"}.CORREOELECTRONICOLDAP)
+                Assert.Equal("** ERROR EN LA LECTURA LDAP **", New PERSONAS With {.NIF = "13999999Z"}.CORREOELECTRONICOLDAP)
+            Finally
+                AjusteLdap(Nothing)
+            End Try
+        End Using
+    End Sub
+
+    ' The program's LDAP.Servidor setting pointed at the stand-in for this test (the test's own .config).
+    Private Shared Sub AjusteLdap(Valor As String)
+        Dim mapa As New Configuration.ExeConfigurationFileMap With {.ExeConfigFilename = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}
+        Dim cfg = Configuration.ConfigurationManager.OpenMappedExeConfiguration(mapa, Configuration.ConfigurationUserLevel.None)
+        cfg.AppSettings.Settings.Remove("LDAP.Servidor")
+        If Valor IsNot Nothing Then cfg.AppSettings.Settings.Add("LDAP.Servidor", Valor)
+        cfg.Save(Configuration.ConfigurationSaveMode.Modified)
+        Configuration.ConfigurationManager.RefreshSection("appSettings")
     End Sub
 
 End Class

@@ -12,15 +12,24 @@ namespace DevExpress.Xpf.Core
     {
     }
 
-    /// <summary>Stand-in for DevExpress.Xpf.Core.DXMessageBox: shows a WPF MessageBox.</summary>
+    /// <summary>
+    /// Stand-in for DevExpress.Xpf.Core.DXMessageBox: shows a WPF MessageBox. The one- and two-argument
+    /// forms (an OK box whose result no caller reads) return nothing, so a method that only calls them
+    /// names no WPF type and can still be JIT-compiled where WPF is absent (Mono tests).
+    /// </summary>
     public static class DXMessageBox
     {
-        public static MessageBoxResult Show(string messageBoxText) => MessageBox.Show(messageBoxText);
-        public static MessageBoxResult Show(string messageBoxText, string caption) => MessageBox.Show(messageBoxText, caption);
+        public static void Show(string messageBoxText) => Box.Show(messageBoxText, "");
+        public static void Show(string messageBoxText, string caption) => Box.Show(messageBoxText, caption);
         public static MessageBoxResult Show(string messageBoxText, string caption, MessageBoxButton button) => MessageBox.Show(messageBoxText, caption, button);
         public static MessageBoxResult Show(string messageBoxText, string caption, MessageBoxButton button, MessageBoxImage icon) => MessageBox.Show(messageBoxText, caption, button, icon);
         public static MessageBoxResult Show(string messageBoxText, string caption, MessageBoxButton button, MessageBoxImage icon, MessageBoxResult defaultResult) => MessageBox.Show(messageBoxText, caption, button, icon, defaultResult);
         public static MessageBoxResult Show(Window owner, string messageBoxText, string caption, MessageBoxButton button, MessageBoxImage icon) => MessageBox.Show(owner, messageBoxText, caption, button, icon);
+
+        private static class Box
+        {
+            public static void Show(string text, string caption) => MessageBox.Show(text, caption);
+        }
     }
 
     /// <summary>Stand-in for DevExpress.Xpf.Core.SplashScreenClosingMode.</summary>
