@@ -1132,7 +1132,7 @@ Partial Public Class PERSONAS
     Public Property NUMEROPLURIEMPLEO As Integer?
     Public Property NUMEROQUINQUENIO As Integer?
     Public Property NUMEROSEXENIO As Integer?
-    Public Property PEAJESAUTOPISTA As Boolean
+    Public Property PEAJESAUTOPISTA As Decimal?
     Public Overridable Property PERIODOS As PERIODOS
     Public Overridable Property PERMISOSSINRETRIBUCION As Coleccion(Of PERMISOSSINRETRIBUCION) = New Coleccion(Of PERMISOSSINRETRIBUCION)
     Public Overridable Property PERSONASLEGISLATURAS As Coleccion(Of PERSONASLEGISLATURAS) = New Coleccion(Of PERSONASLEGISLATURAS)

@@ -99,7 +99,7 @@ Public Module SaldoPrestamos
 
         If mesNomina = 12 And bd.PRESTAMOS.Any(Function(x) x.FECHAINICIO = fechaPrestamosIncluidos) Then
             For Each regPre In (From x In bd.PRESTAMOS
-                       Where x.FECHAINICIO = fechaPrestamosIncluidos)
+                       Where x.FECHAINICIO = fechaPrestamosIncluidos).ToList
 
                 workbook.Worksheets(0).Cells("A" & rowIndex.ToString).Value = regPre.PERSONAS.NIF
                 workbook.Worksheets(0).Cells("B" & rowIndex.ToString).Value = regPre.PERSONAS.APELLIDOSNOMBRE

@@ -140,7 +140,7 @@ Public Class ucCesantia
 
 
             Dim NOMINASLIQUIDA As String = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "FINLEG.ALM").VALORALFABETICO1
-            For Each lPersonasLegis In lPersonasLegisActias.OrderBy(Function(x) x.PERSONAS.APELLIDOS & x.PERSONAS.NOMBRE)
+            For Each lPersonasLegis In lPersonasLegisActias.OrderBy(Function(x) x.PERSONAS.APELLIDOS & x.PERSONAS.NOMBRE).ToList
 
                 ' Reset for each person, because the line further down may replace it with the
                 ' permanent-deputation date.

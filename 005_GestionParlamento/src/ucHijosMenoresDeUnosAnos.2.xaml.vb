@@ -73,7 +73,7 @@ Partial Public Class ucHijosMenoresDeUnosAnos
 
 			' Row 1 belongs to the template. The first person goes on row 2.
 			Dim j As Integer = 1
-			For Each per In tabla.OrderBy(Function(x) x.APELLIDOS).ThenBy(Function(x) x.NOMBRE)
+			For Each per In tabla.OrderBy(Function(x) x.APELLIDOS).ThenBy(Function(x) x.NOMBRE).ToList
 				' In-kind payments add up only headers from the payrolls selected above. A person
 				' with none gets 0.
 				Dim pagosEspecie = (From x In per.NOMINATRABAJADORCABECERA Where identificadoresDeNominas.Contains(x.IDNOMINA)).Sum(Function(x) x.TOTALPAGOESPECIE)

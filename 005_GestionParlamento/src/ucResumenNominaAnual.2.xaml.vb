@@ -56,7 +56,7 @@ Partial Public Class ucResumenNominaAnual
                             Dim lsNominas = From x In bd.NOMINAS Where x.AÑO = Año And x.IDTIPO = idTipoNomina And x.MES >= MesIni And x.MES <= MesFin
                             Dim lsNominasTrabajador As New List(Of NOMINATRABAJADORCABECERA)
 
-                            For Each nomina As NOMINAS In lsNominas
+                            For Each nomina As NOMINAS In lsNominas.ToList
                                 ' Accumulated payrolls are read back from their stored worker
                                 ' headers. Any other payroll is recalculated in memory for the
                                 ' selected staff types, as ordinary pay plus settlements.

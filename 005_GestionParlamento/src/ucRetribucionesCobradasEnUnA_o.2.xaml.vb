@@ -97,7 +97,7 @@ Partial Public Class ucRetribucionesCobradasEnUnAño
             ' A person is listed if they joined on or before 31 Dec of año and either have no
             ' leave date or left between 1 Jan of año and 31 Dec of the following year. The two
             ' excluded staff types are left out. Rows are sorted by surname, then by name.
-            For Each coordinador In (From x In bd.PERSONAS.Where(Function(x) x.FECHAALTA <= finanual And (x.FECHABAJA Is Nothing OrElse (x.FECHABAJA >= inicioanual And x.FECHABAJA <= finanual19)) And x.IDTIPO <> idACTIVO And x.IDTIPO <> idDIPASIG)).OrderBy(Function(x) x.APELLIDOS).ThenBy(Function(x) x.NOMBRE)
+            For Each coordinador In (From x In bd.PERSONAS.Where(Function(x) x.FECHAALTA <= finanual And (x.FECHABAJA Is Nothing OrElse (x.FECHABAJA >= inicioanual And x.FECHABAJA <= finanual19)) And x.IDTIPO <> idACTIVO And x.IDTIPO <> idDIPASIG)).OrderBy(Function(x) x.APELLIDOS).ThenBy(Function(x) x.NOMBRE).ToList
                 i += 1
 
 

@@ -109,34 +109,19 @@ Public Class InformesTests
             For Each d In {"PRODUCTIVIDAD", "FONDO ACCION SOCIAL"}
                 If Not bd.CONCEPTOSGENERALES.Any(Function(x) x.DESCRIPCION = d) Then bd.CONCEPTOSGENERALES.AddObject(New CONCEPTOSGENERALES With {.DESCRIPCION = d})
             Next
-            ' the payroll values of 1 January of the next year: every rate 0 (the routine multiplies them)
-            Dim valores = bd.VALORESNOMINA.Where(Function(x) x.FECHAINCIO = New Date(Año + 1, 1, 1)).ToList
-            If valores.Count = 0 Then valores.Add(New VALORESNOMINA With {.FECHAINCIO = New Date(Año + 1, 1, 1)}) : bd.VALORESNOMINA.AddObject(valores(0))
-            For Each v In valores
-                For Each pr In GetType(VALORESNOMINA).GetProperties().Where(Function(x) x.PropertyType Is GetType(Decimal?))
-                    If pr.GetValue(v) Is Nothing Then pr.SetValue(v, CType(0D, Decimal?))
-                Next
-                v.TRIADMA1 = 40 : v.TRIADMA1X = 30
-            Next
-            Dim sexo As New ENUMERACIONES With {.CODIGO = "T13.SEXO", .DESCRIPCION = "MUJER"}
-            Dim tipo As New ENUMERACIONES With {.CODIGO = "T13.TIPO", .DESCRIPCION = "FUNCIONARIO"}
-            Dim grupo As New ENUMERACIONES With {.CODIGO = "T13.GRUPO", .DESCRIPCION = "A1"}
-            bd.ENUMERACIONES.AddObject(sexo) : bd.ENUMERACIONES.AddObject(tipo) : bd.ENUMERACIONES.AddObject(grupo)
-            bd.SaveChanges()
-            Dim p As New PERSONAS With {.NOMBRE = "FONDO", .APELLIDOS = "AAA" & Guid.NewGuid.ToString("N"), .NIF = "13000005E", .FECHAALTA = New Date(1990, 1, 1),
-                .IDSEXO = sexo.IDENUMERACION, .IDTIPO = tipo.IDENUMERACION, .IDGRUPOFUNCIONARIO = grupo.IDENUMERACION}
-            ' two administration trienios of group A1, no other (the routine multiplies every counter)
-            For Each pr In GetType(PERSONAS).GetProperties().Where(Function(x) x.Name.StartsWith("TRIENIOS") AndAlso x.PropertyType Is GetType(Integer?) AndAlso x.CanWrite)
-                pr.SetValue(p, CType(0, Integer?))
-            Next
-            p.TRIENIOSADMINISTRACIONA1 = 2
-            bd.PERSONAS.AddObject(p)
-            bd.SaveChanges()
-            Dim puesto As New PUESTOSTRABAJO With {.IDPERSONA = p.IDPERSONA, .FECHAINICIO = New Date(Año, 7, 1)}
-            bd.PUESTOSTRABAJO.AddObject(puesto)
-            bd.SaveChanges()
-            bd.CONCEPTOSPUESTOSDETRABAJO.AddObject(New CONCEPTOSPUESTOSDETRABAJO With {.IDPUESTOSTRABAJO = puesto.IDPUESTOSTRABAJO, .IMPORTE = 1000, .EXTRA = False})
-            bd.CONCEPTOSPUESTOSDETRABAJO.AddObject(New CONCEPTOSPUESTOSDETRABAJO With {.IDPUESTOSTRABAJO = puesto.IDPUESTOSTRABAJO, .IMPORTE = 500, .EXTRA = True})
+            ' the payroll values of 1 January of the next year: every rate 0 (the routine multiplies them) but the A1 trienio
+            Dim Valores = Sub(Fecha As Date)
+                              Dim vs = bd.VALORESNOMINA.Where(Function(x) x.FECHAINCIO = Fecha).ToList
+                              If vs.Count = 0 Then vs.Add(New VALORESNOMINA With {.FECHAINCIO = Fecha}) : bd.VALORESNOMINA.AddObject(vs(0))
+                              For Each v In vs
+                                  For Each pr In GetType(VALORESNOMINA).GetProperties().Where(Function(x) x.PropertyType Is GetType(Decimal?))
+                                      If pr.GetValue(v) Is Nothing Then pr.SetValue(v, CType(0D, Decimal?))
+                                  Next
+                                  v.TRIADMA1 = 40 : v.TRIADMA1X = 30
+                              Next
+                          End Sub
+            Valores(New Date(Año + 1, 1, 1))
+            Valores(New Date(Año + 2, 1, 1))
             bd.SaveChanges()
             Try
                 Environment.CurrentDirectory = carpeta
@@ -153,6 +138,24 @@ Public Class InformesTests
             Assert.Equal("MUJER", h.Cells("C" & fila).Value.ToString)
             Assert.Equal(13000.0, h.Cells("G" & fila).Value.NumericValue)
             Assert.Equal(2 * 40 * 12 + 2 * 30 * 2, h.Cells("I" & fila).Value.NumericValue)
+
+            ' The next year runs the same routine (as 2018 after 2017) with that year's 1 July post.
+            Dim siguiente As New PUESTOSTRABAJO With {.IDPERSONA = p.IDPERSONA, .FECHAINICIO = New Date(Año + 1, 7, 1)}
+            bd.PUESTOSTRABAJO.AddObject(siguiente)
+            bd.SaveChanges()
+            bd.CONCEPTOSPUESTOSDETRABAJO.AddObject(New CONCEPTOSPUESTOSDETRABAJO With {.IDPUESTOSTRABAJO = siguiente.IDPUESTOSTRABAJO, .IMPORTE = 2000, .EXTRA = False})
+            bd.SaveChanges()
+            Try
+                Environment.CurrentDirectory = carpeta
+                GestionParlamento.RetribucionesFondo.RetribucionesTotales2017(bd, Año + 1)
+            Finally
+                Environment.CurrentDirectory = anterior
+            End Try
+            libro.LoadDocument(IO.File.ReadAllBytes(IO.Path.Combine(carpeta, "c:\tmp\RETRIBUCIONESPARAELFONDO2017.xls")), DevExpress.Spreadsheet.DocumentFormat.Xls)
+            h = libro.Worksheets(0)
+            Assert.Equal("RETRIBUCIONES  AÑO1992", h.Name)
+            fila = Enumerable.Range(2, 200).First(Function(f) h.Cells("B" & f).Value.ToString.Contains(p.APELLIDOS))
+            Assert.Equal(24000.0, h.Cells("G" & fila).Value.NumericValue)
         End Using
     End Sub
 
@@ -230,39 +233,46 @@ Public Class InformesTests
         End Using
     End Sub
 
+    ' Menu rows of issue 13's root screens (seed): group 1 reaches them, in their order, by class name.
+    <Fact>
+    Public Sub ElMenuDelAdministradorLlevaLosInformesYLosCorreos()
+        Using bd = Conexion()
+            Dim menu = GestionParlamento.Inicio.ObtieneMenu(bd, 1).Where(Function(m) m.ORDEN >= 500 AndAlso m.ORDEN < 600).ToList
+            Assert.Equal("ucExcelNomPerConc", menu.First.APLICACION)
+            Assert.Contains(menu, Function(m) m.GRUPO = "INFORMES" AndAlso m.APLICACION = "ucRetribucionesCobradasEnUnAño")
+            Assert.Contains(menu, Function(m) m.GRUPO = "CORREOS" AndAlso m.APLICACION = "ucEnvioCorreosSaldo")
+            Assert.Equal(16, menu.Count)
+        End Using
+    End Sub
+
     ' J46/J48: PERSONAS.CORREOELECTRONICOLDAP reads the mail of the directory entry whose employeeID is the NIF
-    ' (here a stand-in directory on a free local port); an unknown person gives the error text the screens check.
+    ' (here a stand-in directory on a free local port, named by the program's LDAP.Servidor setting); an unknown
+    ' person gives the error text the screens check.
     <Fact>
     Public Sub ElCorreoDelDirectorioSeLeePorElNif()
         Using ldap As New ServidorLdap(New Dictionary(Of String, String) From {{"13000008H", "nuevo@correo.example"}})
-            AjusteLdap(ldap.Ruta)
+            ' the setting is read once per application domain: a new one with a .config naming the stand-in
+            Dim config = IO.Path.Combine(IO.Path.GetTempPath(), "i13" & Guid.NewGuid.ToString("N") & ".config")
+            Dim x = XDocument.Load(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile)
+            x.Root.Element("appSettings").Add(New XElement("add", New XAttribute("key", "LDAP.Servidor"), New XAttribute("value", ldap.Ruta)))
+            x.Save(config)
+            Dim dominio = AppDomain.CreateDomain("ldap", Nothing, New AppDomainSetup With {.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory, .ConfigurationFile = config})
             Try
-                Assert.Equal(ldap.Ruta, Configuration.ConfigurationManager.AppSettings("LDAP.Servidor")) 'DEPURA
-                Try 'DEPURA
-                    Using raiz As New DirectoryServices.DirectoryEntry(ldap.Ruta) 'DEPURA
-                        Using b As New DirectoryServices.DirectorySearcher(raiz, "(employeeID=13000008H)", {"mail"}) 'DEPURA
-                            Assert.Equal("x", b.FindOne().Properties("mail")(0).ToString) 'DEPURA
-                        End Using 'DEPURA
-                    End Using 'DEPURA
-                Catch ex As Exception 'DEPURA
-                    Assert.Equal("", ex.ToString) 'DEPURA
-                End Try 'DEPURA
-                Assert.Equal("nuevo@correo.example", New PERSONAS With {.NIF = "13000008H"}.CORREOELECTRONICOLDAP)
-                Assert.Equal("** ERROR EN LA LECTURA LDAP **", New PERSONAS With {.NIF = "13999999Z"}.CORREOELECTRONICOLDAP)
+                Dim lector = CType(dominio.CreateInstanceAndUnwrap(GetType(LectorLdap).Assembly.FullName, GetType(LectorLdap).FullName), LectorLdap)
+                Assert.Equal("nuevo@correo.example", lector.Lee("13000008H"))
+                Assert.Equal("** ERROR EN LA LECTURA LDAP **", lector.Lee("13999999Z"))
             Finally
-                AjusteLdap(Nothing)
+                AppDomain.Unload(dominio)
             End Try
         End Using
     End Sub
 
-    ' The program's LDAP.Servidor setting pointed at the stand-in for this test (the test's own .config).
-    Private Shared Sub AjusteLdap(Valor As String)
-        Dim mapa As New Configuration.ExeConfigurationFileMap With {.ExeConfigFilename = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}
-        Dim cfg = Configuration.ConfigurationManager.OpenMappedExeConfiguration(mapa, Configuration.ConfigurationUserLevel.None)
-        cfg.AppSettings.Settings.Remove("LDAP.Servidor")
-        If Valor IsNot Nothing Then cfg.AppSettings.Settings.Add("LDAP.Servidor", Valor)
-        cfg.Save(Configuration.ConfigurationSaveMode.Modified)
-        Configuration.ConfigurationManager.RefreshSection("appSettings")
-    End Sub
+End Class
 
+''' <summary>Reads PERSONAS.CORREOELECTRONICOLDAP inside another application domain (its own settings).</summary>
+Public Class LectorLdap
+    Inherits MarshalByRefObject
+    Public Function Lee(Nif As String) As String
+        Return New PERSONAS With {.NIF = Nif}.CORREOELECTRONICOLDAP
+    End Function
 End Class
