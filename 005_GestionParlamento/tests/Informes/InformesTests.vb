@@ -123,6 +123,26 @@ Public Class InformesTests
             Valores(New Date(Año + 1, 1, 1))
             Valores(New Date(Año + 2, 1, 1))
             bd.SaveChanges()
+            Dim sexo As New ENUMERACIONES With {.CODIGO = "T13.SEXO", .DESCRIPCION = "MUJER"}
+            Dim tipo As New ENUMERACIONES With {.CODIGO = "T13.TIPO", .DESCRIPCION = "FUNCIONARIO"}
+            Dim grupo As New ENUMERACIONES With {.CODIGO = "T13.GRUPO", .DESCRIPCION = "A1"}
+            bd.ENUMERACIONES.AddObject(sexo) : bd.ENUMERACIONES.AddObject(tipo) : bd.ENUMERACIONES.AddObject(grupo)
+            bd.SaveChanges()
+            Dim p As New PERSONAS With {.NOMBRE = "FONDO", .APELLIDOS = "AAA" & Guid.NewGuid.ToString("N"), .NIF = "13000005E", .FECHAALTA = New Date(1990, 1, 1),
+                .IDSEXO = sexo.IDENUMERACION, .IDTIPO = tipo.IDENUMERACION, .IDGRUPOFUNCIONARIO = grupo.IDENUMERACION}
+            ' two administration trienios of group A1, no other (the routine multiplies every counter)
+            For Each pr In GetType(PERSONAS).GetProperties().Where(Function(x) x.Name.StartsWith("TRIENIOS") AndAlso x.PropertyType Is GetType(Integer?) AndAlso x.CanWrite)
+                pr.SetValue(p, CType(0, Integer?))
+            Next
+            p.TRIENIOSADMINISTRACIONA1 = 2
+            bd.PERSONAS.AddObject(p)
+            bd.SaveChanges()
+            Dim puesto As New PUESTOSTRABAJO With {.IDPERSONA = p.IDPERSONA, .FECHAINICIO = New Date(Año, 7, 1)}
+            bd.PUESTOSTRABAJO.AddObject(puesto)
+            bd.SaveChanges()
+            bd.CONCEPTOSPUESTOSDETRABAJO.AddObject(New CONCEPTOSPUESTOSDETRABAJO With {.IDPUESTOSTRABAJO = puesto.IDPUESTOSTRABAJO, .IMPORTE = 1000, .EXTRA = False})
+            bd.CONCEPTOSPUESTOSDETRABAJO.AddObject(New CONCEPTOSPUESTOSDETRABAJO With {.IDPUESTOSTRABAJO = puesto.IDPUESTOSTRABAJO, .IMPORTE = 500, .EXTRA = True})
+            bd.SaveChanges()
             Try
                 Environment.CurrentDirectory = carpeta
                 GestionParlamento.RetribucionesFondo.RetribucionesTotales2017(bd, Año)
@@ -242,6 +262,41 @@ Public Class InformesTests
             Assert.Contains(menu, Function(m) m.GRUPO = "INFORMES" AndAlso m.APLICACION = "ucRetribucionesCobradasEnUnAño")
             Assert.Contains(menu, Function(m) m.GRUPO = "CORREOS" AndAlso m.APLICACION = "ucEnvioCorreosSaldo")
             Assert.Equal(16, menu.Count)
+        End Using
+    End Sub
+
+    ' J45/J92: time in office (years, months, days) from the earlier date to the later one: missing days borrow the
+    ' month before the later date (February 2024 has 29), or the later date's own month when no month is left.
+    <Fact>
+    Public Sub ElTiempoEntreDosFechasPideDiasAlMesAnterior()
+        Assert.Equal({4, 1, 14}, CType(GestionParlamento.Informes.Calculatiempo(#3/5/2024#, #1/20/2020#), Integer()))
+        Assert.Equal({3, 11, 16}, CType(GestionParlamento.Informes.Calculatiempo(#3/5/2024#, #3/20/2020#), Integer()))
+        Assert.Equal({0, 0, 0}, CType(GestionParlamento.Informes.Calculatiempo(#3/5/2024#, #3/5/2024#), Integer()))
+    End Sub
+
+    ' J43: staff who held posts of more than one post type within the range are listed, each such post once,
+    ' by surname; a person who kept one post type is not.
+    <Fact>
+    Public Sub ElCambioDePuestoListaAQuienTuvoDosTiposDePuestoEnElRango()
+        Using bd = Conexion()
+            Dim funcionario = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO").IDENUMERACION
+            Dim t1 As New TIPOSPUESTOSTRABAJO With {.DESCRIPCION = "T13 AUXILIAR"}
+            Dim t2 As New TIPOSPUESTOSTRABAJO With {.DESCRIPCION = "T13 JEFE"}
+            bd.TIPOSPUESTOSTRABAJO.AddObject(t1) : bd.TIPOSPUESTOSTRABAJO.AddObject(t2)
+            Dim cambia As New PERSONAS With {.NOMBRE = "CAMBIA", .APELLIDOS = Guid.NewGuid.ToString("N"), .NIF = "13000009J", .IDTIPO = funcionario}
+            Dim sigue As New PERSONAS With {.NOMBRE = "SIGUE", .APELLIDOS = Guid.NewGuid.ToString("N"), .NIF = "13000010K", .IDTIPO = funcionario}
+            bd.PERSONAS.AddObject(cambia) : bd.PERSONAS.AddObject(sigue)
+            bd.SaveChanges()
+            bd.PUESTOSTRABAJO.AddObject(New PUESTOSTRABAJO With {.IDPERSONA = cambia.IDPERSONA, .IDTIPOPUESTOTRABAJO = t1.IDTIPOPUESTO, .FECHAINICIO = #1/1/2035#, .FECHAFIN = #3/31/2035#})
+            bd.PUESTOSTRABAJO.AddObject(New PUESTOSTRABAJO With {.IDPERSONA = cambia.IDPERSONA, .IDTIPOPUESTOTRABAJO = t2.IDTIPOPUESTO, .FECHAINICIO = #4/1/2035#, .FECHAFIN = #12/31/2035#})
+            bd.PUESTOSTRABAJO.AddObject(New PUESTOSTRABAJO With {.IDPERSONA = sigue.IDPERSONA, .IDTIPOPUESTOTRABAJO = t1.IDTIPOPUESTO, .FECHAINICIO = #1/1/2035#, .FECHAFIN = #3/31/2035#})
+            bd.PUESTOSTRABAJO.AddObject(New PUESTOSTRABAJO With {.IDPERSONA = sigue.IDPERSONA, .IDTIPOPUESTOTRABAJO = t1.IDTIPOPUESTO, .FECHAINICIO = #4/1/2035#, .FECHAFIN = #12/31/2035#})
+            bd.SaveChanges()
+
+            Dim l = CType(GestionParlamento.CambiosPuesto.CambioPuesto(#2/1/2035#, #5/31/2035#, bd, "PERSONAL"), List(Of PUESTOSTRABAJO)).
+                Where(Function(x) x.IDPERSONA = cambia.IDPERSONA Or x.IDPERSONA = sigue.IDPERSONA).ToList
+            Assert.Equal({#1/1/2035#, #4/1/2035#}, l.Select(Function(x) x.FECHAINICIO.Value))
+            Assert.All(l, Sub(x) Assert.Equal(cambia.IDPERSONA, x.IDPERSONA))
         End Using
     End Sub
 
