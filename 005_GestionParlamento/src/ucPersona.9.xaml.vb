@@ -30,7 +30,7 @@ Partial Public Class ucPersona
         ' otherwise it is empty.
         Dim x As List(Of Integer) = (From p In bdX.PERSONAS Where p.IDPERSONA = ObjetoPersona.IDPERSONA Select ObjetoPersona.IDPERSONA).ToList
         Dim nx = CType(gcLiquidaciones.CurrentItem, NOMINATRABAJADORCABECERA)
-        Dim liq As New liquidaciones(nx.IDNOMINA.Value, x, apCL.dcn.BasesDatos(0), True)
+        Dim liq As New Calculos.liquidaciones(nx.IDNOMINA.Value, x, apCL.dcn.BasesDatos(0), True)
         liq.Iniciar()
         ' Refreshing the control makes the new settlement appear in the grid.
         apCL.Refrescar = True
