@@ -234,7 +234,7 @@ Namespace ControlHorario
         End Function
 
         ' J85: the certificate page is stamped and signed, and recorded in FORMACION; the page without a DNI is skipped.
-        ' No SFTP server runs here: the upload (after the FORMACION row) fails, so VALIDACIONDOCUMENTOS is not reached.
+        ' The PDF goes to the SFTP file store (.ci/sftp) and VALIDACIONDOCUMENTOS links its hash and path.
         <Fact>
         Public Sub UnCertificadoDeFormacionSeSellaSeFirmaYSeRegistra()
             Dim inicio = Date.UtcNow.AddSeconds(-2)
@@ -260,9 +260,20 @@ Namespace ControlHorario
                 File.WriteAllBytes(entrada, Pdf("PORTADA DEL CURSO",
                     "Don F" & u & ", con DNI T" & u & ", ha realizado el curso denominado PRUEBA DE FIRMA Actividad formativa de los d" & ChrW(237) & "as 1 y 2 de marzo, con una duraci" & ChrW(243) & "n de 20 horas y una calificaci" & ChrW(243) & "n del 85 sobre 100. Dado en Sevilla a 15 de marzo de 2031."))
                 Dim curso As String = ""
-                Dim ex = Record.Exception(Sub() CertificadosFormacion.SellaFirmaYRegistra(bd, entrada, "clave", curso))
-                Assert.True(TypeOf ex Is Net.Sockets.SocketException OrElse TypeOf ex Is Renci.SshNet.Common.SshException, If(ex?.ToString, "sin error"))
+                Using sftp = bdParlamento.Utilidades.ConectaServidorSftp(bd)
+                    sftp.Connect()
+                    For Each d In {"preproduccion", "preproduccion/registrodepersonal", "preproduccion/registrodepersonal/formacion"}
+                        If Not sftp.Exists(d) Then sftp.CreateDirectory(d)
+                    Next
+                End Using
+                CertificadosFormacion.SellaFirmaYRegistra(bd, entrada, "clave", curso)
                 Dim f = Conexion().PERSONAS.Single(Function(x) x.IDPERSONA = p.IDPERSONA).FORMACION.Single
+                Assert.Equal("/formacion/" & f.IDFORMACION & ".pdf", f.RUTA)
+                Assert.Single(Conexion().VALIDACIONDOCUMENTOS.Where(Function(x) x.RUTAFICHERO = f.RUTA).ToList)
+                Using sftp = bdParlamento.Utilidades.ConectaServidorSftp(bd)
+                    sftp.Connect()
+                    Assert.True(sftp.Exists("preproduccion/registrodepersonal" & f.RUTA))
+                End Using
                 Assert.Equal(#3/15/2031#, f.FECHA_EXPEDICION.Value)
                 Assert.Equal("PRUEBA DE FIRMA", f.NOMBRE_CURSO.Trim)
                 Assert.Equal(20, f.DURACION)
