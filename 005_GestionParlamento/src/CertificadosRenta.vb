@@ -36,8 +36,8 @@ Public Module CertificadosRenta
                 Dni = archivo.Split("/")(6).Split("_")(0)
                 Apellidos = archivo.Split("/")(6).Split("_")(1).Split(".")(0)
             Else
-                Dni = archivo.Split("/")(4).Split("_")(0)
-                Apellidos = archivo.Split("/")(4).Split("_")(1).Split(".")(0)
+                Dni = archivo.Split("/").Last.Split("_")(0)
+                Apellidos = archivo.Split("/").Last.Split("_")(1).Split(".")(0)
             End If
 
             ' A file whose NIF matches no person still gets a row, as a new unsaved

@@ -156,6 +156,7 @@ Partial Public Class ucPersonas
                 Case "LISINCU"
                     Dim l As New ucPicadasEFincumplimiento
                     l.lp = lp
+                    l.pl = bd.PLANTILLAS.First(Function(x) x.IDPLANTILLA = idPlantilla)
                     Dim w As dxwInicio = Window.GetWindow(Me)
                     Comun.AbrirUcCL(l, w.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc,
                                  ApLineas.OtrosParametros, Nothing, True)

@@ -322,6 +322,37 @@ Public Class InformesTests
         End Using
     End Sub
 
+    ' J47: each certificate PDF on the SFTP store (NIF_SURNAME.pdf in certificadosYYYY) gives a person whose
+    ' e-mail is queued with that file as attachment.
+    <Fact>
+    Public Sub LosCertificadosDeRentaDelSftpSeEnvianPorCorreo()
+        Using bd = Conexion(), bdCorreos = Conexion()
+            Dim p As New PERSONAS With {.NOMBRE = "RENTA", .APELLIDOS = "CERT", .NIF = Guid.NewGuid.ToString("N").Substring(0, 9).ToUpper, .CORREOELECTRONICO = "renta@correo.example"}
+            bd.PERSONAS.AddObject(p)
+            bd.SaveChanges()
+            Dim carpeta = "retribuciones_diputados/borrame/certificados1993"
+            Using sftp = Utilidades.ConectaServidorSftp(bd)
+                sftp.Connect()
+                For Each d In {"retribuciones_diputados", "retribuciones_diputados/borrame", carpeta}
+                    If Not sftp.Exists(d) Then sftp.CreateDirectory(d)
+                Next
+                For Each f In sftp.ListDirectory(carpeta).Where(Function(x) x.Name.EndsWith(".pdf"))
+                    sftp.DeleteFile(f.FullName)
+                Next
+                sftp.UploadFile(New IO.MemoryStream(Text.Encoding.ASCII.GetBytes("%PDF-1.4")), carpeta & "/" & p.NIF & "_CERT.pdf")
+            End Using
+            Dim ht As Hashtable = Nothing
+            Dim sel = GestionParlamento.CertificadosRenta.ObtieneCertificados(bd, 1993, ht)
+            Assert.Same(p, sel.Single)
+            Assert.EndsWith("/" & carpeta & "/" & p.NIF & "_CERT.pdf", p.LibreAlfabetico1)
+            GestionParlamento.CertificadosRenta.GeneraCorreos(bd, bdCorreos, sel, 1993)
+            Dim c = bdCorreos.CORREOS.Single(Function(x) x.IDPERSONA = p.IDPERSONA)
+            Assert.Equal("Certificado retenciones irpf 1993", c.ASUNTO)
+            Assert.Equal(p.LibreAlfabetico1, c.RUTAFICHEROADJUNTO)
+            Assert.Equal("renta@correo.example", c.DESTINATARIO)
+        End Using
+    End Sub
+
 End Class
 
 ''' <summary>Reads PERSONAS.CORREOELECTRONICOLDAP inside another application domain (its own settings).</summary>
