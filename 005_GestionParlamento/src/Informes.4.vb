@@ -540,7 +540,7 @@ Partial Public Class Informes
                         Dim Ord As Integer = bd.NOMINAS.First(Function(x) x.AÑO = ACompara And x.MES = MCompara And x.IDTIPO = n.IDTIPO).IDNOMINAS
                         ' NPrev holds the current payroll's id and Ord the earlier one's;
                         ' ObtieneDiferencias receives them in that order.
-                        Aux = ucComparaNominas.ObtieneDiferencias(NPrev, Ord, TiposPersona, bd, esLiquidacion)
+                        Aux = AccionesNominas.ObtieneDiferencias(NPrev, Ord, TiposPersona, bd, esLiquidacion)
                         ' The two-part report (summary plus comparison) is produced only when
                         ' differences exist. Otherwise the flag is cleared so the plain summary is
                         ' shown instead.

@@ -35,41 +35,7 @@ Partial Public Class ucGenerarPdfNominillas
             DevExpress.Xpf.Core.DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)(WindowStartupLocation.CenterScreen, Nothing, DevExpress.Xpf.Core.SplashScreenClosingMode.Default)
             DevExpress.Xpf.Core.DXSplashScreen.SetState("Generando PDF de Nominillas")
 
-            Dim additionalElements = (From n In bd.ENUMERACIONES
-                         Select n).ToList
-
-            ' One SFTP connection is opened and shared by every PDF in the loop.
-            Dim Ssh = bdParlamento.Utilidades.ConectaServidorSftp(bd)
-
-            Ssh.Connect()
-
-            Dim PersonasListadas As New List(Of Integer)
-
-            ' A person selected more than once gets EsSegunda = True on every row after the first,
-            ' so the order of the selected list decides which payslip counts as the first.
-            For Each ntc In Seleccionados
-                Dim EsSegunda As Boolean = False
-                If PersonasListadas.Contains(ntc.IDPERSONA) Then
-                    EsSegunda = True
-                Else
-                    PersonasListadas.Add(ntc.IDPERSONA)
-                End If
-                DevExpress.Xpf.Core.DXSplashScreen.SetState("Generando PDF Nominilla de " & ntc.PERSONAS.APELLIDOSNOMBRE & " ...")
-                If Not _EsLiquidacionDiputado Then
-                    ' The period passed is AÑO * 100 + MES, so month 7 gives the year followed by
-                    ' 07 as a six-digit number.
-                    Informes.GeneraNominilla(ntc, ntc.PERSONAS, bd, Nomina.DESCRIPCION, Nomina.AÑO * 100 + Nomina.MES, "Nomina", Ssh, EsSegunda)
-                Else
-                    Informes.GeneraNominilla(ntc, ntc.PERSONAS, bd, Nomina.DESCRIPCION, Nomina.AÑO * 100 + Nomina.MES, "Liquidacion", Ssh, EsSegunda)
-                End If
-
-            Next
-
-            Ssh.Disconnect()
-
-            ' Changes left in bd are saved only after every PDF has been generated. An exception
-            ' inside the loop skips both the disconnect and this save.
-            bd.SaveChanges()
+            AccionesNominas.GeneraNominillas(bd, Seleccionados, Nomina, _EsLiquidacionDiputado, Sub(t) DevExpress.Xpf.Core.DXSplashScreen.SetState(t))
 
             DevExpress.Xpf.Core.DXSplashScreen.Close()
 

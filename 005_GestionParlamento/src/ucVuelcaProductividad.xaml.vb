@@ -106,75 +106,11 @@ Public Class ucVuelcaProductividad
                 ' The combo's ValueMember is IDNOMINAS, so EditValue holds the payroll id.
                 IdNomina = Me.cbNominaProductividad.EditValue
             End If
-            Dim tipoNomina As Integer = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPONOM.N").First.IDENUMERACION
-            Dim eventual As Integer = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPER.EVENTUAL").First.IDENUMERACION
-            Dim funcionario As Integer = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPER.FUNCIONARIO").First.IDENUMERACION
-            Dim laboral As Integer = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPER.LABORAL").First.IDENUMERACION
-            Dim interino As Integer = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPER.INTERINO").First.IDENUMERACION
             Dim dialogo = New OpenFileDialog
             If dialogo.ShowDialog = True Then
 
             End If
-            Dim spreadsheetControl1 = New Workbook
-            spreadsheetControl1.LoadDocument(dialogo.FileName, DocumentFormat.Xls)
-
-            Dim nomP = (From x In bd.NOMINAS Where x.IDNOMINAS = IdNomina).First
-            ' Data rows are read from row 14 to 300; blank rows are skipped without ending the
-            ' scan.
-            For f As Integer = 14 To 300
-                ' Column J holds the NIF. A NIF with no matching person makes First throw.
-                If spreadsheetControl1.Worksheets(0).Cells("J" & f.ToString).Value.ToString <> "" Then
-                    Dim dni As String = spreadsheetControl1.Worksheets(0).Cells("J" & f.ToString).Value.ToString
-
-                    Dim per = (From x In bd.PERSONAS Where x.NIF = dni).First
-                    Dim productividad As Double = spreadsheetControl1.Worksheets(0).Cells("AP" & f.ToString).Value.NumericValue
-                    Dim antiguedad As Double = spreadsheetControl1.Worksheets(0).Cells("AR" & f.ToString).Value.NumericValue
-
-                    ' A person keeps at most one productivity entry per year and month; an
-                    ' existing one is overwritten and its paid amount reset to 0.
-                    If per.PRODUCTIVIDAD.Any(Function(x) x.AÑO = nomP.AÑO And x.MES = nomP.MES) Then
-                        Dim prod = per.PRODUCTIVIDAD.First(Function(x) x.AÑO = nomP.AÑO And x.MES = nomP.MES)
-
-                        prod.IMPORTETOTAL = antiguedad
-                        ' The monthly share is the yearly amount over 12, for example 1200 gives
-                        ' 100.
-                        prod.IMPORTEMES = antiguedad / 12
-
-                        prod.IMPORTEPAGADO = 0
-                    Else
-                        Dim nvp = New PRODUCTIVIDAD
-                        nvp.AÑO = nomP.AÑO
-                        nvp.MES = nomP.MES
-                        nvp.IMPORTETOTAL = antiguedad
-                        nvp.IMPORTEMES = antiguedad / 12
-
-                        nvp.IMPORTEPAGADO = 0
-                        per.PRODUCTIVIDAD.Add(nvp)
-                    End If
-
-                    Dim incc = New INCIDENCIAS
-                    Dim conceptoT = (From x In bd.CONCEPTOSGENERALES Where x.DESCRIPCION = "PRODUCTIVIDAD").First.IDCONCEPTOSGENERALES
-                    Dim tipoI = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPONOM.N").First.IDENUMERACION
-                    ' The regular payroll for the same year and month must already exist, or First
-                    ' throws.
-                    Dim nomNormal = (From x In bd.NOMINAS Where x.AÑO = nomP.AÑO And x.MES = nomP.MES And x.IDTIPO = tipoI).First
-                    incc.IDNOMINA = nomNormal.IDNOMINAS
-                    incc.IDCONCEPTONOMINA = conceptoT
-                    incc.AÑONOMINA = nomP.AÑO
-                    incc.MESNOMINA = nomP.MES
-                    incc.CANTIDAD = 1
-                    incc.IMPORTE = productividad
-                    incc.IRPFFICHA = True
-                    incc.NOMINANORMAL = True
-                    incc.NOMINASEGURIDADSOCIAL = True
-                    incc.COTIZASEGURIDADSOCIAL = False
-                    incc.IDPERSONA = per.IDPERSONA
-                    ' A new incidence is added on every run; existing incidences for the person
-                    ' and payroll are not looked up.
-                    nomNormal.INCIDENCIAS.Add(incc)
-                End If
-            Next
-            bd.SaveChanges()
+            AccionesNominas.VuelcaProductividad(bd, IdNomina, dialogo.FileName)
 
         Catch ex As Exception
             DXMessageBox.Show(ex.Message, "Error")

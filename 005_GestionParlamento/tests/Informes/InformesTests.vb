@@ -353,6 +353,150 @@ Public Class InformesTests
         End Using
     End Sub
 
+
+    ' J32: the persons x concepts workbook: one row per person and payroll, one column per concept (by ORDEN),
+    ' retributions and deductions in their concept's column.
+    <Fact>
+    Public Sub ElLibroPersonasPorConceptosPoneCadaImporteEnSuColumna()
+        Dim u = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim carpeta = IO.Path.Combine(IO.Path.GetTempPath(), "i13" & u) & "/"
+        IO.Directory.CreateDirectory(carpeta)
+        Using bd = Conexion()
+            Dim tipo = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO").IDENUMERACION
+            Dim p As New PERSONAS With {.NOMBRE = "LIBRO", .APELLIDOS = "CONCEPTOS " & u, .NIF = "13" & u}
+            Dim n As New NOMINAS With {.DESCRIPCION = "ENERO " & u, .AÑO = 2031, .MES = 1}
+            Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = n, .PERSONAS = p, .IDTIPOPERSONA = tipo, .ESLIQUIDACIONDIPUTADO = False}
+            Dim sueldo As New CONCEPTOSGENERALES With {.DESCRIPCION = "SUELDO " & u, .ORDEN = 1, .RETRIBUCIONES = True}
+            Dim irpf As New CONCEPTOSGENERALES With {.DESCRIPCION = "IRPF " & u, .ORDEN = 2, .DEDUCCIONES = True}
+            c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.CONCEPTOSGENERALES = irpf, .TOTALDEDUCCIONES = 150})
+            c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.CONCEPTOSGENERALES = sueldo, .TOTALRETRIBUCIONES = 1000})
+            bd.NOMINATRABAJADORCABECERA.AddObject(c)
+            bd.SaveChanges()
+            Dim ruta = GestionParlamento.ExcelNomPerConc.GeneraExcel(bd, New List(Of Integer) From {n.IDNOMINAS}, carpeta, New List(Of Integer) From {tipo})
+            Assert.StartsWith(carpeta & "resumenpersonaapersona_conceptoaconcepto_ ", ruta)
+            Dim libro As New DevExpress.Spreadsheet.Workbook
+            libro.LoadDocument(IO.File.ReadAllBytes(ruta), DevExpress.Spreadsheet.DocumentFormat.Xlsx)
+            Dim h = libro.Worksheets(0)
+            Assert.Equal({"NIF", "APELLIDOS", "NOMINA", sueldo.DESCRIPCION, irpf.DESCRIPCION}, {"A1", "B1", "C1", "D1", "E1"}.Select(Function(x) h.Cells(x).Value.ToString))
+            Assert.Equal({p.NIF, n.DESCRIPCION}, {h.Cells("A2").Value.ToString, h.Cells("C2").Value.ToString})
+            Assert.Equal(1000.0, h.Cells("D2").Value.NumericValue)
+            Assert.Equal(150.0, h.Cells("E2").Value.NumericValue)
+        End Using
+    End Sub
+
+    ' J36: active staff with children under the age limit (calendar years), counted per person; deputies left out.
+    <Fact>
+    Public Sub ElListadoDeHijosMenoresCuentaLosDeMenosDeLaEdadDada()
+        Dim u = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Using bd = Conexion()
+            Dim año = Utilidades.AhoraOracle(bd).Year
+            Dim tipo = Function(c As String) bd.ENUMERACIONES.First(Function(x) x.CODIGO = c).IDENUMERACION
+            Dim p As New PERSONAS With {.NOMBRE = "HIJOS", .APELLIDOS = u, .NIF = "H" & u, .IDTIPO = tipo("TIPPER.FUNCIONARIO")}
+            Dim d As New PERSONAS With {.NOMBRE = "HIJOS", .APELLIDOS = u, .NIF = "D" & u, .IDTIPO = tipo("TIPPER.DIPASIG")}
+            For Each edad In {10, 24, 30}
+                p.HIJOS.Add(New HIJOS With {.FECHANACIMIENTO = New Date(año - edad, 6, 1)})
+            Next
+            d.HIJOS.Add(New HIJOS With {.FECHANACIMIENTO = New Date(año - 5, 6, 1)})
+            bd.PERSONAS.AddObject(p) : bd.PERSONAS.AddObject(d)
+            bd.SaveChanges()
+            Dim l = GestionParlamento.Informes.ObtienePersonalConHijosMenores(bd, 25).Where(Function(x) x.DNI.EndsWith(u)).ToList
+            Assert.Equal("H" & u, l.Single.DNI)
+            Assert.Equal(2, l.Single.NumeroHijos)
+            Assert.Equal(1, GestionParlamento.Informes.ObtienePersonalConHijosMenores(bd, 11).Single(Function(x) x.DNI = p.NIF).NumeroHijos)
+        End Using
+    End Sub
+
+    ' J38: the seniority sheet: the trienio date less 3 years and 3 per trienio served, then years and months to the base date.
+    <Fact>
+    Public Sub LaHojaDeAntiguedadRestaLosTrieniosYDaAñosYMeses()
+        Dim u = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Using bd = Conexion()
+            Dim sexo As New ENUMERACIONES With {.CODIGO = "T13.SEXO", .DESCRIPCION = "HOMBRE"}
+            Dim p As New PERSONAS With {.NOMBRE = "ANTIGUEDAD", .APELLIDOS = u, .NIF = "A" & u, .SEXO = sexo, .FECHANACIMIENTO = #5/5/1980#,
+                .IDTIPO = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO").IDENUMERACION, .FECHACUMPLIMIENTOTRIENIO = #9/15/2030#}
+            For Each pr In GetType(PERSONAS).GetProperties().Where(Function(x) x.Name.StartsWith("TRIENIOS") AndAlso x.PropertyType Is GetType(Integer?) AndAlso x.CanWrite)
+                pr.SetValue(p, CType(0, Integer?))
+            Next
+            p.TRIENIOSPARLAMENTOB = 2
+            bd.PERSONAS.AddObject(p)
+            bd.SaveChanges()
+            Dim h = GestionParlamento.HojaAntiguedad.GeneraHoja(bd, #3/31/2031#).Worksheets(0)
+            Dim f = Enumerable.Range(11, 500).First(Function(i) h.Cells("A" & i).Value.ToString = p.NIF)
+            Assert.Equal("HOMBRE", h.Cells("C" & f).Value.ToString)
+            Assert.Equal(#9/15/2021#, h.Cells("E" & f).Value.DateTimeValue)
+            Assert.Equal({9.0, 6.0}, {h.Cells("F" & f).Value.NumericValue, h.Cells("G" & f).Value.NumericValue})
+        End Using
+    End Sub
+
+    ' J45: severance sheet: time served in the legislature to the day after its end (years, months, days), months
+    ' to pay (3 to 12) and the monthly base (the deputy post's ordinary concepts + trienio amount).
+    <Fact>
+    Public Sub LaHojaDeCesantiaDaElTiempoYLosMesesAPagar()
+        Dim u = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Using bd = Conexion()
+            Dim v = bd.VALORESNOMINA.FirstOrDefault(Function(x) x.FECHAFIN Is Nothing)
+            If v Is Nothing Then v = New VALORESNOMINA With {.FECHAINCIO = #1/1/2031#} : bd.VALORESNOMINA.AddObject(v)
+            For Each pr In GetType(VALORESNOMINA).GetProperties().Where(Function(x) x.Name.StartsWith("TRI") AndAlso x.PropertyType Is GetType(Decimal?) AndAlso x.GetValue(v) Is Nothing)
+                pr.SetValue(v, CType(0D, Decimal?))
+            Next
+            Dim l As New LEGISLATURAS With {.NUMERO = 97, .FECHAINICIO = #6/1/2027#}
+            Dim p As New PERSONAS With {.NOMBRE = "CESANTIA", .APELLIDOS = u, .NIF = "C" & u, .IMPORTETRIENIOADMINISTRACION = 100}
+            For Each pr In GetType(PERSONAS).GetProperties().Where(Function(x) x.Name.StartsWith("TRIENIOS") AndAlso x.PropertyType Is GetType(Integer?) AndAlso x.CanWrite)
+                pr.SetValue(p, CType(0, Integer?))
+            Next
+            Dim puesto As New PUESTOSTRABAJO With {.FECHAINICIO = #6/1/2027#, .TIPOPERSONA = New ENUMERACIONES With {.CODIGO = "T13.DIP", .DESCRIPCION = "DIPUTADOS"}}
+            puesto.CONCEPTOSPUESTOSDETRABAJO.Add(New CONCEPTOSPUESTOSDETRABAJO With {.IMPORTE = 3000, .EXTRA = False})
+            puesto.CONCEPTOSPUESTOSDETRABAJO.Add(New CONCEPTOSPUESTOSDETRABAJO With {.IMPORTE = 9999, .EXTRA = True})
+            p.PUESTOSTRABAJO.Add(puesto)
+            bd.PERSONASLEGISLATURAS.AddObject(New PERSONASLEGISLATURAS With {.LEGISLATURAS = l, .PERSONAS = p, .FECHAINICIO = #6/1/2027#})
+            bd.SaveChanges()
+            Dim h = GestionParlamento.Cesantia.GeneraCesantia(bd, l.IDLEGISLATURA, #3/31/2031#, #3/31/2031#).Worksheets(0)
+            Dim f = Enumerable.Range(7, 500).First(Function(i) h.Cells("A" & i).Value.ToString = p.NIF)
+            Assert.Equal({3.0, 10.0, 0.0, 3100.0, 4.0, 1.0}, {"C", "D", "E", "F", "G", "O"}.Select(Function(c) h.Cells(c & f).Value.NumericValue))
+        End Using
+    End Sub
+
+    ' J48: a monthly time-balance notice is queued per person from its type's template (SAHONO for a positive
+    ' balance), with month, name, balances and the end of the half-year filled in.
+    <Fact>
+    Public Sub ElAvisoDeSaldoHorarioSeEncolaConSuPlantilla()
+        Using bd = Conexion()
+            Dim p As New PERSONAS With {.NOMBRE = "SALDO", .APELLIDOS = Guid.NewGuid.ToString("N")}
+            bd.PERSONAS.AddObject(p)
+            bd.SaveChanges()
+            Dim s As New GestionParlamento.EnvioCorreoSaldos With {.TipoCorreo = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPCOR.SALPOS").IDENUMERACION,
+                .Correo = "saldo@correo.example", .ApellidosNombre = p.APELLIDOS, .Idpersona = p.IDPERSONA, .SaldoMes = New TimeSpan(2, 30, 0), .SaldoSemestre = New TimeSpan(10, 15, 0)}
+            GestionParlamento.CorreosSaldos.GeneraCorreos(bd, New List(Of GestionParlamento.EnvioCorreoSaldos) From {s}, 3, 2031, False, Nothing)
+            Dim c = Conexion().CORREOS.Single(Function(x) x.IDPERSONA = p.IDPERSONA)
+            Dim mes = norbeno.Utilidades.MesCastellano(3)
+            Assert.Equal("Saldo Mes " & mes & " 2031", c.ASUNTO)
+            Assert.StartsWith("Saldo horario de " & mes & " de " & p.APELLIDOS & " (" & mes.ToUpper & "): " & s.SALDOMESSTRING & " " & s.SALDOSEMESTRESTRING, c.CUERPO)
+            Assert.Contains("30 de junio de 2031.", c.CUERPO)
+            Assert.Equal("nominas@parlamento.example", c.REMITENTE)
+        End Using
+    End Sub
+
+    ' J33: the annual RC summary of accumulated payrolls: one sheet per staff type, retributions summed by budget
+    ' line (zero lines left out), then the total formula.
+    <Fact>
+    Public Sub ElResumenRcSumaLasRetribucionesPorAplicacion()
+        Using bd = Conexion()
+            Dim e = Function(d As String) New ENUMERACIONES With {.CODIGO = "T13.RC", .DESCRIPCION = d}
+            Dim tipoNom = e("NOMINA"), tipoPer = e("PERSONAL RC")
+            Dim n As New NOMINAS With {.AÑO = 1994, .MES = 5, .DESCRIPCION = "RC", .ENUMERACIONES = e("ACUMULADA"), .ENUMERACIONES1 = tipoNom}
+            Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = n, .ENUMERACIONES3 = tipoPer, .PERSONAS = New PERSONAS With {.NOMBRE = "RC", .TIPOPERSONALDESCRIPCION = "PERSONAL RC"}}
+            For Each l In {Tuple.Create("123456789012", 1000D), Tuple.Create("123456789012", 500D), Tuple.Create("235.00", 20D), Tuple.Create("999.99", 0D)}
+                c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.APLICACIONPRESUPUESTARIA = l.Item1, .TOTALRETRIBUCIONES = l.Item2})
+            Next
+            bd.NOMINATRABAJADORCABECERA.AddObject(c)
+            bd.SaveChanges()
+            Dim h = GestionParlamento.ResumenRC.GeneraRC(bd, Nothing, 1994, 5, 5, tipoNom.IDENUMERACION, {tipoPer.IDENUMERACION}, 0, #5/1/1994#).Worksheets(0)
+            Assert.Equal("PERSONAL RC", h.Name.Trim)
+            Assert.Equal({"123456789012", "NO EXISTE DESCRIPCION APLICACION", "235.00"}, {h.Cells("A2").Value.ToString, h.Cells("B2").Value.ToString, h.Cells("A3").Value.ToString})
+            Assert.EndsWith("(C2:C3)", h.Cells("C4").Formula)
+            Assert.Equal({1500.0, 20.0}, {h.Cells("C2").Value.NumericValue, h.Cells("C3").Value.NumericValue})
+        End Using
+    End Sub
 End Class
 
 ''' <summary>Reads PERSONAS.CORREOELECTRONICOLDAP inside another application domain (its own settings).</summary>

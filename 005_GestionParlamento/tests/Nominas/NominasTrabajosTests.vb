@@ -1,0 +1,181 @@
+Imports bdParlamento
+Imports DevExpress.Spreadsheet
+Imports GestionParlamento
+Imports Xunit
+
+Namespace PantallasNominas
+
+    ' The other payroll jobs of issue 11 (J13, J06, J12, J11, J17), each inside a transaction that is rolled back.
+    Public Class NominasTrabajosTests
+
+        Private Shared Function Conexion() As parlamentoEntities
+            Dim bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)
+            bd.Connection.Open()
+            Return bd
+        End Function
+
+        Private Shared Function Nomina(bd As parlamentoEntities, Tipo As String, Mes As Integer) As NOMINAS
+            Dim n As New NOMINAS With {.AÑO = 2099, .MES = Mes, .DESCRIPCION = "NOMINA " & Tipo & " " & Mes, .FECHAINICIO = New Date(2099, Mes, 1), .FECHAFIN = New Date(2099, Mes, 1).AddMonths(1).AddDays(-1),
+                                       .IDTIPO = bd.ENUMERACIONES.First(Function(x) x.CODIGO = Tipo).IDENUMERACION}
+            bd.NOMINAS.AddObject(n)
+            Return n
+        End Function
+
+        Private Shared Function Persona(bd As parlamentoEntities, Nombre As String) As PERSONAS
+            Dim p As New PERSONAS With {.NOMBRE = Nombre, .APELLIDOS = "PRUEBA", .NIF = "T" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper, .TIPOPERSONALDESCRIPCION = "FUNCIONARIO"}
+            bd.PERSONAS.AddObject(p)
+            Return p
+        End Function
+
+        Private Shared Function Cabecera(n As NOMINAS, p As PERSONAS, Devengado As Decimal, ParamArray Lineas() As NOMINATRABAJADORLINEA) As NOMINATRABAJADORCABECERA
+            Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = n, .PERSONAS = p, .AÑONOMINA = n.AÑO, .MESNOMINA = n.MES, .TOTALDEVENGADO = Devengado, .TOTALLIQUIDO = Devengado, .TOTALIRPF = 0, .TOTALSEGURIDADSOCIAL = 0, .ESLIQUIDACIONDIPUTADO = False}
+            For Each l In Lineas
+                c.NOMINATRABAJADORLINEA.Add(l)
+            Next
+            n.NOMINATRABAJADORCABECERA.Add(c)
+            Return c
+        End Function
+
+        Private Shared Function Linea(c As CONCEPTOSGENERALES, Retribuciones As Decimal, Optional Deducciones As Decimal = 0) As NOMINATRABAJADORLINEA
+            Return New NOMINATRABAJADORLINEA With {.CONCEPTOSGENERALES = c, .IDCONCEPTOGENERAL = c.IDCONCEPTOSGENERALES, .DESCRIPCIONCONCEPTO = c.DESCRIPCION, .APLICACIONPRESUPUESTARIA = c.NOMBRE,
+                                                   .TOTALRETRIBUCIONES = Retribuciones, .TOTALDEDUCCIONES = Deducciones}
+        End Function
+
+        Private Shared Function Concepto(bd As parlamentoEntities, Nombre As String, Optional Tipo As String = Nothing) As CONCEPTOSGENERALES
+            Dim c As New CONCEPTOSGENERALES With {.NOMBRE = Nombre, .DESCRIPCION = Nombre, .TIPO = Tipo}
+            bd.CONCEPTOSGENERALES.AddObject(c)
+            bd.SaveChanges()
+            Return c
+        End Function
+
+        ' J13: the payslip PDF from template RECNOMPER goes to nominas/ordinarias/YYYY/MM/YYYYMM-IDPERSONA.pdf; the person's
+        ' second payslip in the selection is appended to it.
+        <Fact>
+        Public Sub J13_NominillasPdfSeSubenAlSftpYLaSegundaSeUneALaPrimera()
+            Using bd = Conexion(), tx = bd.Connection.BeginTransaction(), sftp = Utilidades.ConectaServidorSftp(bd)
+                Dim n = Nomina(bd, "TIPONOM.N", 5), p = Persona(bd, "NOMINILLA")
+                p.SEXO = New ENUMERACIONES With {.CODIGO = "SEXO.PRUEBA", .DESCRIPCION = "MUJER"}
+                Dim c = Cabecera(n, p, 1500D)
+                bd.DetectChanges() : bd.SaveChanges()
+                sftp.Connect()
+                If Not sftp.Exists("nominas") Then sftp.CreateDirectory("nominas")
+                Dim estados As New List(Of String)
+
+                AccionesNominas.GeneraNominillas(bd, New List(Of NOMINATRABAJADORCABECERA) From {c, c}, n, False, AddressOf estados.Add)
+
+                Assert.Equal(2, estados.Count)
+                Dim ms As New IO.MemoryStream
+                Dim f = "nominas/ordinarias/2099/05/209905-" & p.IDPERSONA & ".pdf"
+                sftp.DownloadFile(f, ms) : sftp.DeleteFile(f)
+                ms.Position = 0
+                Assert.Equal(2, PdfSharp.Pdf.IO.PdfReader.Open(ms, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).PageCount)
+                tx.Rollback()
+            End Using
+        End Sub
+
+        ' J06: a CM contribution that differs from the closing payroll's (with a sick-leave period) becomes a RESS incidence
+        ' of closing - monthly in the destination payroll; the previous run's incidences are replaced.
+        <Fact>
+        Public Sub J06_RegularizacionCreaLaDiferenciaDeCuotaYSustituyeLaAnterior()
+            Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
+                ' The concepts the job reads by name (none is seeded): taken or created.
+                Dim c = Function(Nombre As String) If(bd.CONCEPTOSGENERALES.FirstOrDefault(Function(x) x.NOMBRE = Nombre), Concepto(bd, Nombre))
+                Dim ress = c("RESS") : c("PREECOITACOM") : c("PREPORDIRREENIT")
+                Dim cm = Concepto(bd, "CUOTA PRUEBA", "CM")
+                Dim origen = Nomina(bd, "TIPONOM.N", 8), cierre = Nomina(bd, "TIPONOM.S", 8), destino = Nomina(bd, "TIPONOM.N", 9)
+                Dim p = Persona(bd, "REGULARIZA")
+                p.IDMUTUA = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "MUT.SS").IDENUMERACION
+                Cabecera(origen, p, 1000D, Linea(cm, 0, 95.25D)).TOTALSEGURIDADSOCIAL = 95.25D
+                Dim cc = Cabecera(cierre, p, 1000D, Linea(cm, 0, 80D))
+                cc.TOTALSEGURIDADSOCIAL = 80D
+                cc.PERIODOSSILTRA.Add(New PERIODOSSILTRA With {.TIPOPERIODOSTRAMOS = New ENUMERACIONES With {.CODIGO = "TIPPERTRAM.PRUEBA", .DESCRIPCION = "Enfermedad común"}})
+                bd.DetectChanges() : bd.SaveChanges()
+                Dim vieja As New INCIDENCIAS With {.IDNOMINA = destino.IDNOMINAS, .IDNOMINAORIGEN = origen.IDNOMINAS, .IDPERSONA = p.IDPERSONA, .CANTIDAD = 1, .IMPORTE = 1D}
+                bd.INCIDENCIAS.AddObject(vieja) : bd.SaveChanges()
+                Dim cadena = ""
+
+                Dim l = AccionesNominas.RegularizaNomina(bd, origen.IDNOMINAS, destino.IDNOMINAS, cadena)
+
+                Dim idDes = destino.IDNOMINAS
+                Dim i = bd.INCIDENCIAS.Where(Function(x) x.IDNOMINA = idDes).ToList.Single
+                Assert.Same(l.Single, i)
+                Assert.Equal(-15.25D, i.IMPORTE) : Assert.Equal(ress.IDCONCEPTOSGENERALES, i.CONCEPTOSGENERALES.IDCONCEPTOSGENERALES)
+                Assert.Equal(origen.IDNOMINAS, i.IDNOMINAORIGEN) : Assert.Equal(9, i.MESNOMINA)
+                tx.Rollback()
+            End Using
+        End Sub
+
+        ' J12: a concept whose amount changed gives its difference (origin - destination); one missing in the destination
+        ' is a "CONCEPTO NUEVO"; the totals go by budget item.
+        <Fact>
+        Public Sub J12_ComparacionDaLasDiferenciasPorConceptoYAplicacion()
+            Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim sueldo = Concepto(bd, "SUELDO PRUEBA"), plus = Concepto(bd, "PLUS PRUEBA")
+                Dim tipo = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.LABORAL")
+                Dim a = Nomina(bd, "TIPONOM.N", 10), b = Nomina(bd, "TIPONOM.N", 11)
+                Dim p = Persona(bd, "COMPARA")
+                Cabecera(a, p, 150D, Linea(sueldo, 100D), Linea(plus, 50D)).IDTIPOPERSONA = tipo.IDENUMERACION
+                Cabecera(b, p, 80D, Linea(sueldo, 80D)).IDTIPOPERSONA = tipo.IDENUMERACION
+                bd.DetectChanges() : bd.SaveChanges()
+
+                Dim r = AccionesNominas.ObtieneDiferencias(a.IDNOMINAS, b.IDNOMINAS, {tipo.IDENUMERACION}, bd, False)
+
+                Dim d = r.Cabeceras.Single.Conceptos
+                Assert.Equal(20.0, d.Single(Function(x) x.NombreConcepto = "SUELDO PRUEBA").DiferenciaConcepto)
+                Assert.Equal("CONCEPTO NUEVO", d.Single(Function(x) x.NombreConcepto = "PLUS PRUEBA").Causa)
+                Assert.Equal(50.0, r.TotalesAplicacion.Single(Function(x) x.AplicacionPresupuestaria = "PLUS PRUEBA").DiferenciaConcepto)
+                tx.Rollback()
+            End Using
+        End Sub
+
+        ' J11: the sheet's row (NIF in J, productivity in AP, yearly amount in AR) becomes the person's PRODUCTIVIDAD of the
+        ' month (monthly = yearly / 12) and an incidence of that amount in the month's ordinary payroll.
+        <Fact>
+        Public Sub J11_VuelcoDeProductividadDesdeHojaCreaProductividadEIncidencia()
+            Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim prod = Nomina(bd, "TIPONOM.P", 12), normal = Nomina(bd, "TIPONOM.N", 12)
+                Dim p = Persona(bd, "PRODUCTIVIDAD")
+                bd.SaveChanges()
+                Dim wb As New Workbook
+                wb.Worksheets(0).Cells("J14").Value = p.NIF
+                wb.Worksheets(0).Cells("AP14").Value = 300.0
+                wb.Worksheets(0).Cells("AR14").Value = 1200.0
+                Dim f = IO.Path.GetTempFileName()
+                wb.SaveDocument(f, DocumentFormat.Xls)
+
+                AccionesNominas.VuelcaProductividad(bd, prod.IDNOMINAS, f)
+
+                Dim pr = p.PRODUCTIVIDAD.Single
+                Assert.Equal(1200D, pr.IMPORTETOTAL) : Assert.Equal(100D, pr.IMPORTEMES) : Assert.Equal(12, pr.MES)
+                Dim i = normal.INCIDENCIAS.Single
+                Assert.Equal(p.IDPERSONA, i.IDPERSONA) : Assert.Equal(300D, i.IMPORTE)
+                tx.Rollback()
+            End Using
+        End Sub
+
+        ' J17: civil servants from row 14 and their total, the labour staff two rows below and theirs; each prorated share
+        ' of the semester amount (J12) = its earnings over both totals.
+        <Fact>
+        Public Sub J17_HojaDeProductividadRepartePorTramos()
+            Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim n = Nomina(bd, "TIPONOM.P", 6)
+                Dim f = Persona(bd, "FUNCIONARIA"), l = Persona(bd, "LABORAL")
+                Cabecera(n, f, 2000D).IDTIPOPERSONA = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO").IDENUMERACION
+                Cabecera(n, l, 1000D).IDTIPOPERSONA = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.LABORAL").IDENUMERACION
+                bd.DetectChanges() : bd.SaveChanges()
+
+                Dim wb = AccionesNominas.HojaProductividad(bd, n.IDNOMINAS, 900, New Date(2099, 1, 1), New Date(2099, 6, 30))
+
+                Dim h As New Workbook
+                h.LoadDocument(wb.SaveDocument(DocumentFormat.Xlsx), DocumentFormat.Xlsx)
+                Dim v = Function(c As String) h.Worksheets(0).Cells(c).Value
+                Assert.Equal(f.NIF, v("J14").ToString) : Assert.Equal(l.NIF, v("J17").ToString)
+                Assert.Equal(181.0, v("O14").NumericValue)
+                Assert.Equal(600.0, v("L14").NumericValue) : Assert.Equal(300.0, v("L17").NumericValue)
+                Assert.Equal(2000.0, v("K15").NumericValue) : Assert.Equal(1000.0, v("K18").NumericValue)
+                tx.Rollback()
+            End Using
+        End Sub
+
+    End Class
+End Namespace
