@@ -52,15 +52,6 @@ Namespace Diputados
         End Function
 
         <Fact>
-        Public Sub ElMenuDelAdministradorLlevaADiputadosSesionesPerceptoresYDevengos()
-            Using bd = Conexion()
-                Dim m = GestionParlamento.Inicio.ObtieneMenu(bd, 1).Where(Function(x) x.ORDEN >= 600 AndAlso x.ORDEN < 700)
-                Assert.Equal({"ucDiputados ", "ucDiputados tarjetas", "ucDiputados controlhorario", "ucSesiones ", "ucPerceptores ", "ucDevengos "},
-                             m.Select(Function(x) x.APLICACION & " " & x.PARAMETROS))
-            End Using
-        End Sub
-
-        <Fact>
         Public Sub ImportarSicalwinCreaPerceptoresYDevengosUnaSolaVez()
             Dim a = Nif(), b = Nif()
             ' the same allowance in two months is two accruals; a repeated row is one

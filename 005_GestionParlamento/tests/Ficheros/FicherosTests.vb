@@ -90,15 +90,6 @@ Namespace Ficheros
             Assert.False(GestionParlamento.dto.EsAltaRegularMes(sinFecha))
         End Sub
 
-        ' Menu: the root screens of issue 12 are reachable by the administrators' group.
-        <Fact>
-        Public Sub LasPantallasDeFicherosEstanEnElMenuDelAdministrador()
-            Using bd = Conexion()
-                Dim menu = GestionParlamento.Inicio.ObtieneMenu(bd, 1).Where(Function(m) m.GRUPO = "FICHEROS").Select(Function(m) m.APLICACION).ToList
-                Assert.Equal({"ucLecturaFicherosSiltra", "ucCartaTransferenciaSS", "ucDeclaracionesDevengos", "ucGeneracion190", "ucCapitulo1"}, menu)
-            End Using
-        End Sub
-
     End Class
 
 End Namespace

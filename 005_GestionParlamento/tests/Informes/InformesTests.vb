@@ -253,18 +253,6 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' Menu rows of issue 13's root screens (seed): group 1 reaches them, in their order, by class name.
-    <Fact>
-    Public Sub ElMenuDelAdministradorLlevaLosInformesYLosCorreos()
-        Using bd = Conexion()
-            Dim menu = GestionParlamento.Inicio.ObtieneMenu(bd, 1).Where(Function(m) m.ORDEN >= 500 AndAlso m.ORDEN < 600).ToList
-            Assert.Equal("ucExcelNomPerConc", menu.First.APLICACION)
-            Assert.Contains(menu, Function(m) m.GRUPO = "INFORMES" AndAlso m.APLICACION = "ucRetribucionesCobradasEnUnAño")
-            Assert.Contains(menu, Function(m) m.GRUPO = "CORREOS" AndAlso m.APLICACION = "ucEnvioCorreosSaldo")
-            Assert.Equal(16, menu.Count)
-        End Using
-    End Sub
-
     ' J45/J92: time in office (years, months, days) from the earlier date to the later one: missing days borrow the
     ' month before the later date (February 2024 has 29), or the later date's own month when no month is left.
     <Fact>

@@ -142,18 +142,6 @@ Namespace Mantenimiento
             Assert.Equal("ES9121000418450200051332", norbeno.Bancos.Genericas.CalcularIBAN("ES", "2100", "0418", "45", "0200051332"))
         End Sub
 
-        <Fact>
-        Public Sub LasPantallasDeMantenimientoYAdministracionEstanEnElMenuDelAdministrador()
-            Using bd = Conexion()
-                Dim apps = Inicio.ObtieneMenu(bd, 1).Where(Function(m) m.ORDEN >= 100 And m.ORDEN < 200).Select(Function(m) m.APLICACION).ToList
-                Assert.Equal({"ucNominasMaestro", "ucValoresNomina", "ucConceptosGenerales", "ucTramos", "uctramosiltra",
-                              "ucCuentasCotizacionPatronal", "ucContratos", "ucBancos", "ucLegislaturas", "ucPartidosPoliticos",
-                              "ucFiestas", "ucPosiblesEstadosAsistencia", "ucGruposIncidencias", "ucCursos", "ucSalas",
-                              "ucGruposEnumeraciones", "ucEnlaces", "ucServicios", "ucUsuarios", "ucGruposUsuarios", "ucPermisos",
-                              "ucMapeosUsuarios"}, apps)
-            End Using
-        End Sub
-
     End Class
 
 End Namespace

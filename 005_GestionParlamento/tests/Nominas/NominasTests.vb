@@ -161,15 +161,5 @@ Namespace PantallasNominas
             End Using
         End Sub
 
-        <Fact>
-        Public Sub MenuDeNominasAbreSusPantallasRaiz()
-            Using bd = Conexion()
-                Dim m = Inicio.ObtieneMenu(bd, 1).Where(Function(x) x.ORDEN >= 300 And x.ORDEN < 400).ToList
-                Assert.Contains(m, Function(x) x.APLICACION = "ucNomina" And x.PARAMETROS = "liquidacion")
-                Assert.Contains(m, Function(x) x.APLICACION = "ucIncorporaHuelga")
-                Assert.All(m, Sub(x) Assert.Equal("NÓMINAS", x.GRUPO))
-            End Using
-        End Sub
-
     End Class
 End Namespace

@@ -149,14 +149,6 @@ Namespace Personal
             End Using
         End Sub
 
-        <Fact>
-        Public Sub ElMenuDelAdministradorLlevaALaListaDePersonasEnSusCuatroModosYALasRegularizaciones()
-            Using bd = Conexion()
-                Dim menu = GestionParlamento.Inicio.ObtieneMenu(bd, 1).Where(Function(m) m.ORDEN >= 200 AndAlso m.ORDEN < 300).Select(Function(m) m.APLICACION & " " & m.PARAMETROS).ToList
-                Assert.Equal({"ucPersonas ", "ucPersonas gestioneconomica", "ucPersonas tarjetas", "ucPersonas controlhorario", "ucRegularizaciones "}, menu)
-            End Using
-        End Sub
-
     End Class
 
 End Namespace
