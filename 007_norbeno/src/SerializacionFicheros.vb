@@ -10,12 +10,11 @@ Partial Public Class Utilidades
     ''' (the SILTRA files pass False): whether the root carries the xsi/xsd namespace declarations.
     ''' </summary>
     Public Shared Sub serializar(ByVal Objeto As Object, ByVal Fichero As String, ByVal EspaciosNombres As Boolean)
-        If EspaciosNombres Then
-            serializar(Objeto, Fichero)
-            Return
+        Dim ns As XmlSerializerNamespaces = Nothing
+        If Not EspaciosNombres Then
+            ns = New XmlSerializerNamespaces
+            ns.Add("", "")
         End If
-        Dim ns As New XmlSerializerNamespaces
-        ns.Add("", "")
         Dim Serializador As New XmlSerializer(Objeto.GetType)
         Using Escritor = XmlWriter.Create(Fichero, New XmlWriterSettings With {.Encoding = New UTF8Encoding(False), .Indent = True})
             Serializador.Serialize(Escritor, Objeto, ns)
