@@ -19,4 +19,19 @@ Public Module Rejillas
         Next
     End Sub
 
+    ''' <summary>
+    ''' Custom summary of hours (gcHorasExtras of ucPersonaControlHorario and uchorasextras): the values (TimeSpan)
+    ''' are added and the total is shown as "hh:mm" (the grid has no sum of TimeSpans).
+    ''' </summary>
+    Public Sub SumaHoras(e As CustomSummaryEventArgs)
+        Select Case e.SummaryProcess
+            Case DevExpress.Xpf.Grid.CustomSummaryProcess.Start
+                e.TotalValue = TimeSpan.Zero
+            Case DevExpress.Xpf.Grid.CustomSummaryProcess.Calculate
+                If TypeOf e.FieldValue Is TimeSpan Then e.TotalValue = CType(e.TotalValue, TimeSpan) + CType(e.FieldValue, TimeSpan)
+            Case DevExpress.Xpf.Grid.CustomSummaryProcess.Finalize
+                e.TotalValue = norbeno.Extensiones.TimeSpanAHoraString(CType(e.TotalValue, TimeSpan))
+        End Select
+    End Sub
+
 End Module

@@ -202,19 +202,9 @@ Public Class ucHorasExtras
         e.Allow = e.Level > 0
     End Sub
 
-    ''' <summary>
-    ''' Custom summary of the overtime hours: the values (TimeSpan) are added and the total is shown as "hh:mm"
-    ''' (the grid has no sum of TimeSpans).
-    ''' </summary>
+    ''' <summary>Custom summary of the overtime hours (Rejillas.SumaHoras).</summary>
     Private Sub gcHorasExtras_CustomSummary(sender As Object, e As DevExpress.Xpf.Grid.CustomSummaryEventArgs)
-        Select Case e.SummaryProcess
-            Case DevExpress.Xpf.Grid.CustomSummaryProcess.Start
-                e.TotalValue = TimeSpan.Zero
-            Case DevExpress.Xpf.Grid.CustomSummaryProcess.Calculate
-                If TypeOf e.FieldValue Is TimeSpan Then e.TotalValue = CType(e.TotalValue, TimeSpan) + CType(e.FieldValue, TimeSpan)
-            Case DevExpress.Xpf.Grid.CustomSummaryProcess.Finalize
-                e.TotalValue = norbeno.Extensiones.TimeSpanAHoraString(CType(e.TotalValue, TimeSpan))
-        End Select
+        Rejillas.SumaHoras(e)
     End Sub
 
 End Class
