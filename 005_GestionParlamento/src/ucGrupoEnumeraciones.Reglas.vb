@@ -8,12 +8,11 @@ Public Module ReglasGrupoEnumeraciones
 
     ''' <summary>
     ''' Before the group is saved: True when NOM.PIBE's rate changed (RecalculaAmortizaciones runs after the save);
-    ''' a changed SIND fee is copied to the persons of that union, saved with the group.
+    ''' a changed SIND fee is copied to the persons of that union, saved with the group. The entity states are read
+    ''' as zendaVex's save brings them up to date (DetectChanges) before AntesGuardar.
     ''' </summary>
     Public Function CambiosAntesDeGuardar(bd As parlamentoEntities, gr As GRUPOSENUMERACIONES) As Boolean
         Dim RecalcularAmortizacion As Boolean = False
-        ' EF4 entities reported their state at once; the POCO model's states are current only after DetectChanges.
-        bd.DetectChanges()
         If gr.GRUPO = "NOM" Then
             Dim enum_nom_pibe As ENUMERACIONES
             enum_nom_pibe = gr.ENUMERACIONES.First(Function(x) x.CODIGO = "NOM.PIBE")

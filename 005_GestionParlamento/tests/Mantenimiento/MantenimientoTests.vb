@@ -30,6 +30,7 @@ Namespace Mantenimiento
                 Dim gr = Grupo(bd, "NOM")
                 Assert.False(ReglasGrupoEnumeraciones.CambiosAntesDeGuardar(bd, gr))   ' nothing changed yet
                 gr.ENUMERACIONES.First(Function(x) x.CODIGO = "NOM.PIBE").VALORNUMERICO1 = 4D
+                bd.DetectChanges()   ' as zendaVex's save does before AntesGuardar
                 Assert.True(ReglasGrupoEnumeraciones.CambiosAntesDeGuardar(bd, gr))
                 bd.SaveChanges()
                 ReglasGrupoEnumeraciones.RecalculaAmortizaciones(bd, gr)
@@ -56,6 +57,7 @@ Namespace Mantenimiento
                 bd.SaveChanges()
 
                 nuevo.VALORNUMERICO1 = 12.5D
+                bd.DetectChanges()
                 Assert.False(ReglasGrupoEnumeraciones.CambiosAntesDeGuardar(bd, sind))
                 bd.SaveChanges()
 
