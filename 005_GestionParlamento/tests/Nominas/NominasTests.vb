@@ -7,13 +7,13 @@ Namespace PantallasNominas
     ' Payroll screens' job logic (issue 11), each test inside a transaction that is rolled back.
     Public Class NominasTests
 
-        Private Shared Function Conexion() As parlamentoEntities
+        Friend Shared Function Conexion() As parlamentoEntities
             Dim bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)
             bd.Connection.Open()
             Return bd
         End Function
 
-        Private Shared Function Nomina(bd As parlamentoEntities, Tipo As String, Mes As Integer) As NOMINAS
+        Friend Shared Function Nomina(bd As parlamentoEntities, Tipo As String, Mes As Integer) As NOMINAS
             Dim n As New NOMINAS With {.AÑO = 2099, .MES = Mes, .DESCRIPCION = "NOMINA " & Tipo & " " & Mes, .FECHAINICIO = New Date(2099, Mes, 1), .FECHAFIN = New Date(2099, Mes, 1).AddMonths(1).AddDays(-1),
                                        .IDTIPO = bd.ENUMERACIONES.First(Function(x) x.CODIGO = Tipo).IDENUMERACION}
             bd.NOMINAS.AddObject(n)

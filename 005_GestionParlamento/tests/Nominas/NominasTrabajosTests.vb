@@ -5,21 +5,9 @@ Imports Xunit
 
 Namespace PantallasNominas
 
-    ' The other payroll jobs of issue 11 (J13, J06, J12, J11, J17), each inside a transaction that is rolled back.
+    ' The other payroll jobs of issue 11 (J13, J06, J12, J11, J17), each inside a transaction that is rolled back
+    ' (connection and payrolls made as in NominasTests).
     Public Class NominasTrabajosTests
-
-        Private Shared Function Conexion() As parlamentoEntities
-            Dim bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)
-            bd.Connection.Open()
-            Return bd
-        End Function
-
-        Private Shared Function Nomina(bd As parlamentoEntities, Tipo As String, Mes As Integer) As NOMINAS
-            Dim n As New NOMINAS With {.AÑO = 2099, .MES = Mes, .DESCRIPCION = "NOMINA " & Tipo & " " & Mes, .FECHAINICIO = New Date(2099, Mes, 1), .FECHAFIN = New Date(2099, Mes, 1).AddMonths(1).AddDays(-1),
-                                       .IDTIPO = bd.ENUMERACIONES.First(Function(x) x.CODIGO = Tipo).IDENUMERACION}
-            bd.NOMINAS.AddObject(n)
-            Return n
-        End Function
 
         Private Shared Function Persona(bd As parlamentoEntities, Nombre As String) As PERSONAS
             Dim p As New PERSONAS With {.NOMBRE = Nombre, .APELLIDOS = "PRUEBA", .NIF = "T" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper, .TIPOPERSONALDESCRIPCION = "FUNCIONARIO"}
@@ -52,8 +40,8 @@ Namespace PantallasNominas
         ' second payslip in the selection is appended to it.
         <Fact>
         Public Sub J13_NominillasPdfSeSubenAlSftpYLaSegundaSeUneALaPrimera()
-            Using bd = Conexion(), tx = bd.Connection.BeginTransaction(), sftp = Utilidades.ConectaServidorSftp(bd)
-                Dim n = Nomina(bd, "TIPONOM.N", 5), p = Persona(bd, "NOMINILLA")
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction(), sftp = Utilidades.ConectaServidorSftp(bd)
+                Dim n = NominasTests.Nomina(bd, "TIPONOM.N", 5), p = Persona(bd, "NOMINILLA")
                 p.SEXO = New ENUMERACIONES With {.CODIGO = "SEXO.PRUEBA", .DESCRIPCION = "MUJER"}
                 Dim c = Cabecera(n, p, 1500D)
                 bd.DetectChanges() : bd.SaveChanges()
@@ -77,12 +65,12 @@ Namespace PantallasNominas
         ' of closing - monthly in the destination payroll; the previous run's incidences are replaced.
         <Fact>
         Public Sub J06_RegularizacionCreaLaDiferenciaDeCuotaYSustituyeLaAnterior()
-            Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 ' The concepts the job reads by name (none is seeded): taken or created.
                 Dim c = Function(Nombre As String) If(bd.CONCEPTOSGENERALES.FirstOrDefault(Function(x) x.NOMBRE = Nombre), Concepto(bd, Nombre))
                 Dim ress = c("RESS") : c("PREECOITACOM") : c("PREPORDIRREENIT")
                 Dim cm = Concepto(bd, "CUOTA PRUEBA", "CM")
-                Dim origen = Nomina(bd, "TIPONOM.N", 8), cierre = Nomina(bd, "TIPONOM.S", 8), destino = Nomina(bd, "TIPONOM.N", 9)
+                Dim origen = NominasTests.Nomina(bd, "TIPONOM.N", 8), cierre = NominasTests.Nomina(bd, "TIPONOM.S", 8), destino = NominasTests.Nomina(bd, "TIPONOM.N", 9)
                 Dim p = Persona(bd, "REGULARIZA")
                 p.IDMUTUA = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "MUT.SS").IDENUMERACION
                 Cabecera(origen, p, 1000D, Linea(cm, 0, 95.25D)).TOTALSEGURIDADSOCIAL = 95.25D
@@ -109,10 +97,10 @@ Namespace PantallasNominas
         ' is a "CONCEPTO NUEVO"; the totals go by budget item.
         <Fact>
         Public Sub J12_ComparacionDaLasDiferenciasPorConceptoYAplicacion()
-            Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim sueldo = Concepto(bd, "SUELDO PRUEBA"), plus = Concepto(bd, "PLUS PRUEBA")
                 Dim tipo = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.LABORAL")
-                Dim a = Nomina(bd, "TIPONOM.N", 10), b = Nomina(bd, "TIPONOM.N", 11)
+                Dim a = NominasTests.Nomina(bd, "TIPONOM.N", 10), b = NominasTests.Nomina(bd, "TIPONOM.N", 11)
                 Dim p = Persona(bd, "COMPARA")
                 Cabecera(a, p, 150D, Linea(sueldo, 100D), Linea(plus, 50D)).IDTIPOPERSONA = tipo.IDENUMERACION
                 Cabecera(b, p, 80D, Linea(sueldo, 80D)).IDTIPOPERSONA = tipo.IDENUMERACION
@@ -132,8 +120,8 @@ Namespace PantallasNominas
         ' month (monthly = yearly / 12) and an incidence of that amount in the month's ordinary payroll.
         <Fact>
         Public Sub J11_VuelcoDeProductividadDesdeHojaCreaProductividadEIncidencia()
-            Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
-                Dim prod = Nomina(bd, "TIPONOM.P", 12), normal = Nomina(bd, "TIPONOM.N", 12)
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim prod = NominasTests.Nomina(bd, "TIPONOM.P", 12), normal = NominasTests.Nomina(bd, "TIPONOM.N", 12)
                 Dim p = Persona(bd, "PRODUCTIVIDAD")
                 bd.SaveChanges()
                 Dim wb As New Workbook
@@ -157,8 +145,8 @@ Namespace PantallasNominas
         ' of the semester amount (J12) = its earnings over both totals.
         <Fact>
         Public Sub J17_HojaDeProductividadRepartePorTramos()
-            Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
-                Dim n = Nomina(bd, "TIPONOM.P", 6)
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim n = NominasTests.Nomina(bd, "TIPONOM.P", 6)
                 Dim f = Persona(bd, "FUNCIONARIA"), l = Persona(bd, "LABORAL")
                 Cabecera(n, f, 2000D).IDTIPOPERSONA = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO").IDENUMERACION
                 Cabecera(n, l, 1000D).IDTIPOPERSONA = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.LABORAL").IDENUMERACION
