@@ -1,4 +1,4 @@
-Imports bdParlamento
+﻿Imports bdParlamento
 Imports DevExpress.Spreadsheet
 Imports System.Drawing
 
@@ -1612,5 +1612,63 @@ Public Module AccionesNominas
         ' inside the loop skips both the disconnect and this save.
         bd.SaveChanges()
     End Sub
+
+    ''' <summary>J16, ucAmpliacionJubilaciones' grid (moved from its ObtieneDataContext): the payrolls of officials on extended service.</summary>
+    Public Function NominasAmpliacionICO(bd As parlamentoEntities) As IQueryable(Of NOMINAS)
+        ' This is used only as a set inside Contains below, so its ordering does not change the
+        ' result.
+        Dim periodosAmpliacionICO = From p In bd.PERIODOS
+                                    Where p.ESAMPLIACIONICO = True
+                                    Order By p.FECHAINICIO
+
+        ' A payroll qualifies only if its person is in a flagged period, has the extension active,
+        ' holds an official's contract and has at least one incidence of type ICO.
+        Dim NominasICO = From x In bd.NOMINAS
+                         Where periodosAmpliacionICO.Contains(x.PERSONAS.PERIODOS) AndAlso x.PERSONAS.AMPLIACIONICOACTIVA AndAlso x.PERSONAS.ENUMERACIONES.CODIGO = "CONTRATO.FUNCIONARIO" AndAlso x.INCIDENCIAS.Any(Function(y) y.TIPOSINCIDENCIA.CODIGO = "ICO")
+                         Order By x.PERSONAS.APELLIDOSNOMBRE
+        Return NominasICO
+    End Function
+
+    ''' <summary>
+    ''' J14, ucNomina Acts 12-14: one accrual (DEVENGOS, key A, not yet audited) per payslip of payroll idNomina for its payee
+    ''' (PERCEPTORES by NIF, added as GestionDevengos adds them): 12 the staff payslips and 13 the deputies' liquidations
+    ''' (IRPF earnings and withholding), 14 the pay in kind (valuation and payment on account). Inferred from their readers:
+    ''' Model 190 (key A, FECHA's year, VALORACION/INGRESOSACUENTAEFECTUADOS), the pay-in-kind summary (Informes.4: IDNOMINA,
+    ''' EJERCICIO/MES, DIPUTADO in CONCEPTO) and the sheets that leave out accruals with IDNOMINA. A payslip whose payee
+    ''' already has an accrual of this payroll and origin is skipped. Returns how many were added.
+    ''' </summary>
+    Public Function GeneraDevengos(bd As parlamentoEntities, idNomina As Integer, idAccion As Integer) As Integer
+        Dim n = bd.NOMINAS.First(Function(x) x.IDNOMINAS = idNomina)
+        Dim liquidacion As Boolean = idAccion = 13
+        Dim origen As String = If(idAccion = 14, "PAGO ESPECIE", If(liquidacion, "LIQUIDACION", "NOMINA"))
+        Dim idClave = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CLAVDEV.A").IDENUMERACION
+        Dim fecha As Date = If(n.FECHAPAGO, New Date(CInt(n.AÑO), CInt(n.MES), 1))
+        Dim añadidos As Integer = 0
+        For Each c In bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina AndAlso x.ESLIQUIDACIONDIPUTADO = liquidacion).ToList
+            Dim nif As String = c.PERSONAS.NIF
+            If bd.DEVENGOS.Any(Function(x) x.IDNOMINA = idNomina AndAlso x.ORIGENDATO = origen AndAlso x.PERCEPTORES.NIFPERCEPTOR = nif) Then Continue For
+            Dim d As New DEVENGOS With {.IDNOMINA = idNomina, .ORIGENDATO = origen, .IDCLAVE = idClave, .FECHA = fecha, .EJERCICIO = n.AÑO, .MES = n.MES}
+            If idAccion = 14 Then
+                If Not c.NOMINATRABAJADORPAGOESPECIE.Any Then Continue For
+                d.VALORACION = c.NOMINATRABAJADORPAGOESPECIE.Sum(Function(x) If(x.IMPORTE, 0))
+                d.INGRESOSACUENTAEFECTUADOS = c.NOMINATRABAJADORPAGOESPECIE.Sum(Function(x) If(x.CUOTA, 0))
+                d.CONCEPTO = "PAGO EN ESPECIE " & n.DESCRIPCION & If(c.TIPOPERSONA IsNot Nothing AndAlso c.TIPOPERSONA.CODIGO.StartsWith("TIPPER.DIP"), " DIPUTADO", "")
+            Else
+                d.PERCEPCIONESINTEGRAS = If(c.TOTALHABERES, 0)
+                d.RETENCIONES = If(c.TOTALIRPF, 0)
+                d.CONCEPTO = If(liquidacion, "LIQUIDACION DIPUTADO ", "") & n.DESCRIPCION
+            End If
+            Dim perceptor = bd.PERCEPTORES.FirstOrDefault(Function(x) x.NIFPERCEPTOR = nif)
+            If perceptor Is Nothing Then
+                perceptor = New PERCEPTORES With {.NIFPERCEPTOR = nif, .APELLIDOSNOMBREDENOMINACION = c.PERSONAS.APELLIDOSNOMBRE,
+                                                  .CODIGOPROVINCIA = "41", .NIFREPRESENTANTE = "", .RENTASOBTENIDASENCEUTAOMELILLA = False}
+                bd.PERCEPTORES.AddObject(perceptor)
+            End If
+            perceptor.DEVENGOS.Add(d)
+            bd.SaveChanges()
+            añadidos += 1
+        Next
+        Return añadidos
+    End Function
 
 End Module

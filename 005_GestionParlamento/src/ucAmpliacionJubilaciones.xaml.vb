@@ -59,11 +59,12 @@ Public Class ucAmpliacionJubilaciones
 
     Public Function ObtieneContexto(ByVal dcn As norbeno.Datos.DatosConexionCliente) As System.Data.Entity.Core.Objects.ObjectContext _
         Implements zendaVex.IApCabLin.ObtieneContexto
+        bd = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0))
         Return bd
     End Function
 
     Public Function ObtienePermisos() As zendaVex.Permisos Implements zendaVex.IApCabLin.ObtienePermisos
-        Return ModuloGeneracionInformacion.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", apCL.dsc.idUsuario)
+        Return bdParlamento.ModuloGeneracionInformacion.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", apCL.dsc.idUsuario)
     End Function
 
     Public ReadOnly Property Titulo As String Implements zendaVex.IApCabLin.Titulo
@@ -95,21 +96,9 @@ Public Class ucAmpliacionJubilaciones
 
     Public Function ObtieneDataContext(ByVal ValorCampoIndice As Object, Optional ByVal BackGround As Boolean = False) As Object Implements zendaVex.IApCabLin.ObtieneDataContext
 
-        ' This is used only as a set inside Contains below, so its ordering does not change the
-        ' result.
-        Dim periodosAmpliacionICO = From p In bd.PERIODOS
-                                    Where p.ESAMPLIACIONICO = True
-                                    Order By p.FECHAINICIO
-
-        ' A payroll qualifies only if its person is in a flagged period, has the extension active,
-        ' holds an official's contract and has at least one incidence of type ICO.
-        Dim NominasICO = From x In bd.NOMINAS
-                         Where periodosAmpliacionICO.Contains(x.PERSONAS.PERIODOS) AndAlso x.PERSONAS.AMPLIACIONICOACTIVA AndAlso x.PERSONAS.ENUMERACIONES.CODIGO = "CONTRATO.FUNCIONARIO" AndAlso x.INCIDENCIAS.Any(Function(y) y.TIPOSINCIDENCIA.CODIGO = "ICO")
-                         Order By x.PERSONAS.APELLIDOSNOMBRE
-
         ' The query is bound unexecuted and runs when the grid enumerates it. The function always
         ' returns Nothing.
-        gcPersonasAsistentes.ItemsSource = NominasICO
+        gcPersonasAsistentes.ItemsSource = AccionesNominas.NominasAmpliacionICO(bd)
 
 
     End Function

@@ -1,4 +1,4 @@
-Imports System.ComponentModel
+﻿Imports System.ComponentModel
 Imports bdParlamento
 Imports zendaVex
 
@@ -88,8 +88,7 @@ Partial Public Class ucNomina
                     Dim uc As New ucGenerarResumenNominaPartidoPolitico With {.idNomina = n.IDNOMINAS}
                     Comun.AbrirUcL(uc, grupo, apCL.dcfg, apCL.dcn, apCL.dsc, apCL.OtrosParametros)
                 Case 12, 13, 14
-                    ' J14: no code or column says how DEVENGOS are built from a payroll (see /work/notes/issue11.md).
-                    Throw New NotImplementedException("Generación de devengos (J14) no disponible")
+                    DevExpress.Xpf.Core.DXMessageBox.Show(AccionesNominas.GeneraDevengos(bd, n.IDNOMINAS, idAccion) & " devengos generados", "Atención")
             End Select
         Catch ex As Exception
             DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Atención")

@@ -1,4 +1,4 @@
-Imports bdParlamento
+﻿Imports bdParlamento
 Imports DevExpress.Spreadsheet
 Imports GestionParlamento
 Imports Xunit
@@ -161,6 +161,68 @@ Namespace PantallasNominas
                 Assert.Equal(181.0, v("O14").NumericValue)
                 Assert.Equal(600.0, v("L14").NumericValue) : Assert.Equal(300.0, v("L17").NumericValue)
                 Assert.Equal(2000.0, v("K15").NumericValue) : Assert.Equal(1000.0, v("K18").NumericValue)
+                tx.Rollback()
+            End Using
+        End Sub
+
+    
+
+        ' J14: ucNomina Acts 12-14 give one key-A accrual per payslip of the payroll for its payee: earnings and withholding of
+        ' the staff payslips (12) or of the liquidations (13), the pay in kind (14); a second run adds nothing.
+        <Fact>
+        Public Sub J14_DevengosDeLaNominaLiquidacionYPagoEnEspecie()
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim n = NominasTests.Nomina(bd, "TIPONOM.S", 6)
+                Dim personal = Cabecera(n, Persona(bd, "PERSONAL"), 1200)
+                personal.TOTALHABERES = 1000 : personal.TOTALIRPF = 150
+                personal.NOMINATRABAJADORPAGOESPECIE.Add(New NOMINATRABAJADORPAGOESPECIE With {.DESCRIPCION = "SEGURO", .IMPORTE = 200, .CUOTA = 30})
+                Dim diputado = Cabecera(n, Persona(bd, "DIPUTADO"), 3000)
+                diputado.ESLIQUIDACIONDIPUTADO = True : diputado.TOTALHABERES = 3000 : diputado.TOTALIRPF = 600
+                bd.DetectChanges() : bd.SaveChanges()
+
+                Assert.Equal(1, AccionesNominas.GeneraDevengos(bd, n.IDNOMINAS, 12))
+                Assert.Equal(0, AccionesNominas.GeneraDevengos(bd, n.IDNOMINAS, 12))
+                Assert.Equal(1, AccionesNominas.GeneraDevengos(bd, n.IDNOMINAS, 13))
+                Assert.Equal(1, AccionesNominas.GeneraDevengos(bd, n.IDNOMINAS, 14))
+                Dim devengos = bd.DEVENGOS.Where(Function(x) x.IDNOMINA = n.IDNOMINAS).ToList
+                Assert.True(devengos.All(Function(x) x.CLAVE.CODIGO = "CLAVDEV.A" AndAlso x.EJERCICIO = 2099 AndAlso x.MES = 6 AndAlso x.FECHAFISCALIZACION Is Nothing))
+                Dim nomina = devengos.Single(Function(x) x.ORIGENDATO = "NOMINA")
+                Assert.Equal(personal.PERSONAS.NIF, nomina.PERCEPTORES.NIFPERCEPTOR)
+                Assert.Equal(1000D, nomina.PERCEPCIONESINTEGRAS) : Assert.Equal(150D, nomina.RETENCIONES)
+                Dim liquidacion = devengos.Single(Function(x) x.ORIGENDATO = "LIQUIDACION")
+                Assert.Equal(diputado.PERSONAS.NIF, liquidacion.PERCEPTORES.NIFPERCEPTOR) : Assert.Equal(600D, liquidacion.RETENCIONES)
+                Dim especie = devengos.Single(Function(x) x.ORIGENDATO = "PAGO ESPECIE")
+                Assert.Equal(200D, especie.VALORACION) : Assert.Equal(30D, especie.INGRESOSACUENTAEFECTUADOS)
+                Assert.Same(nomina.PERCEPTORES, especie.PERCEPTORES)
+                tx.Rollback()
+            End Using
+        End Sub
+
+    
+
+        ' J16: the "Incremento 2%" grid lists the payrolls with an ICO incidence of officials in a period of extended service
+        ' once "Carga grupo" has made their extension active; a labour contract stays out.
+        <Fact>
+        Public Sub J16_IncrementoListaLasNominasDeFuncionariosEnAmpliacionTrasCargarElGrupo()
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim periodo As New PERIODOS With {.ESAMPLIACIONICO = True, .FECHAINICIO = New Date(2099, 1, 1)}
+                Dim ico As New ENUMERACIONES With {.CODIGO = "ICO", .DESCRIPCION = "INCREMENTO"}
+                Dim funcionario = Persona(bd, "FUNCIONARIO")
+                funcionario.PERIODOS = periodo : funcionario.IDREGIMEN = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CONTRATO.FUNCIONARIO").IDENUMERACION
+                Dim laboral = Persona(bd, "LABORAL")
+                laboral.PERIODOS = periodo
+                For Each p In {funcionario, laboral}
+                    Dim n = NominasTests.Nomina(bd, "TIPONOM.N", 7)
+                    n.PERSONAS = p
+                    n.INCIDENCIAS.Add(New INCIDENCIAS With {.TIPOSINCIDENCIA = ico})
+                Next
+                bd.DetectChanges() : bd.SaveChanges()
+                Assert.Empty(AccionesNominas.NominasAmpliacionICO(bd).Where(Function(x) x.AÑO = 2099).ToList)
+
+                Section.CargarPersonasHastaJubilacion(bd)
+                Assert.True(funcionario.AMPLIACIONICOACTIVA)
+                Dim nominas = AccionesNominas.NominasAmpliacionICO(bd).Where(Function(x) x.AÑO = 2099).ToList
+                Assert.Equal(funcionario.IDPERSONA, nominas.Single.PERSONAS.IDPERSONA)
                 tx.Rollback()
             End Using
         End Sub
