@@ -874,15 +874,15 @@ Partial Public Class NOMINATRABAJADORCABECERA
     <NotMapped> Public Property SUMACONCEPTO998IMPORTEGLOBAL As Decimal?
     <NotMapped> Public Property SUMACONCEPTO998IMPORTETRABAJADOR As Decimal?
     Public Property TOTALDEDUCCIONES As Decimal?
-    Public Property TOTALDEVENGADO As Decimal?
+    Public Property TOTALDEVENGADO As Decimal
     Public Property TOTALEPIGRAFE126 As Decimal?
     Public Property TOTALHABERES As Decimal?
-    Public Property TOTALIRPF As Decimal?
+    Public Property TOTALIRPF As Decimal
     Public Property TOTALLIQUIDO As Decimal?
     Public Property TOTALMATERNIDADPATERNIDAD As Decimal?
     Public Property TOTALPAGOESPECIE As Decimal?
     Public Property TOTALPERMISOSINRETRIBUIR As Decimal?
-    Public Property TOTALSEGURIDADSOCIAL As Decimal?
+    Public Property TOTALSEGURIDADSOCIAL As Decimal
     Public Property TOTALSEGURIDADSOCIALCONCEPTO As Decimal?
     Public Property TOTALSEGURIDADSOCIALPAGOENESPECIE As Decimal?
     Public ReadOnly Property TIPOPERSONA As ENUMERACIONES

@@ -1655,7 +1655,7 @@ Public Module AccionesNominas
                 d.CONCEPTO = "PAGO EN ESPECIE " & n.DESCRIPCION & If(c.TIPOPERSONA IsNot Nothing AndAlso c.TIPOPERSONA.CODIGO.StartsWith("TIPPER.DIP"), " DIPUTADO", "")
             Else
                 d.PERCEPCIONESINTEGRAS = If(c.TOTALHABERES, 0)
-                d.RETENCIONES = If(c.TOTALIRPF, 0)
+                d.RETENCIONES = c.TOTALIRPF
                 d.CONCEPTO = If(liquidacion, "LIQUIDACION DIPUTADO ", "") & n.DESCRIPCION
             End If
             Dim perceptor = bd.PERCEPTORES.FirstOrDefault(Function(x) x.NIFPERCEPTOR = nif)

@@ -60,6 +60,21 @@ Partial Public Class Comun
         If dc IsNot Nothing Then dc.Activate(dp)
     End Sub
 
+
+    ''' <summary>
+    ''' The wait splash (zendaVex.SplashScreenJalberen) of the jobs that call this. Where WPF cannot load (the tests under
+    ''' Mono) the splash's method cannot be compiled, and the job runs on without it.
+    ''' </summary>
+    Public Shared Sub MuestraEspera()
+        Try
+            AbreEspera()
+        Catch ex As IO.FileNotFoundException
+        End Try
+    End Sub
+
+    Private Shared Sub AbreEspera()
+        DevExpress.Xpf.Core.DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)()
+    End Sub
 End Class
 
 ''' <summary>

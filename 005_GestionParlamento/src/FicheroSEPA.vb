@@ -88,4 +88,17 @@ Public Module FicheroSEPA
         norbeno.SEPA3414.Utilidades.GeneraXML(Ordenante, TransferenciasSEPA, NombreFicheroXML, FechaEmision, FechaEjecucion)
     End Sub
 
+    ''' <summary>J18's letter to the bank (template CARBAN), moved here from ucGenerarFicheroSEPA: printed, or merged to PDF in FicheroCartaBanco.</summary>
+    Public Sub CartaAlBanco(bd As parlamentoEntities, ns As List(Of NOMINATRABAJADORCABECERA), EsLiquidacion As Boolean, ImporteTotal As Double,
+                            Ordenante As Ordenante, FechaEmision As Date, FechaEjecucion As Date, FicheroCartaBanco As String)
+        Dim lstNomina As New List(Of bdParlamento.NOMINAS)
+        lstNomina.Add(ns(0).NOMINAS)
+        Dim Plantilla As PLANTILLAS = bd.PLANTILLAS.Where(Function(x) x.CODIGO = "CARBAN").First
+        If FicheroCartaBanco = "" Then
+            CombinacionCorrespondencia.Utilidades.ImprimePlantillaFusionada(bd, Plantilla.IDPLANTILLA, CombinacionCorrespondencia.Utilidades.ObtieneCCCartasBanco(lstNomina, bd, EsLiquidacion, ImporteTotal, ns(0).TIPOPERSONA.CODIGO, FechaEmision, FechaEjecucion, Ordenante.IBAN), False)
+        Else
+            CombinacionCorrespondencia.Utilidades.PlantillaFusionadaAPDF(bd, Plantilla.IDPLANTILLA, CombinacionCorrespondencia.Utilidades.ObtieneCCCartasBanco(lstNomina, bd, EsLiquidacion, ImporteTotal, ns(0).TIPOPERSONA.CODIGO, FechaEmision, FechaEjecucion, Ordenante.IBAN), FicheroCartaBanco)
+        End If
+    End Sub
+
 End Module

@@ -8,7 +8,12 @@ Imports Oracle.ManagedDataAccess.Client
 Imports Renci.SshNet
 
 Partial Public Class Informes
-    Friend Shared Sub Transparencia(ByVal bd As parlamentoEntities, ByVal n As NOMINAS, ByVal idPlantilla As Integer, ByVal GrupoDocumentos As DevExpress.Xpf.Docking.DocumentGroup, ByVal dc As DevExpress.Xpf.Docking.DockController, ByVal fecha As Date, ByVal Directorio As String)
+    ''' <summary>Transparencia's on-screen branch, kept apart so that Transparencia names no WPF type and runs where WPF cannot load (tests).</summary>
+    Private Shared Sub MuestraTransparencia(bd As parlamentoEntities, idPlantilla As Integer, Transparencia As List(Of ResumenTransparencia), GrupoDocumentos As Object, dc As Object)
+        Comun.MuestraImpresos(bd, idPlantilla, Transparencia, GrupoDocumentos, dc, "", Nothing, True)
+    End Sub
+
+    Public Shared Sub Transparencia(ByVal bd As parlamentoEntities, ByVal n As NOMINAS, ByVal idPlantilla As Integer, ByVal GrupoDocumentos As Object, ByVal dc As Object, ByVal fecha As Date, ByVal Directorio As String)
         Try
             Dim Transparencia As New List(Of ResumenTransparencia)
             Dim Detalle As New DetalleTransparencia
@@ -181,7 +186,7 @@ Partial Public Class Informes
                     ' The description is lower-cased only for uploaded reports.
                     Resumen.Descripcion = Resumen.Descripcion.ToLower
 
-                    DevExpress.Xpf.Core.DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)(startupLocation:=Windows.WindowStartupLocation.CenterScreen)
+                    Comun.MuestraEspera()
 
                     ' CONECTAR SERVIDOR SFTP
                     Dim sftpClient As SftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
@@ -257,13 +262,13 @@ Partial Public Class Informes
                     sftpClient.Disconnect()
                     DevExpress.Xpf.Core.DXSplashScreen.Close()
                 Else
-                    Comun.MuestraImpresos(bd, idPlantilla, Transparencia, GrupoDocumentos, dc, "", Nothing, True)
+                    MuestraTransparencia(bd, idPlantilla, Transparencia, GrupoDocumentos, dc)
                 End If
             Else
                 ' The splash is shown if needed before the message, so the Close call below always
                 ' has one to close.
                 If Not DevExpress.Xpf.Core.DXSplashScreen.IsActive Then
-                    DevExpress.Xpf.Core.DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)(startupLocation:=Windows.WindowStartupLocation.CenterScreen)
+                    Comun.MuestraEspera()
                 End If
                 DevExpress.Xpf.Core.DXMessageBox.Show("No existe Liquidaciones Calculadas")
                 DevExpress.Xpf.Core.DXSplashScreen.Close()

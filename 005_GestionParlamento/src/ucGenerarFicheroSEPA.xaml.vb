@@ -230,14 +230,7 @@ Public Class ucGenerarFicheroSEPA
                 End If
 
                 Dim Identificador As String = Nomina.DESCRIPCION
-                Dim lstNomina As New List(Of bdParlamento.NOMINAS)
-                lstNomina.Add(ns(0).NOMINAS)
-                Dim Plantilla As PLANTILLAS = bd.PLANTILLAS.Where(Function(x) x.CODIGO = "CARBAN").First
-                If FicheroCartaBanco = "" Then
-                    CombinacionCorrespondencia.Utilidades.ImprimePlantillaFusionada(bd, Plantilla.IDPLANTILLA, CombinacionCorrespondencia.Utilidades.ObtieneCCCartasBanco(lstNomina, bd, EsLiquidacion, ImporteTotal, ns(0).TIPOPERSONA.CODIGO, FechaEmision, FechaEjecucion, Ordenante.IBAN), False)
-                Else
-                    CombinacionCorrespondencia.Utilidades.PlantillaFusionadaAPDF(bd, Plantilla.IDPLANTILLA, CombinacionCorrespondencia.Utilidades.ObtieneCCCartasBanco(lstNomina, bd, EsLiquidacion, ImporteTotal, ns(0).TIPOPERSONA.CODIGO, FechaEmision, FechaEjecucion, Ordenante.IBAN), FicheroCartaBanco)
-                End If
+                FicheroSEPA.CartaAlBanco(bd, ns, EsLiquidacion, ImporteTotal, Ordenante, FechaEmision, FechaEjecucion, FicheroCartaBanco)
                 Dim ImprimeListado As Boolean
                 If FicheroRelacionTransferencia = "" Then
                     ImprimeListado = DevExpress.Xpf.Core.DXMessageBox.Show("¿Desea imprimir relación de personas con su transferencia", "Listado Transferencias", System.Windows.MessageBoxButton.YesNo) = System.Windows.MessageBoxResult.Yes

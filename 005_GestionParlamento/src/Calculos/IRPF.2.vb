@@ -63,8 +63,8 @@ Namespace Calculos
                 ' concepts for the June and December pays still to come).
                 Dim cabeceras = per.NOMINATRABAJADORCABECERA.Where(Function(x) If(x.AÑONOMINA = anno, False) AndAlso Not x.ESLIQUIDACIONDIPUTADO).ToList
                 Dim pagado As Double = cabeceras.Sum(Function(x) CDbl(If(x.TOTALHABERES, 0)))
-                Dim retenido As Double = cabeceras.Sum(Function(x) CDbl(If(x.TOTALIRPF, 0)))
-                Dim cotizado As Double = cabeceras.Sum(Function(x) CDbl(If(x.TOTALSEGURIDADSOCIAL, 0)))
+                Dim retenido As Double = cabeceras.Sum(Function(x) CDbl(x.TOTALIRPF))
+                Dim cotizado As Double = cabeceras.Sum(Function(x) CDbl(x.TOTALSEGURIDADSOCIAL))
                 Dim meses As Integer = If(cabeceras.Count = 0, 0, cabeceras.Max(Function(x) CInt(If(x.MESNOMINA, 0))))
                 Dim mensual As Double = 0, extra As Double = 0
                 Dim puesto = per.PUESTOSTRABAJO.Where(Function(x) Not x.FECHAFIN.HasValue OrElse x.FECHAFIN.Value >= Date.Today).OrderBy(Function(x) x.FECHAINICIO).LastOrDefault

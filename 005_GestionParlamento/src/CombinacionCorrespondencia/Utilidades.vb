@@ -20,7 +20,7 @@ Public Class Utilidades
         Try
             ' A splash already shown is reused, but the Finally block closes whatever splash is
             ' active, including one opened by the caller.
-            If DevExpress.Xpf.Core.DXSplashScreen.IsActive = False Then DevExpress.Xpf.Core.DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)()
+            If DevExpress.Xpf.Core.DXSplashScreen.IsActive = False Then Comun.MuestraEspera()
             DevExpress.Xpf.Core.DXSplashScreen.SetState("Fusionando datos ...")
 
             'Descomprimimos/preparamos el paquete de modelos con el fichero que corresponda.
@@ -106,7 +106,7 @@ Public Class Utilidades
 
             ' The merge closed its own splash in its Finally block, so a new one is shown for the
             ' printing phase.
-            DevExpress.Xpf.Core.DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)()
+            Comun.MuestraEspera()
             DevExpress.Xpf.Core.DXSplashScreen.SetState("Imprimiendo ...")
             ReDocument.Seek(0, SeekOrigin.Begin)
             Dim re As New RichEditControl()
@@ -135,7 +135,7 @@ Public Class Utilidades
         Try
             Dim ReDocument As MemoryStream = FusionaPlantillaConDatos(Plantilla, Datos)
 
-            DevExpress.Xpf.Core.DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)()
+            Comun.MuestraEspera()
             DevExpress.Xpf.Core.DXSplashScreen.SetState("Generando PDF ...")
             ReDocument.Seek(0, SeekOrigin.Begin)
             Dim re As New RichEditControl()

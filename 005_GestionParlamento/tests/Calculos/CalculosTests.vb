@@ -114,9 +114,9 @@ Public Class CalculosTests
             Dim lineas = nc.NOMINATRABAJADORLINEA.OrderBy(Function(x) x.DESCRIPCIONCONCEPTO).Select(Function(x) x.DESCRIPCIONCONCEPTO.Trim & "=" & (x.TOTALRETRIBUCIONES - x.TOTALDEDUCCIONES).Value.ToString("0.00", Globalization.CultureInfo.InvariantCulture)).ToList
             Assert.Equal({"COTIZACION SEGURIDAD SOCIAL=-79.90", "GRATIFICACION " & Sufijo & "=200.00", "IRPF 15%=-255.00", "SUELDO BASE=1500.00"}, lineas)
             ' 1500 of salary + 200 of incidence; 4.70% of 1700 and 15% IRPF of 1700 withheld.
-            Assert.Equal(1700D, nc.TOTALDEVENGADO.Value)
-            Assert.Equal(79.9D, nc.TOTALSEGURIDADSOCIAL.Value)
-            Assert.Equal(255D, nc.TOTALIRPF.Value)
+            Assert.Equal(1700D, nc.TOTALDEVENGADO)
+            Assert.Equal(79.9D, nc.TOTALSEGURIDADSOCIAL)
+            Assert.Equal(255D, nc.TOTALIRPF)
             Assert.Equal(334.9D, nc.TOTALDEDUCCIONES.Value)
             Assert.Equal(1365.1D, nc.TOTALLIQUIDO.Value)
             Assert.Equal(1700D, nc.TOTALSEGURIDADSOCIALCONCEPTO.Value)
@@ -202,10 +202,10 @@ Public Class CalculosTests
             Assert.Equal({3.78D, 4.98D}, tramos.Select(Function(x) x.IMPORTEEMPRESA.Value))
             Assert.Equal(0.15D, nc.CONCEPTO497PORCENTAJETRABAJADOR.Value)
             ' Common contingencies on the ceiling (4.70% of 4909.50) plus the worker's 1.76.
-            Assert.Equal(232.51D, nc.TOTALSEGURIDADSOCIAL.Value)
+            Assert.Equal(232.51D, nc.TOTALSEGURIDADSOCIAL)
             Dim nd = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = debajo AndAlso x.IDNOMINA = idNomina)
             Assert.False(nd.PERIODOSSILTRA.SelectMany(Function(x) x.TRAMOSSILTRA).Any(Function(x) x.PORCENTAJETRABAJADOR.HasValue))
-            Assert.Equal(79.9D, nd.TOTALSEGURIDADSOCIAL.Value)
+            Assert.Equal(79.9D, nd.TOTALSEGURIDADSOCIAL)
         End Using
     End Sub
 

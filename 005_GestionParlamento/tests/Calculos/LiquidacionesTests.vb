@@ -83,7 +83,7 @@ Public Class LiquidacionesTests
             Assert.True(nc.ESLIQUIDACIONDIPUTADO)
             Assert.Equal(4, nc.NUMERODEDESPLAZAMIENTOS)
             Assert.Equal("   02/06   03/06   16/06", nc.SESIONES)
-            Assert.Equal(820D, nc.TOTALDEVENGADO.Value)
+            Assert.Equal(820D, nc.TOTALDEVENGADO)
             Assert.Equal(820D, nc.TOTALLIQUIDO.Value)
             Assert.Equal(50D, nc.TOTALHABERES.Value)
             ' No contribution: no SILTRA periods, bases zero; the incidence is tied to the settlement.
