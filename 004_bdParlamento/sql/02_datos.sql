@@ -468,3 +468,12 @@ INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO, IDGRUPOPLANTILLA) VALUES
 UPDATE PLANTILLAS SET IDGRUPOPLANTILLA = (SELECT IDENUMERACION FROM ENUMERACIONES WHERE CODIGO = 'GRUPLA.PERSONAS') WHERE CODIGO = 'LISAUSEN' AND IDGRUPOPLANTILLA IS NULL;
 
 
+
+
+-- Issue 16: templates of the jobs that had none.
+-- Letter to the Social Security (J25, ucCartaTransferenciaSS): the addressee, account and payroll, then one line per
+-- contribution account (CartaTransferenciaSS's data), in the stand-in's report layout.
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('CARTA SEGURIDAD SOCIAL', 'CARTSSVN.xml', '<XtraReport><DetailBand HeightF="20"><XRLabel SizeF="750,18" Text="[Destinatario1] [CuentaCorriente] [DescripcionNomina]" /></DetailBand><DetailReportBand DataMember="Cuentas"><DetailBand HeightF="20"><XRLabel SizeF="750,18" Text="[Nomina] [CuentaCotizacion] [Importe] [Tipo]" /></DetailBand></DetailReportBand></XtraReport>');
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('CARTSSVN', 'CARTA SEGURIDAD SOCIAL', LAST_INSERT_ID());
+-- Retribution table 100x100 (J41, ucPersonas): the blank workbook of issue 13.
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) SELECT 'CUARET', 'CUARET', IDFICHERO FROM FICHEROS WHERE NOMBREFICHERO = 'blanco.xls';

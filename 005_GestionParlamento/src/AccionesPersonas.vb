@@ -269,6 +269,267 @@ Public Module AccionesPersonas
         bd.SaveChanges()
     End Sub
 
+    ''' <summary>J53, ucPersona.2 apCL_AntesGuardar (moved unchanged): a stored photo wider or taller than 600 px is
+    ''' resized to fit 600x600 and kept as JPEG; nothing when the save is already cancelled.</summary>
+    Public Sub ReduceFoto(jnt As PERSONAS, Cancelar As Boolean)
+        ' The photo is not touched when validation has already cancelled the save.
+        Dim tieneImagen = If(Not Cancelar, jnt.IDFICHEROFOTO IsNot Nothing AndAlso jnt.FICHEROS.FICHERO IsNot Nothing AndAlso jnt.FICHEROS.FICHERO.Length > 0, False)
+        If tieneImagen Then
+            Dim img As Drawing.Image = Drawing.Image.FromStream(New IO.MemoryStream(jnt.FICHEROS.FICHERO))
+            ' Photos are resized only if one side exceeds 600 pixels, and the result is always
+            ' stored as JPEG, whatever the original format.
+            If img.Width > 600 Or img.Height > 600 Then
+                Dim imn As Drawing.Image = norbeno.Imagen.ResizeImage(img, New Drawing.Size(600, 600), True)
+                Dim ms = New IO.MemoryStream()
+                imn.Save(ms, Drawing.Imaging.ImageFormat.Jpeg)
+                jnt.FICHEROS.FICHERO = ms.ToArray()
+                ms.Dispose()
+            End If
+            img.Dispose()
+        End If
+    End Sub
+
+    ''' <summary>J53, ucPersona.12 apCL_DespuesGuardar (moved unchanged): after a leave is saved, the later payslips
+    ''' without incidences (ordinary, then deputy allowances) are deleted with their PDFs on the SFTP server when
+    ''' Pregunta (the screen's Yes/No box) says so. Saved.</summary>
+    Public Sub EliminaNominasPosterioresBaja(bd As parlamentoEntities, per As PERSONAS, Pregunta As Func(Of String, Boolean))
+        'Ordinarias
+
+        If per.FECHABAJA.HasValue Then
+            ' Only payslips whose payroll period starts strictly after the leave date and that
+            ' have no incidents are offered for deletion. Ordinary payslips and deputy allowances
+            ' are checked and confirmed in two separate passes.
+            If per.NOMINATRABAJADORCABECERA.Any(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And Not x.ESLIQUIDACIONDIPUTADO) Then
+                If Pregunta("Atención, existen nóminas sin incidencias posteriores a la fecha de baja de esta persona. ¿Desea eliminar estas nóminas?") Then
+                    Dim sftp As Renci.SshNet.SftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
+                    ' Each SFTP operation is limited to one second.
+                    sftp.OperationTimeout = TimeSpan.FromMilliseconds(1000)
+                    sftp.Connect()
+
+                    Dim elenco As List(Of NOMINATRABAJADORCABECERA) = per.NOMINATRABAJADORCABECERA.Where(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And Not x.ESLIQUIDACIONDIPUTADO).ToList
+                    ' The list was copied with ToList before this loop, so deleting entities,
+                    ' which drops them from the person's collection, does not disturb the
+                    ' iteration.
+                    For i As Integer = elenco.Count - 1 To 0 Step -1
+
+                        Dim ruta As String = "nominas/ordinarias/"
+                        Dim per1 As NOMINATRABAJADORCABECERA = elenco(i)
+                        If per1.ESLIQUIDACIONDIPUTADO Then ruta = "nominas/dietas/"
+                        ' The month is padded to two digits, so month 3 becomes "03". The file
+                        ' name is built from surname, first name and NIF, so it must match how the
+                        ' file was uploaded.
+                        Dim file As String = ruta & "/" & per1.NOMINAS.AÑO.ToString & "/" & per1.NOMINAS.MES.ToString.PadLeft(2, "0") & "/" & per1.PERSONAS.APELLIDOS & "_" & per1.PERSONAS.NOMBRE & "_" & per1.PERSONAS.NIF & ".pdf"
+                        ' The file is deleted only if it exists, so a payslip without a file on
+                        ' the server is still removed from the database.
+                        If sftp.Exists(file) Then
+                            sftp.DeleteFile(file)
+                        End If
+                        bd.DeleteObject(elenco(i))
+                    Next
+
+                    ' The deleted rows are written in one SaveChanges after every file has been
+                    ' handled.
+                    bd.SaveChanges()
+                    sftp.Disconnect()
+                End If
+            End If
+        End If
+
+        If per.FECHABAJA.HasValue Then
+            ' This pass covers only settlement payslips (ESLIQUIDACIONDIPUTADO) and has its own
+            ' confirmation.
+            If per.NOMINATRABAJADORCABECERA.Any(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And x.ESLIQUIDACIONDIPUTADO) Then
+                If Pregunta("Atención, existen dietas sin incidencias posteriores a la fecha de baja de dietas de esta persona. ¿Desea eliminar estas dietas?") Then
+                    Dim sftp As Renci.SshNet.SftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
+                    sftp.OperationTimeout = TimeSpan.FromMilliseconds(1000)
+                    sftp.Connect()
+                    Dim elenco As List(Of NOMINATRABAJADORCABECERA) = per.NOMINATRABAJADORCABECERA.Where(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And x.ESLIQUIDACIONDIPUTADO).ToList
+                    For i As Integer = elenco.Count - 1 To 0 Step -1
+
+                        Dim ruta As String = "nominas/ordinarias/"
+                        Dim per1 As NOMINATRABAJADORCABECERA = elenco(i)
+                        If per1.ESLIQUIDACIONDIPUTADO Then ruta = "nominas/dietas/"
+                        Dim file As String = ruta & "/" & per1.NOMINAS.AÑO.ToString & "/" & per1.NOMINAS.MES.ToString.PadLeft(2, "0") & "/" & per1.PERSONAS.APELLIDOS & "_" & per1.PERSONAS.NOMBRE & "_" & per1.PERSONAS.NIF & ".pdf"
+                        If sftp.Exists(file) Then
+                            sftp.DeleteFile(file)
+                        End If
+                        bd.DeleteObject(elenco(i))
+                    Next
+
+                    bd.SaveChanges()
+                    sftp.Disconnect()
+                End If
+            End If
+        End If
+
+
+    End Sub
+
+    ''' <summary>J54, ucPersona.8 GenerarPerCom (moved unchanged): the complementary payslip nom gets the periods and
+    ''' bands of the same month's social security payslip, its base prorated by days. Saved.</summary>
+    Public Sub GeneraPeriodosComplementaria(bd As parlamentoEntities, nom As NOMINATRABAJADORCABECERA)
+        ' Pairs this payslip with the social security payslip of the same person, month and year.
+        ' First throws if there is none.
+        Dim nomFS As NOMINATRABAJADORCABECERA = (From x In bd.NOMINATRABAJADORCABECERA Where (x.IDPERSONA = nom.IDPERSONA And x.MESNOMINA = nom.MESNOMINA And x.AÑONOMINA = nom.AÑONOMINA) And x.NOMINAS.DESCRIPCION.Contains("SEGURIDAD SOCIAL")).First
+        ' Existing periods are removed first so that running this again does not duplicate them.
+        ' ToList avoids changing the collection while it is enumerated.
+        For Each i In nom.PERIODOSSILTRA.ToList
+            bd.DeleteObject(i)
+        Next
+        ' The base is the amount of concept 1070 when the payslip has one, using the first such
+        ' line. Otherwise it is TOTALDEVENGADO.
+        Dim tot As Decimal = nom.TOTALDEVENGADO
+        If nom.NOMINATRABAJADORLINEA.Any(Function(x) x.IDENUMERACIONCONCEPTONOMINA = 1070) Then
+            tot = nom.NOMINATRABAJADORLINEA.Where(Function(x) x.IDENUMERACIONCONCEPTONOMINA = 1070).First.IMPORTE
+        End If
+        ' Days are summed over all source periods, including ones skipped below, so the copied
+        ' periods share the base in proportion to the whole month.
+        Dim dTotPer = nomFS.PERIODOSSILTRA.Sum(Function(x) x.DIAS)
+        Dim idContratACT = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPERTRAM.ACTI").First.IDENUMERACION
+        Dim idContratBAJ = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPERTRAM.RJOR").First.IDENUMERACION
+        Dim totSegSoc As Double = 0
+        Dim hayBaja As Boolean = False
+        If nom.PERSONAS.ENFERMEDADES.Any(Function(x) x.MOTIVOEXCLUSION = True) = True Then hayBaja = True
+        For Each iP In nomFS.PERIODOSSILTRA.ToList
+            ' Every source period is copied, except in January or when an illness has
+            ' MOTIVOEXCLUSION set. In those cases only ACTI and RJOR period types are copied.
+            If (nom.MESNOMINA <> 1 AndAlso hayBaja = False) OrElse
+                    (hayBaja = True AndAlso (iP.IDTIPOPERIODOTRAMO = idContratACT OrElse iP.IDTIPOPERIODOTRAMO = idContratBAJ)) OrElse
+                    nom.MESNOMINA = 1 AndAlso (iP.IDTIPOPERIODOTRAMO = idContratACT OrElse iP.IDTIPOPERIODOTRAMO = idContratBAJ) Then
+                Dim p As New PERIODOSSILTRA
+                nom.PERIODOSSILTRA.Add(p)
+                p.FECHAINICIO = iP.FECHAINICIO
+                p.FECHAFIN = iP.FECHAFIN
+                p.DIAS = iP.DIAS
+                p.CNAE = iP.CNAE
+                p.IDCONTRATO = iP.IDCONTRATO
+                p.IDTIPOLIQUIDACION = iP.IDTIPOLIQUIDACION
+                p.NUMEROLIQUIDACION = iP.NUMEROLIQUIDACION
+                p.GRUPOTARIFA = iP.GRUPOTARIFA
+                p.OCUPACION = iP.OCUPACION
+                p.REDUCCIONJORNADA = iP.REDUCCIONJORNADA
+                p.IDCUENTACOTIZACIONPATRONAL = iP.IDCUENTACOTIZACIONPATRONAL
+                p.IDTIPOPERIODOTRAMO = iP.IDTIPOPERIODOTRAMO
+                Dim gTrabEmpRG As Double = 0
+                Dim gTrabTraRG As Double = 0
+                Dim gTrabEmpH As Double = 0
+                Dim gTrabTraH As Double = 0
+                Dim gTrabEmpAT As Double = 0
+                Dim gTrabTraAT As Double = 0
+                Dim impTra500 As Double = 0
+                Dim impTot As Double = 0
+                Dim imp563 As Double = 0
+                ' Bands whose amount and both percentages are zero are not copied.
+                For Each i In iP.TRAMOSSILTRA.Where(Function(x) x.IMPORTE <> 0 OrElse x.PORCENTAJEEMPRESA <> 0 OrElse x.PORCENTAJETRABAJADOR <> 0).ToList
+                    ' Each band's base is the payslip base prorated by this period's share of the
+                    ' source days, rounded to cents: 1000 × 15 / 30 = 500.00.
+                    Dim impReal As Double = Math.Round(Convert.ToDouble((tot / dTotPer) * p.DIAS), 2, MidpointRounding.AwayFromZero)
+                    Dim tP As New TRAMOSSILTRA
+                    p.TRAMOSSILTRA.Add(tP)
+                    tP.IDTIPOTRAMO = i.IDTIPOTRAMO
+                    tP.PORCENTAJEEMPRESA = i.PORCENTAJEEMPRESA
+                    tP.PORCENTAJETRABAJADOR = i.PORCENTAJETRABAJADOR
+                    tP.IMPORTE = impReal
+                    ' Band 01 keeps the source amount instead of the prorated one.
+                    If i.TIPOSTRAMOS.CODIGO = "01" Then tP.IMPORTE = i.IMPORTE
+                    tP.IMPORTEEMPRESA = Math.Round(impReal * Convert.ToDouble(i.PORCENTAJEEMPRESA) / 100, 2, MidpointRounding.AwayFromZero)
+                    ' Band 500 stores its source amount, its prorated base and its company amount
+                    ' so that later 563 and 571 rows can use them.
+                    If i.TIPOSTRAMOS.CODIGO = "500" Then impTra500 = Convert.ToDouble(i.IMPORTE) : impTot = impReal : imp563 = Convert.ToDouble(tP.IMPORTEEMPRESA)
+                    If i.TIPOSTRAMOS.CODIGO = "563" Then
+                        If impTra500 <> 0 Then
+                            ' The source 563 company amount is rescaled by how the base changed.
+                            ' With 12.00 on a source 500 base of 2000 and a new base of 500, this
+                            ' gives 3.00. It relies on band 500 coming before 563 in the loop.
+                            tP.IMPORTEEMPRESA = Math.Round(Convert.ToDouble(i.IMPORTEEMPRESA) / impTra500 * impTot, 2, MidpointRounding.AwayFromZero)
+                        Else
+                            ' Used when no band 500 with a nonzero amount came before this row.
+                            tP.IMPORTEEMPRESA = Math.Round(Convert.ToDouble(i.IMPORTEEMPRESA) * 0.004878049, 2, MidpointRounding.AwayFromZero)
+                        End If
+                        tP.IMPORTE = 0
+                    End If
+                    If i.TIPOSTRAMOS.CODIGO = "571" Then
+                        ' 571 takes 75% of the company amount saved from band 500. For example,
+                        ' 40.00 gives 30.00.
+                        tP.IMPORTEEMPRESA = Math.Round(imp563 * 0.75, 2, MidpointRounding.AwayFromZero)
+                        tP.IMPORTE = 0
+                    End If
+                    tP.IMPORTETRABAJADOR = Math.Round(impReal * Convert.ToDouble(i.PORCENTAJETRABAJADOR) / 100, 2, MidpointRounding.AwayFromZero)
+                    tP.IMPORTEGLOBAL = tP.IMPORTEEMPRESA + tP.IMPORTETRABAJADOR
+                    ' Bands are grouped by the first digit of their code. 563 and 571 subtract
+                    ' from the first group rather than add to it.
+                    Select Case i.TIPOSTRAMOS.CODIGO.Substring(0, 1)
+                        Case "5"
+                            If i.TIPOSTRAMOS.CODIGO.Trim = "563" Or i.TIPOSTRAMOS.CODIGO.Trim = "571" Then
+                                gTrabEmpRG = gTrabEmpRG - Convert.ToDouble(tP.IMPORTEEMPRESA)
+                                gTrabTraRG = gTrabTraRG - Convert.ToDouble(tP.IMPORTETRABAJADOR)
+                            Else
+                                gTrabEmpRG = gTrabEmpRG + Convert.ToDouble(tP.IMPORTEEMPRESA)
+                                gTrabTraRG = gTrabTraRG + Convert.ToDouble(tP.IMPORTETRABAJADOR)
+                            End If
+                        Case "6"
+                            gTrabEmpH = gTrabEmpH + Convert.ToDouble(tP.IMPORTEEMPRESA)
+                            gTrabTraH = gTrabTraH + Convert.ToDouble(tP.IMPORTETRABAJADOR)
+                        Case "7"
+                            gTrabEmpAT = gTrabEmpAT + Convert.ToDouble(tP.IMPORTEEMPRESA)
+                            gTrabTraAT = gTrabTraAT + Convert.ToDouble(tP.IMPORTETRABAJADOR)
+                    End Select
+                Next
+                'Aqui vamos a rellenar los finales
+                Dim tPa As New TRAMOSSILTRA
+                p.TRAMOSSILTRA.Add(tPa)
+                Dim idRT As Integer
+                'CONTINGENCIAS COMUNES
+                idRT = (From x In bd.TIPOSTRAMOS Where x.CODIGO = "598").First.IDTIPOTRAMOS
+                tPa.IDTIPOTRAMO = idRT
+                tPa.IMPORTEEMPRESA = gTrabEmpRG
+                tPa.IMPORTETRABAJADOR = gTrabTraRG
+                tPa.IMPORTEGLOBAL = gTrabEmpRG + gTrabTraRG
+                tPa = New TRAMOSSILTRA
+                p.TRAMOSSILTRA.Add(tPa)
+                'CONTINGENCIAS PROFESIONALES
+                idRT = (From x In bd.TIPOSTRAMOS Where x.CODIGO = "698").First.IDTIPOTRAMOS
+                tPa.IDTIPOTRAMO = idRT
+                tPa.IMPORTEEMPRESA = gTrabEmpH
+                tPa.IMPORTETRABAJADOR = gTrabTraH
+                tPa.IMPORTEGLOBAL = gTrabEmpH + gTrabTraH
+                tPa = New TRAMOSSILTRA
+                p.TRAMOSSILTRA.Add(tPa)
+                'DESEMPLEO
+                idRT = (From x In bd.TIPOSTRAMOS Where x.CODIGO = "798").First.IDTIPOTRAMOS
+                tPa.IDTIPOTRAMO = idRT
+                tPa.IMPORTEEMPRESA = gTrabEmpAT
+                tPa.IMPORTETRABAJADOR = gTrabTraAT
+                tPa.IMPORTEGLOBAL = gTrabEmpAT + gTrabTraAT
+                tPa = New TRAMOSSILTRA
+                p.TRAMOSSILTRA.Add(tPa)
+                'TOTAL
+                idRT = (From x In bd.TIPOSTRAMOS Where x.CODIGO = "998").First.IDTIPOTRAMOS
+                tPa.IDTIPOTRAMO = idRT
+                tPa.IMPORTEEMPRESA = gTrabEmpRG + gTrabEmpH + gTrabEmpAT
+                tPa.IMPORTETRABAJADOR = gTrabTraRG + gTrabTraH + gTrabTraAT
+                ' The grand total is the sum of the three group rows.
+                tPa.IMPORTEGLOBAL = tPa.IMPORTEEMPRESA + tPa.IMPORTETRABAJADOR
+            End If
+        Next
+        ' Deduction lines are only recalculated when the number of copied periods differs from the
+        ' source.
+        If nom.PERIODOSSILTRA.Count <> nomFS.PERIODOSSILTRA.Count Then
+            Dim perCon = "parate"
+            Dim tDeden As Double = 0
+            For Each i In nom.NOMINATRABAJADORLINEA.Where(Function(x) x.PERCEPCIONDEDUCCION = perCon).ToList
+                i.IMPORTE = totSegSoc
+                ' The line total is the amount times the quantity, rounded to cents. These totals
+                ' are summed into TOTALSEGURIDADSOCIAL.
+                i.TOTALDEDUCCIONES = Math.Round(CDec(i.IMPORTE * i.CANTIDAD), 2, MidpointRounding.AwayFromZero)
+                tDeden = tDeden + i.TOTALDEDUCCIONES
+            Next
+            nom.TOTALSEGURIDADSOCIAL = tDeden
+        End If
+        ' Deletions, new periods and bands, and deduction changes are all saved in one call.
+        bd.SaveChanges()
+    End Sub
+
 End Module
 
 ''' <summary>A row of AcumuladoAño.</summary>

@@ -119,12 +119,9 @@ Partial Public Class ucCartaTransferenciaSS
             My.Settings.Save()
             DevExpress.Xpf.Core.DXSplashScreen.Show(Of zendaVex.SplashScreenJalberen)(WindowStartupLocation.CenterScreen, Nothing, DevExpress.Xpf.Core.SplashScreenClosingMode.Default)
             DevExpress.Xpf.Core.DXSplashScreen.SetState("Preparando Documentos ...")
-            ' First throws when the template is missing. The Catch below closes the splash and
-            ' shows the message.
-            Dim doc = bd.PLANTILLAS.First(Function(x) x.CODIGO = "CARTSSVN")
-            Dim nominasCarta = ObtieneNominasCartaSS(nominas)
-            Dim carta = dirManual & "CARTA A SEGURIDAD SOCIAL.pdf"
-            tsXtraReport.ExportarAPDF(doc.FICHEROS.FICHERO, nominasCarta, carta, Nothing)
+            ' The letter is built and written by CartaTransferenciaSS.GeneraCarta (this routine's lines, moved there
+            ' unchanged), with the ticked staff types and the account of the combo.
+            CartaTransferenciaSS.GeneraCarta(bd, dirManual, nominas, tipos, cbCuenta.EditValue)
             If DevExpress.Xpf.Core.DXSplashScreen.IsActive Then
                 DevExpress.Xpf.Core.DXSplashScreen.Close()
             End If
@@ -164,75 +161,4 @@ Partial Public Class ucCartaTransferenciaSS
             biVerDirectorio_Click(Nothing, Nothing)
         End If
     End Sub
-
-    Private Function ObtieneNominasCartaSS(ns As List(Of bdParlamento.NOMINAS)) As List(Of CartaSS)
-        Try
-            Dim carta = New CartaSS
-            carta.Destinatario1 = (From x In bd.ENUMERACIONES
-                                           Where x.CODIGO = "CABFD.DEST1").First.VALORALFABETICOLARGO
-            carta.Destinatario2 = (From x In bd.ENUMERACIONES
-                                           Where x.CODIGO = "CABFD.DEST2").First.VALORALFABETICOLARGO
-            carta.CodigoPostalMunicipio = (From x In bd.ENUMERACIONES
-                                           Where x.CODIGO = "CABFD.CPM").First.VALORALFABETICOLARGO
-            carta.DireccionDestinatario = (From x In bd.ENUMERACIONES
-                                           Where x.CODIGO = "CABFD.DD").First.VALORALFABETICOLARGO
-
-            ' This throws if no account is selected. The combo is preset at load time, so this
-            ' only happens after the value is cleared.
-            Dim cants = Integer.Parse(cbCuenta.EditValue)
-            ' The selected account's VALORALFABETICO1 is a code, and the IBAN lives in another
-            ' enumeration whose code is that value plus ".IBAN".
-            Dim codigoCuenta = (From x In bd.ENUMERACIONES
-                                Where x.IDENUMERACION = cants).First.VALORALFABETICO1
-            carta.CuentaCorriente = (From x In bd.ENUMERACIONES
-                                     Where x.CODIGO = codigoCuenta & ".IBAN").First.VALORALFABETICO1
-            ' This is the fallback text used when no account has a non-zero total: the month and
-            ' year of the latest payroll.
-            carta.DescripcionNomina = norbeno.Utilidades.MesCastellano(ns.Last.MES) & " " & ns.Last.AÑO
-            Dim idsTipos = (From x In gcTipo.ElementosSeleccionados Select CType(x, TipoPersonal).id).ToList
-            Dim cuentas As New List(Of CuentaCotizacionCartaSS)
-            For Each no In ns
-                ' Staff types are re-read from the grid, and deputy settlement lines are excluded.
-                Dim nominaTrab = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = no.IDNOMINAS And
-                                                                     idsTipos.Contains(x.IDTIPOPERSONA) And
-                                                                     x.ESLIQUIDACIONDIPUTADO = False).ToList
-                If nominaTrab.Count > 0 Then
-                    ' Only lines whose insurer is "SEGURIDAD SOCIAL" form groups, one per employer
-                    ' contribution account, ordered by account id so the letter lists accounts in
-                    ' a stable order.
-                    Dim ntss = From l In nominaTrab Where l.MUTUA.DESCRIPCION = "SEGURIDAD SOCIAL" Select l Order By l.PERSONAS.IDCUENTACOTIZACIONPATRONAL Group By pi = l.PERSONAS.IDCUENTACOTIZACIONPATRONAL Into lineasagrupadas = Group, Count() Order By pi
-                    If ntss.Count > 0 Then
-                        For Each x In ntss.ToList
-                            Dim cuenta As New CuentaCotizacionCartaSS
-                            With cuenta
-                                .Nomina = no.DESCRIPCION
-                                .CuentaCotizacion = bd.CUENTASCOTIZACIONPATRONAL.First(Function(c) c.IDCUENTACOTIZACIONPATRONAL = x.pi).CODIGO
-                                ' The total covers every line of this payroll for the account, and
-                                ' is kept as text because the letter's Importe field is a string.
-                                .Importe = CStr((From z In nominaTrab Where z.PERSONAS.IDCUENTACOTIZACIONPATRONAL = x.pi).Sum(Function(c) c.SUMACONCEPTO998IMPORTEGLOBAL))
-                                .Tipo = "Liquidación: L00"
-                                ' Any payroll whose description contains "COMPLEMENTARIA" is
-                                ' tagged L03, and all others L00.
-                                If no.DESCRIPCION.Contains("COMPLEMENTARIA") Then
-                                    .Tipo = "Liquidación: L03"
-                                End If
-                            End With
-                            ' CStr and CDbl both use the current culture, so the round trip holds.
-                            ' Accounts that total zero are left out of the letter.
-                            If CDbl(cuenta.Importe) <> 0D Then
-                                cuentas.Add(cuenta)
-                            End If
-                        Next
-                    End If
-                End If
-            Next
-            carta.Cuentas = cuentas
-            If cuentas.Count > 0 Then
-                carta.DescripcionNomina = "de los meses de " & ns.First.FECHAINICIO.Value.MesCastellano.ToUpper & " a " & ns.Last.FECHAINICIO.Value.MesCastellano.ToUpper & " de " & ns.First.AÑO
-            End If
-            Return New List(Of CartaSS) From {carta}
-        Catch ex As Exception
-            Throw
-        End Try
-    End Function
 End Class

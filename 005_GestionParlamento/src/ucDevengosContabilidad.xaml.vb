@@ -26,13 +26,8 @@ Public Class ucDevengosContabilidad
      Implements ICambioDatacontext.EstableceDataContext
         'Primera carga de DataContext
         Try
-            ' bd must already come from ObtieneContexto. If no CLAVDEV.A enumeration exists, First
-            ' throws and the message box shows the error.
-            Dim elm = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CLAVDEV.A").IDENUMERACION
-            ' IDNOMINA without a value means the accrual is not yet assigned to a payroll. The
-            ' query is deferred, so it runs when the grid reads it, outside this Try.
-            Dim l = From d In bd.DEVENGOS Where d.IDCLAVE = elm And d.PERCEPTORES.NIFPERCEPTOR = _NIF And
-                d.EJERCICIO = _Año And d.IDNOMINA.HasValue = False
+            ' bd must already come from ObtieneContexto.
+            Dim l = DevengosContabilidad.DevengosSinNomina(bd, _NIF, _Año)
 
             DataContext = l
             gc.ItemsSource = l

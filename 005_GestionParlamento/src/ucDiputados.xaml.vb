@@ -39,38 +39,6 @@ Public Class ucDiputados
         End Try
     End Sub
 
-    Private Function ObtieneRegistros(PersonalBaja As Boolean) As List(Of PERSONAS)
-        Try
-            ' If no enumeration has code TIPPER.ALTOCARGO, First throws InvalidOperationException
-            ' and the function returns Nothing.
-            Dim iof = (From x In bd.ENUMERACIONES
-                       Where x.CODIGO = "TIPPER.ALTOCARGO"
-                       Select x.IDENUMERACION).First
-
-            Dim p3 As IQueryable(Of PERSONAS)
-            If Not PersonalBaja Then
-                ' Active members are those with no FECHABAJADIETAS or one later than now. The
-                ' Includes load related data in the same query for the grid columns.
-                p3 = (From p In bd.PERSONAS
-                      Where (p.FECHABAJADIETAS Is Nothing OrElse p.FECHABAJADIETAS = Nothing Or p.FECHABAJADIETAS > Now()) AndAlso p.IDTIPO = iof
-                      Order By p.APELLIDOS, p.NOMBRE
-                      ).Include("ENUMERACIONES3").Include("SITUACIONACTUALIRPF").Include("MUNICIPIOS.PROVINCIAS")
-            Else
-                ' Including those who left means filtering only by type.
-                p3 = (From p In bd.PERSONAS
-                      Where p.IDTIPO = iof
-                      Order By p.APELLIDOS, p.NOMBRE
-                      ).Include("ENUMERACIONES3").Include("SITUACIONACTUALIRPF").Include("MUNICIPIOS.PROVINCIAS")
-            End If
-
-            Return p3.ToList
-        Catch exo As InvalidOperationException
-            Return Nothing
-        Catch ex As Exception
-            MsgBox(ex.Message)
-        End Try
-    End Function
-
     Public ReadOnly Property NombreTablaBase As String Implements IApLbase.NombreTablaBase
         Get
             Return "PERSONAS"
@@ -97,23 +65,7 @@ Public Class ucDiputados
     End Function
 
     Public Function ObtienePermisos() As Permisos Implements IApLineas.ObtienePermisos
-        ' In the tarjetas and controlhorario modes, creating and deleting are turned off;
-        ' otherwise the AP.ADMINISTRATIVOS permissions apply unchanged.
-        If ApLineas.OtrosParametros.ToLower.Contains("tarjetas") Then
-            Dim ll = Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", ApLineas.dsc.idUsuario)
-            ll.Eliminar = False
-            ll.Nuevos = False
-            Return ll
-        Else
-            If ApLineas.OtrosParametros.ToLower.Contains("controlhorario") Then
-                Dim ll = Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", ApLineas.dsc.idUsuario)
-                ll.Eliminar = False
-                ll.Nuevos = False
-                Return ll
-            Else
-                Return Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", ApLineas.dsc.idUsuario)
-            End If
-        End If
+        Return ListaDiputados.ObtienePermisos(bd, ApLineas.OtrosParametros, ApLineas.dsc.idUsuario)
     End Function
 
     Public Function ObtieneRejilla() As tsGridControl Implements IApLbase.ObtieneRejilla
@@ -324,14 +276,14 @@ Public Class ucDiputados
                 ' Resultado is captured by the lambda and read only after the Await, so the grid
                 ' is filled once the query has finished.
                 Await Task.Run(Sub()
-                                   Resultado = ObtieneRegistros(PersonalBaja)
+                                   Resultado = ListaDiputados.ObtieneRegistros(bd, PersonalBaja)
                                End Sub)
             Else
                 If Not DXSplashScreen.IsActive Then
                     DXSplashScreen.Show(Of SplashScreenJalberen)(WindowStartupLocation.CenterScreen, Nothing, SplashScreenClosingMode.Default)
                 End If
                 DXSplashScreen.SetState("Obteniendo diputados...")
-                Resultado = ObtieneRegistros(PersonalBaja)
+                Resultado = ListaDiputados.ObtieneRegistros(bd, PersonalBaja)
             End If
             ' Both DataContext and ItemsSource get the same List; ObtienePersonasSeleccionadas
             ' relies on DataContext being a List(Of PERSONAS).

@@ -93,7 +93,8 @@ Public Class ucGenerarResumenNominaPartidoPolitico
 
             ' With no party chosen the grid is left untouched and an empty list is returned.
             If PartidoSeleccionado IsNot Nothing Then
-                ListaConsulta = (From x In bd.NOMINATRABAJADORCABECERA Where x.IDNOMINA = idNomina).Include("PERSONAS.PERSONASLEGISLATURAS").ToList.Where(Function(x) x.ENUMERACIONES3.CODIGO = "TIPPER.ALTOCARGO" And x.ESLIQUIDACIONDIPUTADO = False And x.PERSONAS.IDPARTIDOPOLITICO(x.FECHA) = PartidoSeleccionado).ToList
+                ' The payslips of the party: ResumenPartidoPolitico.NominasDelPartido (this line, moved there unchanged).
+                ListaConsulta = ResumenPartidoPolitico.NominasDelPartido(bd, idNomina, PartidoSeleccionado)
                 gcNominas.ItemsSource = ListaConsulta
             End If
             lista = ListaConsulta

@@ -64,13 +64,7 @@ Partial Public Class ucPersona
             Case (3)
                 Dim persona As PERSONAS = apCL.DataContext
                 Try
-                    ' First throws if no enumeration has code "CLAVDEV.A". The catch below shows
-                    ' and logs that error.
-                    Dim idClave As Integer = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CLAVDEV.A").IDENUMERACION
-
-                    ' Lists each fiscal year once, taken from accruals with this key and this NIF
-                    ' that have no payroll.
-                    Dim ejercicios As List(Of Integer?) = (From x In bd.DEVENGOS Where x.IDCLAVE = idClave And x.PERCEPTORES.NIFPERCEPTOR = persona.NIF And x.IDNOMINA.HasValue = False Select x.EJERCICIO).Distinct.ToList
+                    Dim ejercicios As List(Of Integer?) = DevengosContabilidad.EjerciciosSinNomina(bd, persona)
                     If ejercicios.Count = 0 Then
                         DevExpress.Xpf.Core.DXMessageBox.Show("No existen devengos no asignados a una nomina de esta persona")
                     Else

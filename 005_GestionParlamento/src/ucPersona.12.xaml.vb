@@ -157,76 +157,7 @@ Partial Public Class ucPersona
 
     Private Sub apCL_DespuesGuardar(sender As Object, e As ItemClickEventArgs, Cancelar As Boolean) Handles apCL.DespuesGuardar
         Dim per As PERSONAS = apCL.DataContext
-        'Ordinarias
-
-        If per.FECHABAJA.HasValue Then
-            ' Only payslips whose payroll period starts strictly after the leave date and that
-            ' have no incidents are offered for deletion. Ordinary payslips and deputy allowances
-            ' are checked and confirmed in two separate passes.
-            If per.NOMINATRABAJADORCABECERA.Any(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And Not x.ESLIQUIDACIONDIPUTADO) Then
-                If DXMessageBox.Show("Atención, existen nóminas sin incidencias posteriores a la fecha de baja de esta persona. ¿Desea eliminar estas nóminas?", "Atención", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
-                    Dim sftp As Renci.SshNet.SftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
-                    ' Each SFTP operation is limited to one second.
-                    sftp.OperationTimeout = TimeSpan.FromMilliseconds(1000)
-                    sftp.Connect()
-
-                    Dim elenco As List(Of NOMINATRABAJADORCABECERA) = per.NOMINATRABAJADORCABECERA.Where(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And Not x.ESLIQUIDACIONDIPUTADO).ToList
-                    ' The list was copied with ToList before this loop, so deleting entities,
-                    ' which drops them from the person's collection, does not disturb the
-                    ' iteration.
-                    For i As Integer = elenco.Count - 1 To 0 Step -1
-
-                        Dim ruta As String = "nominas/ordinarias/"
-                        Dim per1 As NOMINATRABAJADORCABECERA = elenco(i)
-                        If per1.ESLIQUIDACIONDIPUTADO Then ruta = "nominas/dietas/"
-                        ' The month is padded to two digits, so month 3 becomes "03". The file
-                        ' name is built from surname, first name and NIF, so it must match how the
-                        ' file was uploaded.
-                        Dim file As String = ruta & "/" & per1.NOMINAS.AÑO.ToString & "/" & per1.NOMINAS.MES.ToString.PadLeft(2, "0") & "/" & per1.PERSONAS.APELLIDOS & "_" & per1.PERSONAS.NOMBRE & "_" & per1.PERSONAS.NIF & ".pdf"
-                        ' The file is deleted only if it exists, so a payslip without a file on
-                        ' the server is still removed from the database.
-                        If sftp.Exists(file) Then
-                            sftp.DeleteFile(file)
-                        End If
-                        bd.DeleteObject(elenco(i))
-                    Next
-
-                    ' The deleted rows are written in one SaveChanges after every file has been
-                    ' handled.
-                    bd.SaveChanges()
-                    sftp.Disconnect()
-                End If
-            End If
-        End If
-
-        If per.FECHABAJA.HasValue Then
-            ' This pass covers only settlement payslips (ESLIQUIDACIONDIPUTADO) and has its own
-            ' confirmation.
-            If per.NOMINATRABAJADORCABECERA.Any(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And x.ESLIQUIDACIONDIPUTADO) Then
-                If DXMessageBox.Show("Atención, existen dietas sin incidencias posteriores a la fecha de baja de dietas de esta persona. ¿Desea eliminar estas dietas?", "Atención", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
-                    Dim sftp As Renci.SshNet.SftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
-                    sftp.OperationTimeout = TimeSpan.FromMilliseconds(1000)
-                    sftp.Connect()
-                    Dim elenco As List(Of NOMINATRABAJADORCABECERA) = per.NOMINATRABAJADORCABECERA.Where(Function(x) x.NOMINAS.FECHAINICIO > x.PERSONAS.FECHABAJA.Value And x.INCIDENCIAS.Count = 0 And x.ESLIQUIDACIONDIPUTADO).ToList
-                    For i As Integer = elenco.Count - 1 To 0 Step -1
-
-                        Dim ruta As String = "nominas/ordinarias/"
-                        Dim per1 As NOMINATRABAJADORCABECERA = elenco(i)
-                        If per1.ESLIQUIDACIONDIPUTADO Then ruta = "nominas/dietas/"
-                        Dim file As String = ruta & "/" & per1.NOMINAS.AÑO.ToString & "/" & per1.NOMINAS.MES.ToString.PadLeft(2, "0") & "/" & per1.PERSONAS.APELLIDOS & "_" & per1.PERSONAS.NOMBRE & "_" & per1.PERSONAS.NIF & ".pdf"
-                        If sftp.Exists(file) Then
-                            sftp.DeleteFile(file)
-                        End If
-                        bd.DeleteObject(elenco(i))
-                    Next
-
-                    bd.SaveChanges()
-                    sftp.Disconnect()
-                End If
-            End If
-        End If
-
-
+        AccionesPersonas.EliminaNominasPosterioresBaja(bd, per, Function(Mensaje) DXMessageBox.Show(Mensaje, "Atención", MessageBoxButton.YesNo) = MessageBoxResult.Yes)
     End Sub
 
     Private Sub cbNominaOrigenDeDatos_LostFocus(sender As Object, e As RoutedEventArgs) Handles cbNominaOrigenDeDatos.LostFocus

@@ -22,21 +22,7 @@ Partial Public Class ucPersona
             Cancelar = True
             apCL.ErroresValidacion.AgregaError(err, Nothing)
         End If
-        ' The photo is not touched when validation has already cancelled the save.
-        Dim tieneImagen = If(Not Cancelar, jnt.IDFICHEROFOTO IsNot Nothing AndAlso jnt.FICHEROS.FICHERO IsNot Nothing AndAlso jnt.FICHEROS.FICHERO.Length > 0, False)
-        If tieneImagen Then
-            Dim img As Drawing.Image = Drawing.Image.FromStream(New IO.MemoryStream(jnt.FICHEROS.FICHERO))
-            ' Photos are resized only if one side exceeds 600 pixels, and the result is always
-            ' stored as JPEG, whatever the original format.
-            If img.Width > 600 Or img.Height > 600 Then
-                Dim imn As Drawing.Image = norbeno.Imagen.ResizeImage(img, New Drawing.Size(600, 600), True)
-                Dim ms = New IO.MemoryStream()
-                imn.Save(ms, Drawing.Imaging.ImageFormat.Jpeg)
-                jnt.FICHEROS.FICHERO = ms.ToArray()
-                ms.Dispose()
-            End If
-            img.Dispose()
-        End If
+        AccionesPersonas.ReduceFoto(jnt, Cancelar)
         If Me.apCL.Estado = zendaVex.EstadosCablin.Modificando Then
             ' With a null on either side, the <> on Nullable(Of Date) yields Nothing, which If
             ' treats as False; the two extra clauses catch changes to or from no leave date.
