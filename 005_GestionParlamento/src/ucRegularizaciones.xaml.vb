@@ -19,6 +19,9 @@ Partial Public Class ucRegularizaciones
     End Property
 
     Public Sub EstableceDataContext(ByRef DataContext As Object, Optional BackGround As Boolean = False) Implements IApLineas.EstableceDataContext
+        ' The IRPF history records (key IDHISTORICOIRPF, edited in ucHistoricoIRPF), latest year first.
+        DataContext = (From h In bd.HISTORICOIRPF Order By h.ANNO Descending, h.PERSONAS.APELLIDOSNOMBRE).ToList
+        gc.ItemsSource = DataContext
     End Sub
 
 
@@ -93,7 +96,7 @@ Partial Public Class ucRegularizaciones
         Select Case Celda.Column.FieldName.ToLower
             Case "personas.nif"
                 Dim per As PERSONAS
-                per = Celda.RowData.Row
+                per = CType(Celda.RowData.Row, HISTORICOIRPF).PERSONAS
                 Dim uc As New ucPersona(TipoAplicacionPersona.SOLO_DATOS_PERSONAL, PestañaAAbrir.DEFECTO)
                 Dim L As dxwInicio
                 ' The same window requirement as in Nuevo applies here.
