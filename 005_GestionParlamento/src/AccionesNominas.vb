@@ -1671,4 +1671,43 @@ Public Module AccionesNominas
         Return añadidos
     End Function
 
+    ''' <summary>
+    ''' ucNomina.ObtieneDataContext (J02): the payroll NOMINAS by IDNOMINAS (a new open one of this month, added to bd, when
+    ''' Nothing) and the rows of its grids: the payslips of the kind EsLiquidacion by name, its incidences of that kind, the
+    ''' other retributions of its month and the sick leaves that overlap its month.
+    ''' </summary>
+    Public Function ObtieneNomina(bd As parlamentoEntities, ValorCampoIndice As Object, _EsLiquidacion As Boolean, ByRef Cabeceras As List(Of NOMINATRABAJADORCABECERA),
+                                 ByRef Incidencias As List(Of INCIDENCIAS), ByRef OtrasRetribuciones As List(Of OTRASRETRIBUCIONES), ByRef Enfermedades As List(Of bdParlamento.ENFERMEDADES)) As NOMINAS
+        Dim n As NOMINAS
+        If ValorCampoIndice Is Nothing Then
+            n = New NOMINAS With {.AÑO = Today.Year, .MES = Today.Month, .ABIERTA = True}
+            bd.NOMINAS.AddObject(n)
+        Else
+            Dim id As Integer = CInt(ValorCampoIndice)
+            n = bd.NOMINAS.First(Function(x) x.IDNOMINAS = id)
+        End If
+        Cabeceras = n.NOMINATRABAJADORCABECERA.Where(Function(x) x.ESLIQUIDACIONDIPUTADO = _EsLiquidacion).OrderBy(Function(x) If(x.PERSONAS Is Nothing, "", x.PERSONAS.APELLIDOSNOMBRE)).ToList
+        Incidencias = n.INCIDENCIAS.Where(Function(x) x.ESDELIQUIDACION = _EsLiquidacion).ToList
+        Dim año As Integer = n.AÑO.GetValueOrDefault, mes As Integer = n.MES.GetValueOrDefault
+        OtrasRetribuciones = bd.OTRASRETRIBUCIONES.Where(Function(x) x.AÑO = año And x.MES = mes).ToList
+        Dim inicio As New Date(If(año > 0, año, Today.Year), If(mes > 0, mes, 1), 1)
+        Dim fin As Date = inicio.AddMonths(1).AddDays(-1)
+        Enfermedades = bd.ENFERMEDADES.Where(Function(x) x.FECHAINICIO <= fin And (x.FECHAFIN Is Nothing Or x.FECHAFIN >= inicio)).ToList
+        Return n
+    End Function
+
+    ''' <summary>ucNomina's new incidence row (J02): of payroll n, its year and month, of the kind EsLiquidacion, quantity 1.</summary>
+    Public Function NuevaIncidencia(n As NOMINAS, _EsLiquidacion As Boolean) As INCIDENCIAS
+        Dim i As New INCIDENCIAS With {.IDNOMINA = n.IDNOMINAS, .AÑONOMINA = n.AÑO, .MESNOMINA = n.MES, .ESDELIQUIDACION = _EsLiquidacion, .CANTIDAD = 1}
+        n.INCIDENCIAS.Add(i)
+        Return i
+    End Function
+
+    ''' <summary>ucNomina's new other-retribution row (J02): of payroll n's year and month, added to bd.</summary>
+    Public Function NuevaOtraRetribucion(bd As parlamentoEntities, n As NOMINAS) As OTRASRETRIBUCIONES
+        Dim o As New OTRASRETRIBUCIONES With {.AÑO = n.AÑO, .MES = n.MES}
+        bd.OTRASRETRIBUCIONES.AddObject(o)
+        Return o
+    End Function
+
 End Module

@@ -55,23 +55,8 @@ Public Class ucHoraExtra
 
 
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
-        If ValorCampoIndice Is Nothing Then
-            Dim nuevaHoraExtra = New HORASEXTRAS()
-            nuevaHoraExtra.IDPERSONA = IDPERSONA
-            ' First throws when no person matches, so IDPERSONA must be set to an existing person
-            ' before a new record is requested.
-            nuevaHoraExtra.PERSONAS = (From p In bd.PERSONAS Where p.IDPERSONA = IDPERSONA).First()
-            Foto.DataContext = nuevaHoraExtra.PERSONAS
-
-            Return nuevaHoraExtra
-        Else
-            Dim indice As Integer = CType(ValorCampoIndice, Integer)
-            ' First throws when no record has this index; the value must convert to Integer.
-            Dim registro = (From h In bd.HORASEXTRAS Where h.IDHORASEXTRA = indice).First
-
-
-            Foto.DataContext = registro.PERSONAS
-            Return registro
-        End If
+        Dim registro = RegistrosControlHorario.ObtieneHoraExtra(bd, ValorCampoIndice, IDPERSONA)
+        Foto.DataContext = registro.PERSONAS
+        Return registro
     End Function
 End Class

@@ -63,19 +63,11 @@ Public Class ucHoraMensual
 
     End Sub
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
-        Dim HORASMES As bdParlamento.HORASMES
-        If ValorCampoIndice Is Nothing Then
-            ' A new record is tied to the person in IDPERSONA, which must be set beforehand and
-            ' must exist, or First throws.
-            HORASMES = New HORASMES With {.IDPERSONA = IDPERSONA, .PERSONAS = (From x In bd.PERSONAS Where x.IDPERSONA = IDPERSONA).First}
-        Else
-            Dim idHoraMes As Integer = CInt(ValorCampoIndice)
-            ' First throws if no row has this id.
-            HORASMES = (From h In bd.HORASMES Where h.IDHORAMES = idHoraMes).First
-            ' Only the exact month names "12-Diciembre" and "06-Junio" show the half-year balance
-            ' fields. Hidden keeps their layout space, so the form does not shift between months.
+        Dim HORASMES As bdParlamento.HORASMES = RegistrosControlHorario.ObtieneHoraMensual(bd, ValorCampoIndice, IDPERSONA)
+        If ValorCampoIndice IsNot Nothing Then
+            ' Hidden keeps their layout space, so the form does not shift between months.
             ' A new record skips this block and leaves the fields as they were.
-            If HORASMES.NOMBREMES = "12-Diciembre" Or HORASMES.NOMBREMES = "06-Junio" Then
+            If RegistrosControlHorario.MuestraSaldosSemestre(HORASMES) Then
                 saldosemestre.Visibility = Windows.Visibility.Visible
                 saldosemestrehorasrecuperables.Visibility = Windows.Visibility.Visible
                 saldoadetraer.Visibility = Windows.Visibility.Visible

@@ -17,20 +17,12 @@ Partial Public Class ucNomina
 
     ''' <summary>The payroll (NOMINAS by IDNOMINAS; a new one when Nothing) and its grids: payslips, incidences, other retributions, sick leave.</summary>
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
-        Dim n As NOMINAS
-        If ValorCampoIndice Is Nothing Then
-            n = New NOMINAS With {.AÑO = Today.Year, .MES = Today.Month, .ABIERTA = True}
-            bd.NOMINAS.AddObject(n)
-        Else
-            Dim id As Integer = CInt(ValorCampoIndice)
-            n = bd.NOMINAS.First(Function(x) x.IDNOMINAS = id)
-        End If
-        blnc = New BindingList(Of NOMINATRABAJADORCABECERA)(n.NOMINATRABAJADORCABECERA.Where(Function(x) x.ESLIQUIDACIONDIPUTADO = _EsLiquidacion).OrderBy(Function(x) If(x.PERSONAS Is Nothing, "", x.PERSONAS.APELLIDOSNOMBRE)).ToList)
-        bli = New BindingList(Of INCIDENCIAS)(n.INCIDENCIAS.Where(Function(x) x.ESDELIQUIDACION = _EsLiquidacion).ToList)
-        Dim año As Integer = n.AÑO.GetValueOrDefault, mes As Integer = n.MES.GetValueOrDefault
-        blo = New BindingList(Of OTRASRETRIBUCIONES)(bd.OTRASRETRIBUCIONES.Where(Function(x) x.AÑO = año And x.MES = mes).ToList)
-        Dim inicio As New Date(If(año > 0, año, Today.Year), If(mes > 0, mes, 1), 1)
-        Dim fin As Date = inicio.AddMonths(1).AddDays(-1)
+        Dim cabeceras As List(Of NOMINATRABAJADORCABECERA) = Nothing, incidencias As List(Of INCIDENCIAS) = Nothing
+        Dim otras As List(Of OTRASRETRIBUCIONES) = Nothing, enfermedades As List(Of bdParlamento.ENFERMEDADES) = Nothing
+        Dim n As NOMINAS = AccionesNominas.ObtieneNomina(bd, ValorCampoIndice, _EsLiquidacion, cabeceras, incidencias, otras, enfermedades)
+        blnc = New BindingList(Of NOMINATRABAJADORCABECERA)(cabeceras)
+        bli = New BindingList(Of INCIDENCIAS)(incidencias)
+        blo = New BindingList(Of OTRASRETRIBUCIONES)(otras)
         ' Cargado adds the AddingNew handlers once, to the first lists; a reload (RefrescaUC) builds new lists, so they get
         ' them here too (the handlers do nothing when the other one already made the row).
         AddHandler bli.AddingNew, AddressOf IncidenciasAddingNew
@@ -38,24 +30,20 @@ Partial Public Class ucNomina
         gcNominas.ItemsSource = blnc
         gcIncidencias.ItemsSource = bli
         gcOtrasRetribuciones.ItemsSource = blo
-        gcEnfermedades.ItemsSource = bd.ENFERMEDADES.Where(Function(x) x.FECHAINICIO <= fin And (x.FECHAFIN Is Nothing Or x.FECHAFIN >= inicio)).ToList
+        gcEnfermedades.ItemsSource = enfermedades
         Return n
     End Function
 
     Private Sub IncidenciasAddingNew(sender As Object, e As AddingNewEventArgs)
         If e.NewObject IsNot Nothing Then Exit Sub
         Dim n As NOMINAS = apCL.DataContext
-        Dim i As New INCIDENCIAS With {.IDNOMINA = n.IDNOMINAS, .AÑONOMINA = n.AÑO, .MESNOMINA = n.MES, .ESDELIQUIDACION = _EsLiquidacion, .CANTIDAD = 1}
-        n.INCIDENCIAS.Add(i)
-        e.NewObject = i
+        e.NewObject = AccionesNominas.NuevaIncidencia(n, _EsLiquidacion)
     End Sub
 
     Private Sub OtraRetribucionAddingNew(sender As Object, e As AddingNewEventArgs)
         If e.NewObject IsNot Nothing Then Exit Sub
         Dim n As NOMINAS = apCL.DataContext
-        Dim o As New OTRASRETRIBUCIONES With {.AÑO = n.AÑO, .MES = n.MES}
-        bd.OTRASRETRIBUCIONES.AddObject(o)
-        e.NewObject = o
+        e.NewObject = AccionesNominas.NuevaOtraRetribucion(bd, n)
     End Sub
 
     ''' <summary>Acts 2-14 (jobs.md J02): open the payroll's job screen with this payroll's id.</summary>

@@ -64,37 +64,7 @@ Partial Public Class ucPersonas
                     Dim d As New Microsoft.Win32.OpenFileDialog
                     If d.ShowDialog Then
                         Try
-                            Dim salidaAEAT As AEATRetencionesSalida2024 = norbeno.Utilidades.DeserializaFichero(d.FileName, GetType(AEATRetencionesSalida2024))
-                            Dim listaSalida As New List(Of ComparativaSalidaAEAT)
-                            For Each Retenedor In salidaAEAT.Retenedor
-                                For Each Retenido In Retenedor.Retenido
-                                    Try
-                                        ' First throws when the NIF is not in PERSONAS. A missing
-                                        ' SITUACIONACTUALIRPF also throws here. Both cases fall to
-                                        ' the Catch and are listed as not found, with 0 as the
-                                        ' stored rate.
-                                        Dim persona = bd.PERSONAS.First(Function(x) x.NIF = Retenido.Nif)
-                                        Dim salida = New ComparativaSalidaAEAT
-                                        salida.CIF = Retenido.Nif
-                                        salida.Nombre = persona.APELLIDOSNOMBRE
-                                        salida.SituacionActualIRPF_BD = persona.SITUACIONACTUALIRPF.TIPODERETENCIONCALCULADO
-                                        salida.SituacionActualIRPFFichero = Retenido.TipoRetencion
-                                        ' The stored rate minus the file rate, so a positive value
-                                        ' means the database withholds more. For example, 15 - 12
-                                        ' = 3.
-                                        salida.Diferencia = salida.SituacionActualIRPF_BD - salida.SituacionActualIRPFFichero
-                                        listaSalida.Add(salida)
-                                    Catch ex As Exception
-                                        Dim salida = New ComparativaSalidaAEAT
-                                        salida.CIF = Retenido.Nif
-                                        salida.Nombre = " * NO ENCONTRADO EN BD: " & Retenido.ApellidosNombre
-                                        salida.SituacionActualIRPF_BD = 0
-                                        salida.SituacionActualIRPFFichero = Retenido.TipoRetencion
-                                        salida.Diferencia = salida.SituacionActualIRPF_BD - salida.SituacionActualIRPFFichero
-                                        listaSalida.Add(salida)
-                                    End Try
-                                Next
-                            Next
+                            Dim listaSalida = ComparativaIRPF.ComparaSalidaAEAT(bd, d.FileName)
                             ' DirectCast throws if the host window is not a dxwInicio. The error
                             ' is then shown by the Catch below.
                             Dim bdp = DirectCast(Window.GetWindow(Me), dxwInicio)

@@ -47,18 +47,7 @@ Public Class ucPicada
     End Sub
 
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
-        Dim R As PICADAS
-        If ValorCampoIndice Is Nothing Then
-            R = New PICADAS
-            R.IDPERSONA = IDPERSONA
-            ' A new record needs IDPERSONA set beforehand; First throws when no person matches it.
-            R.PERSONAS = (From x In bd.PERSONAS Where x.IDPERSONA = IDPERSONA).First
-        Else
-            Dim ius As Integer = CInt(ValorCampoIndice)
-            ' First throws if no clock-in has this index value, and CInt throws for a non-numeric
-            ' value.
-            R = (From x In bd.PICADAS Where x.IDPICADA = ius).First
-        End If
+        Dim R As PICADAS = RegistrosControlHorario.ObtienePicada(bd, ValorCampoIndice, IDPERSONA)
         ' The photo binds to the person, not to the clock-in record.
         Foto.DataContext = R.PERSONAS
         Return R

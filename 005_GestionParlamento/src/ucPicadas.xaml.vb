@@ -56,13 +56,7 @@ Public Class ucPicadas : Implements IApLineas
             End If
             Dim l As New List(Of PICADAS)
             If datacontextestablecido Then
-                Dim q As IQueryable(Of PICADAS) = bd.PICADAS
-                ' Both bounds are inclusive, and a missing bound leaves that side open.
-                If FechaInicial.HasValue Then q = q.Where(Function(p) p.HORA >= FechaInicial)
-                If FechaFinal.HasValue Then q = q.Where(Function(p) p.HORA <= FechaFinal)
-                ' Zero or less means no department filter.
-                If Departamento > 0 Then q = q.Where(Function(x) x.PERSONAS.IDDEPARTAMENTO = Departamento)
-                l = q.ToList
+                l = RegistrosControlHorario.ObtienePicadas(bd, FechaInicial, FechaFinal, Departamento)
             End If
             Return l
         Catch cex As InvalidOperationException

@@ -153,26 +153,9 @@ Public Class ucHorasExtras
     Private Function ObtieneHorasExtras() As List(Of bdParlamento.HORASEXTRAS)
         Dim l As New List(Of bdParlamento.HORASEXTRAS)
         If datacontextestablecido Then
-            Dim qh As IQueryable(Of bdParlamento.HORASEXTRAS)
-            qh = bd.HORASEXTRAS
-
-            Dim fi As Date = teFechaInicial.EditValue
-            If teFechaInicial.EditValue IsNot Nothing Then
-                qh = qh.Where(Function(p) p.FECHAHORAINICIO >= fi)
-            End If
-            Dim ff As Date = teFechaFinal.EditValue
-            If teFechaFinal.EditValue IsNot Nothing Then
-                qh = qh.Where(Function(p) p.FECHAHORAFIN <= ff)
-            End If
-
             Dim IDDEPARTAMENTO As Integer
             IDDEPARTAMENTO = cbDepartamento.EditValue
-            If IDDEPARTAMENTO > 0 Then
-                qh = qh.Where(Function(x) x.PERSONAS.IDDEPARTAMENTO = IDDEPARTAMENTO)
-            End If
-
-
-            l = qh.ToList()
+            l = RegistrosControlHorario.ObtieneHorasExtras(bd, teFechaInicial.EditValue, teFechaFinal.EditValue, IDDEPARTAMENTO)
         End If
         Return l
     End Function
