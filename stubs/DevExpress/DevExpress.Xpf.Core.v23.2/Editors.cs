@@ -1,7 +1,11 @@
 // Stand-ins for DevExpress.Xpf.Editors (v23.2) as the program uses it: BaseEdit and the editors
 // TextEdit, ButtonEdit, PopupBaseEdit, LookUpEditBase, ComboBoxEdit, DateEdit, SpinEdit, CheckEdit,
 // ImageEdit, PasswordBoxEdit, their buttons, event args and ObjectToDoubleConverter. Plain WPF
-// controls holding values; nothing is drawn beyond what WPF draws by itself.
+// controls holding values, each drawn by a code-built template holding one plain WPF control:
+// TextEdit/SpinEdit a TextBox on Text, ButtonEdit the TextBox with a "..." button raising
+// DefaultButtonClick, PasswordBoxEdit a PasswordBox, ComboBoxEdit/LookUpEditBase a ComboBox on
+// ItemsSource/SelectedItem, DateEdit a DatePicker on EditValue, CheckEdit a CheckBox on IsChecked,
+// ImageEdit an Image of EditValue. Focus given to an editor goes on to that control.
 using System;
 using System.Collections;
 using System.Collections.ObjectModel;
@@ -9,6 +13,8 @@ using System.ComponentModel;
 using System.Globalization;
 using System.Windows;
 using System.Windows.Controls;
+using System.Windows.Controls.Primitives;
+using System.Windows.Data;
 using System.Windows.Input;
 using System.Windows.Media;
 using DevExpress.Xpf.Editors.Settings;
@@ -71,6 +77,27 @@ namespace DevExpress.Xpf.Editors
         public event ValidateEventHandler Validate;
         public event EventHandler DisplayTextChanged;
 
+        static BaseEdit()
+        {
+            // Tab goes to the control inside the template, not to the editor itself.
+            IsTabStopProperty.OverrideMetadata(typeof(BaseEdit), new FrameworkPropertyMetadata(false));
+        }
+
+        /// <summary>Gives editors of this type (and of types derived from it) a template holding the visual.</summary>
+        internal static void DrawAs(Type type, FrameworkElementFactory visual)
+            => TemplateProperty.OverrideMetadata(type, new FrameworkPropertyMetadata(new ControlTemplate(type) { VisualTree = visual }));
+
+        /// <summary>A binding to a property of the editor that owns the template.</summary>
+        internal static Binding Bind(string path, BindingMode mode = BindingMode.OneWay, IValueConverter converter = null)
+            => new Binding(path) { RelativeSource = RelativeSource.TemplatedParent, Mode = mode, Converter = converter };
+
+        /// <summary>The template's control (named PART_Editor) takes the focus given to the editor.</summary>
+        protected override void OnGotKeyboardFocus(KeyboardFocusChangedEventArgs e)
+        {
+            base.OnGotKeyboardFocus(e);
+            if (ReferenceEquals(e.NewFocus, this) && GetTemplateChild("PART_Editor") is UIElement part && part.Focusable) part.Focus();
+        }
+
         /// <summary>The value as shown: EditValue through DisplayFormatString, or NullText when empty.</summary>
         public virtual string DisplayText => FormatValue(EditValue);
 
@@ -110,6 +137,23 @@ namespace DevExpress.Xpf.Editors
         public static readonly DependencyProperty MaskTypeProperty = DependencyProperty.Register("MaskType", typeof(MaskType), typeof(TextEdit));
 
         private bool syncing;
+
+        static TextEdit()
+        {
+            DrawAs(typeof(TextEdit), TextBoxVisual());
+        }
+
+        /// <summary>A TextBox whose text is the editor's Text (written back as it is typed).</summary>
+        internal static FrameworkElementFactory TextBoxVisual()
+        {
+            var box = new FrameworkElementFactory(typeof(TextBox), "PART_Editor");
+            var text = Bind("Text", BindingMode.TwoWay);
+            text.UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged;
+            box.SetBinding(TextBox.TextProperty, text);
+            box.SetBinding(TextBoxBase.IsReadOnlyProperty, Bind("IsReadOnly"));
+            box.SetBinding(TextBox.MaxLengthProperty, Bind("MaxLength"));
+            return box;
+        }
 
         public string Text { get => (string)GetValue(TextProperty); set => SetValue(TextProperty, value); }
         public string Mask { get => (string)GetValue(MaskProperty); set => SetValue(MaskProperty, value); }
@@ -173,6 +217,21 @@ namespace DevExpress.Xpf.Editors
             Buttons = new ButtonInfoCollection();
         }
 
+        static ButtonEdit()
+        {
+            // The TextBox with the default button ("...", shown when AllowDefaultButton) at its right.
+            var dock = new FrameworkElementFactory(typeof(DockPanel));
+            var button = new FrameworkElementFactory(typeof(Button));
+            button.SetValue(DockPanel.DockProperty, Dock.Right);
+            button.SetValue(ContentControl.ContentProperty, "...");
+            button.SetValue(FocusableProperty, false);
+            button.SetBinding(VisibilityProperty, Bind("AllowDefaultButton", converter: new BooleanToVisibilityConverter()));
+            button.AddHandler(ButtonBase.ClickEvent, new RoutedEventHandler((s, e) => (((FrameworkElement)s).TemplatedParent as ButtonEdit)?.RaiseDefaultButtonClick()));
+            dock.AppendChild(button);
+            dock.AppendChild(TextBoxVisual());
+            DrawAs(typeof(ButtonEdit), dock);
+        }
+
         public ButtonInfoCollection Buttons { get; }
         public bool AllowDefaultButton { get; set; } = true;
         public NullValueButtonPlacement NullValueButtonPlacement { get; set; }
@@ -206,7 +265,7 @@ namespace DevExpress.Xpf.Editors
     public class LookUpEditBase : PopupBaseEdit
     {
         public static readonly DependencyProperty ItemsSourceProperty = DependencyProperty.Register("ItemsSource", typeof(object), typeof(LookUpEditBase),
-            new PropertyMetadata(null, (d, e) => ((LookUpEditBase)d).SyncSelectedItem()));
+            new PropertyMetadata(null, (d, e) => { var l = (LookUpEditBase)d; l.SyncSelectedItem(); l.ShowItems(); }));
         public static readonly DependencyProperty SelectedItemProperty = DependencyProperty.Register("SelectedItem", typeof(object), typeof(LookUpEditBase),
             new FrameworkPropertyMetadata(null, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, (d, e) => ((LookUpEditBase)d).OnSelectedItemChanged(e.NewValue)));
         public static readonly DependencyProperty DisplayMemberProperty = DependencyProperty.Register("DisplayMember", typeof(string), typeof(LookUpEditBase));
@@ -214,6 +273,46 @@ namespace DevExpress.Xpf.Editors
         public static readonly DependencyProperty ItemTemplateProperty = DependencyProperty.Register("ItemTemplate", typeof(DataTemplate), typeof(LookUpEditBase));
 
         private bool syncingItem;
+        private ComboBox combo;
+        private bool showingItems;
+
+        static LookUpEditBase()
+        {
+            var box = new FrameworkElementFactory(typeof(ComboBox), "PART_Editor");
+            box.SetBinding(ComboBox.IsDropDownOpenProperty, Bind("IsPopupOpen", BindingMode.TwoWay));
+            box.SetBinding(IsEnabledProperty, Bind("IsReadOnly", converter: NotConverter.Instance));
+            DrawAs(typeof(LookUpEditBase), box);
+        }
+
+        public override void OnApplyTemplate()
+        {
+            base.OnApplyTemplate();
+            if (combo != null) combo.SelectionChanged -= OnComboSelectionChanged;
+            combo = GetTemplateChild("PART_Editor") as ComboBox;
+            if (combo != null) combo.SelectionChanged += OnComboSelectionChanged;
+            ShowItems();
+        }
+
+        /// <summary>Puts ItemsSource, DisplayMember (or ItemTemplate) and SelectedItem into the ComboBox.</summary>
+        private void ShowItems()
+        {
+            if (combo == null) return;
+            showingItems = true;
+            try
+            {
+                combo.ItemsSource = ItemsSource as IEnumerable;
+                if (ItemTemplate != null) { combo.DisplayMemberPath = ""; combo.ItemTemplate = ItemTemplate; }
+                else { combo.ItemTemplate = null; combo.DisplayMemberPath = DisplayMember ?? ""; }
+                combo.SelectedItem = SelectedItem;
+            }
+            finally { showingItems = false; }
+        }
+
+        /// <summary>An item chosen in the ComboBox becomes SelectedItem (and so EditValue).</summary>
+        private void OnComboSelectionChanged(object sender, SelectionChangedEventArgs e)
+        {
+            if (!showingItems && combo.SelectedItem != null) SelectedItem = combo.SelectedItem;
+        }
 
         public object ItemsSource { get => GetValue(ItemsSourceProperty); set => SetValue(ItemsSourceProperty, value); }
         public object SelectedItem { get => GetValue(SelectedItemProperty); set => SetValue(SelectedItemProperty, value); }
@@ -272,6 +371,7 @@ namespace DevExpress.Xpf.Editors
 
         private void OnSelectedItemChanged(object item)
         {
+            ShowItems();
             if (syncingItem) return;
             syncingItem = true;
             try { EditValue = item == null ? null : MemberValue(item, ValueMember); } finally { syncingItem = false; }
@@ -293,6 +393,14 @@ namespace DevExpress.Xpf.Editors
             new FrameworkPropertyMetadata(DateTime.MinValue, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, (d, e) => { var de = (DateEdit)d; if (!de.syncingDate) de.EditValue = e.NewValue; }));
 
         private bool syncingDate;
+
+        static DateEdit()
+        {
+            var picker = new FrameworkElementFactory(typeof(DatePicker), "PART_Editor");
+            picker.SetBinding(DatePicker.SelectedDateProperty, Bind("EditValue", BindingMode.TwoWay));
+            picker.SetBinding(IsEnabledProperty, Bind("IsReadOnly", converter: NotConverter.Instance));
+            DrawAs(typeof(DateEdit), picker);
+        }
 
         public DateTime DateTime { get => (DateTime)GetValue(DateTimeProperty); set => SetValue(DateTimeProperty, value); }
         public DayOfWeek FirstDayOfWeek { get; set; }
@@ -317,11 +425,45 @@ namespace DevExpress.Xpf.Editors
     /// <summary>Stand-in for DevExpress.Xpf.Editors.SpinEdit.</summary>
     public class SpinEdit : ButtonEdit
     {
+        static SpinEdit()
+        {
+            DrawAs(typeof(SpinEdit), TextBoxVisual());
+        }
+
         public decimal Value { get => EditValue == null ? 0m : Convert.ToDecimal(EditValue, CultureInfo.CurrentCulture); set => EditValue = value; }
     }
 
     /// <summary>Stand-in for DevExpress.Xpf.Editors.PasswordBoxEdit.</summary>
-    public class PasswordBoxEdit : TextEdit { }
+    public class PasswordBoxEdit : TextEdit
+    {
+        private PasswordBox box;
+
+        static PasswordBoxEdit()
+        {
+            var visual = new FrameworkElementFactory(typeof(PasswordBox), "PART_Editor");
+            visual.SetBinding(IsEnabledProperty, Bind("IsReadOnly", converter: NotConverter.Instance));
+            DrawAs(typeof(PasswordBoxEdit), visual);
+        }
+
+        /// <summary>The PasswordBox cannot be bound: its password is copied to Text and back.</summary>
+        public override void OnApplyTemplate()
+        {
+            base.OnApplyTemplate();
+            if (box != null) box.PasswordChanged -= OnBoxPasswordChanged;
+            box = GetTemplateChild("PART_Editor") as PasswordBox;
+            if (box == null) return;
+            box.Password = Text ?? "";
+            box.PasswordChanged += OnBoxPasswordChanged;
+        }
+
+        private void OnBoxPasswordChanged(object sender, RoutedEventArgs e) => Text = box.Password;
+
+        protected override void OnTextChanged(string text)
+        {
+            base.OnTextChanged(text);
+            if (box != null && box.Password != (text ?? "")) box.Password = text ?? "";
+        }
+    }
 
     /// <summary>
     /// Stand-in for DevExpress.Xpf.Editors.CheckEdit: IsChecked follows EditValue; a click toggles it;
@@ -336,6 +478,16 @@ namespace DevExpress.Xpf.Editors
         public static readonly RoutedEvent UncheckedEvent = EventManager.RegisterRoutedEvent("Unchecked", RoutingStrategy.Bubble, typeof(RoutedEventHandler), typeof(CheckEdit));
 
         private bool syncingCheck;
+
+        static CheckEdit()
+        {
+            var box = new FrameworkElementFactory(typeof(CheckBox), "PART_Editor");
+            box.SetBinding(ToggleButton.IsCheckedProperty, Bind("IsChecked", BindingMode.TwoWay));
+            box.SetBinding(ContentControl.ContentProperty, Bind("Content"));
+            box.SetBinding(ToggleButton.IsThreeStateProperty, Bind("IsThreeState"));
+            box.SetBinding(IsEnabledProperty, Bind("IsReadOnly", converter: NotConverter.Instance));
+            DrawAs(typeof(CheckEdit), box);
+        }
 
         public CheckEdit() { EditValue = false; }
 
@@ -374,6 +526,14 @@ namespace DevExpress.Xpf.Editors
     /// <summary>Stand-in for DevExpress.Xpf.Editors.ImageEdit: holds the image (EditValue) and a menu template.</summary>
     public class ImageEdit : BaseEdit
     {
+        static ImageEdit()
+        {
+            var image = new FrameworkElementFactory(typeof(Image), "PART_Editor");
+            image.SetBinding(Image.SourceProperty, Bind("EditValue", converter: new ImageOfValue()));
+            image.SetBinding(Image.StretchProperty, Bind("Stretch"));
+            DrawAs(typeof(ImageEdit), image);
+        }
+
         public bool ShowMenu { get; set; } = true;
         public Stretch Stretch { get; set; } = Stretch.Uniform;
         public ControlTemplate MenuTemplate { get; set; }
@@ -381,6 +541,28 @@ namespace DevExpress.Xpf.Editors
 
     /// <summary>Stand-in for DevExpress.Xpf.Editors.ImageEditToolButton: a WPF button for ImageEdit.MenuTemplate.</summary>
     public class ImageEditToolButton : Button { }
+
+    /// <summary>Turns true into false and false into true (read-only editors disable their control).</summary>
+    internal sealed class NotConverter : IValueConverter
+    {
+        public static readonly NotConverter Instance = new NotConverter();
+        public object Convert(object value, Type targetType, object parameter, CultureInfo culture) => !(value is bool b && b);
+        public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture) => !(value is bool b && b);
+    }
+
+    /// <summary>The image an ImageEdit shows: an ImageSource as it is, image bytes decoded, anything else nothing.</summary>
+    internal sealed class ImageOfValue : IValueConverter
+    {
+        public object Convert(object value, Type targetType, object parameter, CultureInfo culture)
+        {
+            if (value is ImageSource source) return source;
+            if (!(value is byte[] bytes) || bytes.Length == 0) return null;
+            try { return new ImageSourceConverter().ConvertFrom(bytes); }
+            catch (Exception) { return null; }
+        }
+
+        public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture) => throw new NotSupportedException();
+    }
 
     /// <summary>Stand-in for DevExpress.Xpf.Editors.ObjectToDoubleConverter.</summary>
     public class ObjectToDoubleConverter

@@ -3,6 +3,12 @@
 // through the row's properties (dotted paths allowed) or, for unbound columns, through
 // CustomUnboundColumnData; SetCellValue raises the view's CellValueChanged when the value changes;
 // selection raises SelectionChanged; layouts are saved/restored as a small XML of column settings.
+// It is drawn as a plain WPF DataGrid (code-built template): the rows, one text (or check box, for
+// bool) column per GridColumn (shown while Visible; read-only when the view's AllowEditing is off
+// or the column is ReadOnly); cells show the row's property at FieldName (unbound columns through
+// CustomUnboundColumnData) and a cell edited there is written through SetCellValue. The DataGrid's
+// current row and selection follow FocusedRowHandle/CurrentItem and the selection calls, and back.
+// The DataGrid adds, deletes and sorts no rows itself.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -13,8 +19,10 @@ using System.IO;
 using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
+using System.Windows.Data;
 using System.Windows.Markup;
 using System.Xml.Linq;
+using DevExpress.Utils;
 
 namespace DevExpress.Xpf.Grid
 {
@@ -29,7 +37,7 @@ namespace DevExpress.Xpf.Grid
         public static readonly DependencyProperty ItemsSourceProperty = DependencyProperty.Register("ItemsSource", typeof(object), typeof(GridControl),
             new PropertyMetadata(null, (d, e) => ((GridControl)d).OnItemsSourceChanged()));
         public static readonly DependencyProperty CurrentItemProperty = DependencyProperty.Register("CurrentItem", typeof(object), typeof(GridControl),
-            new FrameworkPropertyMetadata(null, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault));
+            new FrameworkPropertyMetadata(null, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, (d, e) => ((GridControl)d).ShowCurrent()));
         public static readonly DependencyProperty SelectedItemProperty = DependencyProperty.Register("SelectedItem", typeof(object), typeof(GridControl),
             new FrameworkPropertyMetadata(null, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault));
         public static readonly DependencyProperty CurrentColumnProperty = DependencyProperty.Register("CurrentColumn", typeof(GridColumn), typeof(GridControl));
@@ -45,6 +53,7 @@ namespace DevExpress.Xpf.Grid
         public GridControl()
         {
             View = new TableView();
+            Columns.CollectionChanged += (s, e) => ShowColumns();
         }
 
         public object ItemsSource { get => GetValue(ItemsSourceProperty); set => SetValue(ItemsSourceProperty, value); }
@@ -125,6 +134,7 @@ namespace DevExpress.Xpf.Grid
         public void RefreshData()
         {
             cachedRows = null;
+            ShowRows();
         }
 
         protected virtual void OnItemsSourceChanged()
@@ -133,6 +143,8 @@ namespace DevExpress.Xpf.Grid
             unboundValues.Clear();
             selectedItems = new ObservableCollection<object>();
             if (AutoGenerateColumns != AutoGenerateColumnsMode.None) GenerateColumns();
+            ShowColumns();
+            ShowRows();
             ItemsSourceChanged?.Invoke(this, EventArgs.Empty);
         }
 
@@ -260,6 +272,7 @@ namespace DevExpress.Xpf.Grid
             newRow = null;
             if (Rows is IList l && !l.IsReadOnly && !l.IsFixedSize) l.Add(row);
             else cachedRows?.Add(row);
+            ShowRows();
             CurrentItem = row;
             return true;
         }
@@ -273,6 +286,7 @@ namespace DevExpress.Xpf.Grid
             if (rows.IsReadOnly || rows.IsFixedSize) return false;
             rows.Remove(row);
             selectedItems.Remove(row);
+            ShowRows();
             return true;
         }
         #endregion
@@ -312,6 +326,7 @@ namespace DevExpress.Xpf.Grid
         protected void RaiseSelectionChanged(CollectionChangeAction action, int rowHandle)
         {
             SelectedItem = selectedItems.Count > 0 ? selectedItems[selectedItems.Count - 1] : null;
+            ShowSelection();
             OnSelectionChanged(new GridSelectionChangedEventArgs(action, rowHandle));
         }
 
@@ -389,6 +404,191 @@ namespace DevExpress.Xpf.Grid
                 c.SortIndex = (int)x.Attribute("SortIndex");
                 c.SortOrder = (ColumnSortOrder)Enum.Parse(typeof(ColumnSortOrder), (string)x.Attribute("SortOrder"));
             }
+        }
+        #endregion
+
+        #region drawing (a plain WPF DataGrid)
+        private DataGrid dataGrid;
+        private bool syncingGrid;
+        private readonly Dictionary<DataGridColumn, GridColumn> shownColumns = new Dictionary<DataGridColumn, GridColumn>();
+
+        static GridControl()
+        {
+            TemplateProperty.OverrideMetadata(typeof(GridControl), new FrameworkPropertyMetadata(
+                new ControlTemplate(typeof(GridControl)) { VisualTree = new FrameworkElementFactory(typeof(DataGrid), "PART_Grid") }));
+        }
+
+        public override void OnApplyTemplate()
+        {
+            base.OnApplyTemplate();
+            if (dataGrid != null)
+            {
+                dataGrid.SelectionChanged -= OnGridSelectionChanged;
+                dataGrid.CurrentCellChanged -= OnGridCurrentCellChanged;
+                dataGrid.CellEditEnding -= OnGridCellEditEnding;
+            }
+            dataGrid = GetTemplateChild("PART_Grid") as DataGrid;
+            if (dataGrid == null) return;
+            dataGrid.AutoGenerateColumns = false;
+            dataGrid.CanUserAddRows = false;
+            dataGrid.CanUserDeleteRows = false;
+            dataGrid.CanUserSortColumns = false;
+            dataGrid.SelectionMode = SelectionMode == MultiSelectMode.None ? DataGridSelectionMode.Single : DataGridSelectionMode.Extended;
+            dataGrid.SetBinding(DataGrid.IsReadOnlyProperty, new Binding("View.AllowEditing") { Source = this, Converter = new NotConverter() });
+            dataGrid.SelectionChanged += OnGridSelectionChanged;
+            dataGrid.CurrentCellChanged += OnGridCurrentCellChanged;
+            dataGrid.CellEditEnding += OnGridCellEditEnding;
+            ShowColumns();
+            ShowRows();
+        }
+
+        /// <summary>One DataGrid column per GridColumn, in VisibleIndex order (as ExportToXlsx).</summary>
+        private void ShowColumns()
+        {
+            if (dataGrid == null) return;
+            dataGrid.Columns.Clear();
+            shownColumns.Clear();
+            foreach (var c in Columns.OrderBy(x => x.VisibleIndex < 0 ? int.MaxValue : x.VisibleIndex))
+            {
+                var type = c.UnboundType == UnboundColumnType.Boolean ? typeof(bool) : c.IsUnbound ? null : FieldType(c.FieldName);
+                DataGridBoundColumn col = type != null && (Nullable.GetUnderlyingType(type) ?? type) == typeof(bool) ? new DataGridCheckBoxColumn() : (DataGridBoundColumn)new DataGridTextColumn();
+                if (c.IsUnbound) col.Binding = new Binding { Mode = BindingMode.OneWay, Converter = new UnboundCell(this, c) };
+                else if (!string.IsNullOrEmpty(c.FieldName)) col.Binding = new Binding(c.FieldName) { Mode = BindingMode.OneWay, ConverterCulture = CultureInfo.CurrentCulture };
+                col.Header = c.Header ?? c.FieldName;
+                col.IsReadOnly = c.ReadOnly || c.AllowEditing == DefaultBoolean.False;
+                if (c.Width.IsAbsolute) col.Width = c.Width.Value;
+                BindingOperations.SetBinding(col, DataGridColumn.VisibilityProperty, new Binding("Visible") { Source = c, Converter = new BooleanToVisibilityConverter() });
+                shownColumns[col] = c;
+                dataGrid.Columns.Add(col);
+            }
+        }
+
+        /// <summary>The type of the rows' property at a (dotted) path; null when unknown.</summary>
+        private Type FieldType(string path)
+        {
+            if (string.IsNullOrEmpty(path)) return null;
+            var first = Rows.Count > 0 ? Rows[0] : null;
+            var itemType = ItemType();
+            var props = first != null ? TypeDescriptor.GetProperties(first) : itemType != null ? TypeDescriptor.GetProperties(itemType) : null;
+            PropertyDescriptor p = null;
+            foreach (var part in path.Split('.'))
+            {
+                p = props?.Find(part, true);
+                if (p == null) return null;
+                props = TypeDescriptor.GetProperties(p.PropertyType);
+            }
+            return p.PropertyType;
+        }
+
+        /// <summary>Gives the DataGrid the rows (the same list, so row handle = list index) and redraws them.</summary>
+        private void ShowRows()
+        {
+            if (dataGrid == null) return;
+            syncingGrid = true;
+            try
+            {
+                var rows = Rows;
+                if (!ReferenceEquals(dataGrid.ItemsSource, rows)) dataGrid.ItemsSource = rows;
+                else if (dataGrid.Items is IEditableCollectionView v && !v.IsAddingNew && !v.IsEditingItem) dataGrid.Items.Refresh();
+            }
+            finally { syncingGrid = false; }
+            ShowSelection();
+            ShowCurrent();
+        }
+
+        /// <summary>The DataGrid selects the rows in SelectedItems.</summary>
+        private void ShowSelection()
+        {
+            if (dataGrid == null || syncingGrid) return;
+            syncingGrid = true;
+            try
+            {
+                if (dataGrid.SelectionMode == DataGridSelectionMode.Single)
+                    dataGrid.SelectedItem = SelectedItem != null && dataGrid.Items.Contains(SelectedItem) ? SelectedItem : null;
+                else
+                {
+                    dataGrid.SelectedItems.Clear();
+                    foreach (var row in selectedItems) if (dataGrid.Items.Contains(row)) dataGrid.SelectedItems.Add(row);
+                }
+            }
+            finally { syncingGrid = false; }
+        }
+
+        /// <summary>The DataGrid's current row is CurrentItem (the focused row).</summary>
+        private void ShowCurrent()
+        {
+            if (dataGrid == null || syncingGrid) return;
+            var item = CurrentItem;
+            if (item == null || !dataGrid.Items.Contains(item)) return;
+            syncingGrid = true;
+            try
+            {
+                dataGrid.CurrentItem = item;
+                if (dataGrid.IsLoaded) dataGrid.ScrollIntoView(item);
+            }
+            finally { syncingGrid = false; }
+        }
+
+        /// <summary>Rows selected or unselected in the DataGrid are selected or unselected here (raising SelectionChanged).</summary>
+        private void OnGridSelectionChanged(object sender, SelectionChangedEventArgs e)
+        {
+            if (syncingGrid || !ReferenceEquals(e.OriginalSource, dataGrid)) return;
+            syncingGrid = true;
+            try
+            {
+                foreach (var row in e.RemovedItems) UnselectItem(GetRowHandleByItem(row));
+                foreach (var row in e.AddedItems) SelectItem(GetRowHandleByItem(row));
+            }
+            finally { syncingGrid = false; }
+        }
+
+        /// <summary>The DataGrid's current row and column become the focused row and CurrentColumn.</summary>
+        private void OnGridCurrentCellChanged(object sender, EventArgs e)
+        {
+            if (syncingGrid) return;
+            int handle = GetRowHandleByItem(dataGrid.CurrentItem);
+            if (handle == InvalidRowHandle) return;
+            syncingGrid = true;
+            try
+            {
+                if (dataGrid.CurrentColumn != null && shownColumns.TryGetValue(dataGrid.CurrentColumn, out var column)) CurrentColumn = column;
+                if (View != null) View.FocusedRowHandle = handle;
+                else CurrentItem = GetRow(handle);
+            }
+            finally { syncingGrid = false; }
+        }
+
+        /// <summary>A cell edited in the DataGrid is written through SetCellValue (so CellValueChanged is raised); text that does not convert keeps the cell in edit.</summary>
+        private void OnGridCellEditEnding(object sender, DataGridCellEditEndingEventArgs e)
+        {
+            if (e.EditAction != DataGridEditAction.Commit || !shownColumns.TryGetValue(e.Column, out var column)) return;
+            object value = e.EditingElement is CheckBox check ? (object)check.IsChecked : (e.EditingElement as TextBox)?.Text;
+            try { SetCellValue(GetRowHandleByItem(e.Row.Item), column, value); }
+            catch (Exception ex) when (ex is FormatException || ex is InvalidCastException || ex is OverflowException || ex is ArgumentException) { e.Cancel = true; }
+        }
+
+        /// <summary>Ends the edit in progress in the DataGrid (DataViewBase.CommitEditing).</summary>
+        internal void CommitShownEdit() => dataGrid?.CommitEdit(DataGridEditingUnit.Row, true);
+
+        /// <summary>An unbound cell's value, read through GetCellValue (text for a text column).</summary>
+        private sealed class UnboundCell : IValueConverter
+        {
+            private readonly GridControl grid;
+            private readonly GridColumn column;
+            public UnboundCell(GridControl grid, GridColumn column) { this.grid = grid; this.column = column; }
+            public object Convert(object value, Type targetType, object parameter, CultureInfo culture)
+            {
+                var v = grid.GetCellValue(grid.GetRowHandleByItem(value), column);
+                return targetType == typeof(string) ? System.Convert.ToString(v, CultureInfo.CurrentCulture) : v;
+            }
+            public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture) => Binding.DoNothing;
+        }
+
+        /// <summary>Read-only when the view does not allow editing.</summary>
+        private sealed class NotConverter : IValueConverter
+        {
+            public object Convert(object value, Type targetType, object parameter, CultureInfo culture) => !(value is bool b && b);
+            public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture) => !(value is bool b && b);
         }
         #endregion
     }

@@ -1,7 +1,9 @@
 // Stand-ins for DevExpress.Xpf.Grid (v23.2) views: DataViewBase, GridViewBase, TableView and
 // RowControl (the row element that XAML styles target). The view keeps the focused row and raises
 // CellValueChanged/InitNewRow when its grid changes or adds a row; ExportToXlsx writes the grid's
-// visible columns to a plain .xlsx (System.IO.Packaging).
+// visible columns to a plain .xlsx (System.IO.Packaging). The view itself draws nothing: its grid
+// is drawn as a DataGrid (GridControl.cs), read-only while AllowEditing is off; CommitEditing also
+// ends the edit in progress there.
 using System;
 using System.Collections;
 using System.Globalization;
@@ -38,10 +40,11 @@ namespace DevExpress.Xpf.Grid
             Grid.CurrentItem = Grid.GetRow(rowHandle);
         }
 
-        /// <summary>Ends the edit in progress: a pending new row is added to the rows.</summary>
+        /// <summary>Ends the edit in progress: the cell edited in the drawn grid is written and a pending new row is added to the rows.</summary>
         public bool CommitEditing() => CommitEditing(false, false);
         public bool CommitEditing(bool forceCommit, bool cleanupEditor)
         {
+            Grid?.CommitShownEdit();
             Grid?.CommitNewRow();
             return true;
         }
