@@ -157,7 +157,7 @@ namespace zendaVex
             CargaRegistro();
 
             string id = ReglasBarra.IdPestaña(uc.NombreTablaBase, ValorCampoIndice, SoloUnNuevo);
-            DocPanel = new DocumentPanel { Content = ContenedorCL, Caption = uc.ObtieneTituloPestaña(), ClosingBehavior = ClosingBehavior.ImmediatelyRemove };
+            DocPanel = new DocumentPanel { Content = ContenedorCL, Caption = TituloPestaña(), ClosingBehavior = ClosingBehavior.ImmediatelyRemove };
             if (Configuracion.MostrarBotonCerrarEnPestaña) GrupoDocumentos.ClosePageButtonShowMode = ClosePageButtonShowMode.InAllTabPageHeaders;
             GrupoDocumentos.Items.Add(DocPanel);
             if (dm == null) dm = LayoutItemsHelper.GetDockLayoutManager(GrupoDocumentos);
@@ -175,6 +175,17 @@ namespace zendaVex
             }
             Cargado?.Invoke();
             ContenedorCL.EstableceVisibilidadListas(PermisosConcedidos);
+        }
+
+        /// <summary>
+        /// The tab's caption: the screen's ObtieneTituloPestaña, or its Titulo when that reads a record the screen has not got
+        /// (the report screens ucSalHor, ucLisAusen, ucPicadasEF(incumplimiento) title their tab from a SESIONES record
+        /// and have no data record).
+        /// </summary>
+        private string TituloPestaña()
+        {
+            try { return uc.ObtieneTituloPestaña(); }
+            catch (Exception e) when (e is NullReferenceException || e is InvalidCastException) { return uc.Titulo; }
         }
 
         /// <summary>Loads the record ValorCampoIndice (a new one when Nothing); the state follows unless the screen set it.</summary>
@@ -225,7 +236,7 @@ namespace zendaVex
                         if (DocPanel != null)
                         {
                             DocPanel.Tag = ReglasBarra.IdPestaña(uc.NombreTablaBase, ValorCampoIndice, SoloUnNuevo);
-                            DocPanel.Caption = uc.ObtieneTituloPestaña();
+                            DocPanel.Caption = TituloPestaña();
                         }
                     }
                     DespuesGuardar?.Invoke(sender, e, false);
@@ -331,7 +342,7 @@ namespace zendaVex
                         ValorCampoIndice = null;
                         uc.EstableceOrigenDatosAuxiliares();
                         CargaRegistro();
-                        if (DocPanel != null) { DocPanel.Tag = ReglasBarra.IdPestaña(uc.NombreTablaBase, null, SoloUnNuevo); DocPanel.Caption = uc.ObtieneTituloPestaña(); }
+                        if (DocPanel != null) { DocPanel.Tag = ReglasBarra.IdPestaña(uc.NombreTablaBase, null, SoloUnNuevo); DocPanel.Caption = TituloPestaña(); }
                         break;
                     case "Guardar":
                         Guardar(sender, e);
