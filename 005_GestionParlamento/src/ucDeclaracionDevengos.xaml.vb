@@ -188,6 +188,9 @@ Public Class ucDeclaracionDevengos
 
         Dim l As New List(Of Accion)
         l.Add(New Accion With {.idAccion = 4, .Descripcion = "DESMARCA DEVENGOS SELECCIONADOS COMO DECLARADOS"})
+        l.Add(New Accion With {.idAccion = 1, .Descripcion = "OBTIENE DEVENGOS SICALWIN"})
+        l.Add(New Accion With {.idAccion = 2, .Descripcion = "MARCA DEVENGOS SELECCIONADOS COMO FISCALIZADOS"})
+        l.Add(New Accion With {.idAccion = 3, .Descripcion = "DESMARCA DEVENGOS SELECCIONADOS COMO FISCALIZADOS"})
 
         apCL.ContenedorCL.cbAcciones.ItemsSource = l
         apCL.ContenedorCL.beAcciones.EditValue = l.First.idAccion
