@@ -822,7 +822,7 @@ Partial Public Class NOMINATRABAJADORCABECERA
     Public Overridable Property PERIODOSSILTRA As Coleccion(Of PERIODOSSILTRA) = New Coleccion(Of PERIODOSSILTRA)
     Public Property PERSONALTIPOPERSONA As String
     Public Overridable Property PERSONAS As PERSONAS
-    Public Property PLURIEMPLEO As Boolean
+    Public Property PLURIEMPLEO As Decimal
     Public Property PRORRATAPAGAEXTRA As Decimal?
     Public Property PRORRATAPRODUCTIVIDAD As Decimal?
     Public Property SESIONES As String
@@ -1139,7 +1139,7 @@ Partial Public Class PERSONAS
     Public Overridable Property PERSONAS_IDMODALIDADRETRIBUTIVA As Coleccion(Of MODALIDADESRETRIBUTIVAS) = New Coleccion(Of MODALIDADESRETRIBUTIVAS)
     Public Property PERTENECEAMESA As Boolean
     Public Overridable Property PICADAS As Coleccion(Of PICADAS) = New Coleccion(Of PICADAS)
-    Public Property PLURIEMPLEO As Boolean
+    Public Property PLURIEMPLEO As Decimal
     Public Property POBLACION As String
     Public Property POBLACIONNOTIFICACIONES As String
     Public Overridable Property PRESTAMOS As Coleccion(Of PRESTAMOS) = New Coleccion(Of PRESTAMOS)

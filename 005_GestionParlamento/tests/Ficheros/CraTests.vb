@@ -7,7 +7,8 @@ Namespace Ficheros
 
     Public Class CraTests
 
-        ' J22: the CRA file (pay concepts paid) of a payslip of a worker active the whole month.
+        ' J22: the CRA file (pay concepts paid) of a payslip of a worker active the whole month; a worker with 60 % of
+        ' several employments (PLURIEMPLEO) has the contribution base scaled back to 100 %.
         <Fact>
         Public Sub ElFicheroCraLlevaCabeceraTrabajadorYRetribucionesDelMes()
             Dim n = New Random().Next(100000000, 999999999).ToString
@@ -25,7 +26,7 @@ Namespace Ficheros
                 Dim nomina As New NOMINAS With {.DESCRIPCION = "NOMINA MAYO " & n, .AÑO = 2024, .MES = 5, .FECHAINICIO = New Date(2024, 5, 1), .FECHAFIN = New Date(2024, 5, 31),
                     .ENUMERACIONES1 = New ENUMERACIONES With {.CODIGO = "TIPONOM." & n, .DESCRIPCION = "ORDINARIA", .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}}
                 Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2024, .MESNOMINA = 5, .TOTALDEVENGADO = 1500D,
-                    .DIASEFECTIVOS = 30D, .DIASENFERMOS = 0D, .DIASACCIDENTES = 0D, .DIASMATERNIDAD = 0D, .DIASPERMISOSSINRETRIBUIR = 0D,
+                    .DIASEFECTIVOS = 30D, .PLURIEMPLEO = 60D, .DIASENFERMOS = 0D, .DIASACCIDENTES = 0D, .DIASMATERNIDAD = 0D, .DIASPERMISOSSINRETRIBUIR = 0D,
                     .DIASENFERMEDADAL60 = 0D, .DIASENFERMEDADAL75 = 0D, .PRORRATAPAGAEXTRA = 0D, .PRORRATAPRODUCTIVIDAD = 0D, .TOTALSEGURIDADSOCIALPAGOENESPECIE = 0D,
                     .PERSONAS = New PERSONAS With {.NIF = "C" & n, .NOMBRE = "ANA", .APELLIDOS = "CRA", .NUMEROAFILIACIONMUTUA = "30" & n & "0", .CUENTASCOTIZACIONPATRONAL = cc}}
                 c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.CONCEPTOSGENERALES = sueldo, .DESCRIPCIONCONCEPTO = "SUELDO", .TOTALRETRIBUCIONES = 1500D, .IMPORTE = 1500D, .TOTALDEDUCCIONES = 0D})
@@ -47,6 +48,7 @@ Namespace Ficheros
                 Assert.Contains(l, Function(x) x.StartsWith("CRE0001I000150000 "))
                 Dim r = Assert.Single(res)
                 Assert.Equal(1500.0, r.SumTraInc)
+                Assert.Equal(2500.0, r.BaseCot)
                 Assert.Contains(r.TramosCra, Function(t) t.TipoTramoCra = "0001" AndAlso t.ImporteTramoCra = 1500.0)
             End Using
         End Sub
