@@ -1631,7 +1631,7 @@ Public Module AccionesNominas
 
     ''' <summary>
     ''' J14, ucNomina Acts 12-14: one accrual (DEVENGOS, key A, not yet audited) per payslip of payroll idNomina for its payee
-    ''' (PERCEPTORES by NIF, added as GestionDevengos adds them): 12 the staff payslips and 13 the deputies' liquidations
+    ''' (GestionDevengos.ObtienePerceptor): 12 the staff payslips and 13 the deputies' liquidations
     ''' (IRPF earnings and withholding), 14 the pay in kind (valuation and payment on account). Inferred from their readers:
     ''' Model 190 (key A, FECHA's year, VALORACION/INGRESOSACUENTAEFECTUADOS), the pay-in-kind summary (Informes.4: IDNOMINA,
     ''' EJERCICIO/MES, DIPUTADO in CONCEPTO) and the sheets that leave out accruals with IDNOMINA. A payslip whose payee
@@ -1658,13 +1658,7 @@ Public Module AccionesNominas
                 d.RETENCIONES = c.TOTALIRPF
                 d.CONCEPTO = If(liquidacion, "LIQUIDACION DIPUTADO ", "") & n.DESCRIPCION
             End If
-            Dim perceptor = bd.PERCEPTORES.FirstOrDefault(Function(x) x.NIFPERCEPTOR = nif)
-            If perceptor Is Nothing Then
-                perceptor = New PERCEPTORES With {.NIFPERCEPTOR = nif, .APELLIDOSNOMBREDENOMINACION = c.PERSONAS.APELLIDOSNOMBRE,
-                                                  .CODIGOPROVINCIA = "41", .NIFREPRESENTANTE = "", .RENTASOBTENIDASENCEUTAOMELILLA = False}
-                bd.PERCEPTORES.AddObject(perceptor)
-            End If
-            perceptor.DEVENGOS.Add(d)
+            GestionDevengos.ObtienePerceptor(bd, nif, c.PERSONAS.APELLIDOSNOMBRE, 0).DEVENGOS.Add(d)
             bd.SaveChanges()
             añadidos += 1
         Next

@@ -7,6 +7,22 @@ Imports Oracle.ManagedDataAccess.Client
 ''' </summary>
 Public Module GestionDevengos
 
+    ''' <summary>
+    ''' The payee with this NIF, or a new one counted in Nuevos. The source rows only give NIF and name, so the other
+    ''' required fields take fixed values (province 41, no representative, no Ceuta/Melilla income).
+    ''' </summary>
+    Public Function ObtienePerceptor(bd As parlamentoEntities, Nif As String, Nombre As String, ByRef Nuevos As Integer) As PERCEPTORES
+        If bd.PERCEPTORES.Any(Function(x) x.NIFPERCEPTOR = Nif) Then Return bd.PERCEPTORES.First(Function(x) x.NIFPERCEPTOR = Nif)
+        Nuevos += 1
+        Dim Perceptor As New PERCEPTORES With {.NIFPERCEPTOR = Nif, .APELLIDOSNOMBREDENOMINACION = Nombre, .CODIGOPROVINCIA = "41",
+                                               .NIFREPRESENTANTE = "", .RENTASOBTENIDASENCEUTAOMELILLA = False}
+        bd.PERCEPTORES.AddObject(Perceptor)
+        ' Saved at once because the query above reads the database, where unsaved added payees do not show up;
+        ' without this, a later row with the same NIF would create a second payee.
+        bd.SaveChanges()
+        Return Perceptor
+    End Function
+
     ''' <summary>ucDevengos action 1: imports the Sicalwin view (CONF.SICALWIN-NV over CONF.SICALWIN-CS); imported accruals are marked reviewed today.</summary>
     Public Sub ImportaSicalwinDevengos(bd As parlamentoEntities, ByRef vNumPerceptoresInc As Integer, ByRef vNumDevengosInc As Integer)
         ' First throws when the code is missing. The caller's catch shows the error.
@@ -37,27 +53,7 @@ Public Module GestionDevengos
             Dim vGastos = CDbl(dr("GASTOS"))
             Dim vTipoRetencion = CDbl(dr("TIPO_RETENCION"))
 
-            Dim vPerceptor As PERCEPTORES
-
-            If (From x In bd.PERCEPTORES Where x.NIFPERCEPTOR = vNIF).Any Then
-                vPerceptor = (From x In bd.PERCEPTORES Where x.NIFPERCEPTOR = vNIF).First
-            Else
-                vNumPerceptoresInc += 1
-                vPerceptor = New PERCEPTORES
-                vPerceptor.NIFPERCEPTOR = vNIF
-                vPerceptor.APELLIDOSNOMBREDENOMINACION = vNombre
-
-                ' New recipients get these fixed values. Only NIF and name come from
-                ' the view.
-                vPerceptor.CODIGOPROVINCIA = "41"
-                vPerceptor.NIFREPRESENTANTE = ""
-                vPerceptor.RENTASOBTENIDASENCEUTAOMELILLA = False
-                bd.PERCEPTORES.AddObject(vPerceptor)
-                ' Saved at once because the query above reads from the database.
-                ' Without it, a later row with the same NIF would not find this
-                ' recipient and would add it a second time.
-                bd.SaveChanges()
-            End If
+            Dim vPerceptor As PERCEPTORES = ObtienePerceptor(bd, vNIF, vNombre, vNumPerceptoresInc)
             ' A row counts as already imported only when this recipient has a payment
             ' with the same base, key, subkey, withheld amount and date. Any
             ' difference adds a new payment.
@@ -126,27 +122,8 @@ Public Module GestionDevengos
             Dim cuota As Double = fila("CUOTA")
             Dim gastos As Double = fila("GASTOS")
             Dim tipoRetencion As Double = fila("TIPO_RETENCION")
-            Dim Perceptor As bdParlamento.PERCEPTORES
             'COMPROBAR SI PERCEPTOR EXISTE EN EL CAMBIO, SI EXISTE COMPROBAR SI EXISTE DEVENGO SINO AÑADIR, SINO CREAR PERCEPTOR Y DEVENGO
-            If bd.PERCEPTORES.Any(Function(x) x.NIFPERCEPTOR = nif) Then
-                'SI EXISTE EL PERCEPTOR
-                Perceptor = (From x In bd.PERCEPTORES Where x.NIFPERCEPTOR = nif).First
-            Else
-                contPerceptor += 1
-                ' The source rows only give NIF and name, so the other required fields
-                ' take fixed values.
-                Perceptor = New bdParlamento.PERCEPTORES
-                Perceptor.NIFPERCEPTOR = nif
-                Perceptor.APELLIDOSNOMBREDENOMINACION = nombre
-                Perceptor.CODIGOPROVINCIA = "41"
-                Perceptor.NIFREPRESENTANTE = ""
-                Perceptor.RENTASOBTENIDASENCEUTAOMELILLA = False
-                bd.PERCEPTORES.AddObject(Perceptor)
-                ' Saved at once because the Any query above reads the database, where
-                ' unsaved added recipients do not show up; without this, a later row
-                ' with the same NIF would create a second recipient.
-                bd.SaveChanges()
-            End If
+            Dim Perceptor As bdParlamento.PERCEPTORES = ObtienePerceptor(bd, nif, nombre, contPerceptor)
 
             ' A payment counts as already recorded only when base, retention, date,
             ' key code and subkey code all match an existing one.
