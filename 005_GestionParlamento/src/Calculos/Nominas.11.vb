@@ -347,14 +347,7 @@ Partial Public Class Nominas
 
     ''' <summary>Takes out of a collection the objects of 'antes' that a helper detached from the
     ''' context, so they are neither saved nor totalled.</summary>
-    Private Shared Sub QuitaDesligados(bdp As parlamentoEntities, coleccion As ICollection(Of NOMINATRABAJADORLINEA), antes As List(Of NOMINATRABAJADORLINEA))
-        Dim entrada As System.Data.Entity.Core.Objects.ObjectStateEntry = Nothing
-        For Each o In antes
-            If Not bdp.ObjectStateManager.TryGetObjectStateEntry(o, entrada) AndAlso coleccion.Contains(o) Then coleccion.Remove(o)
-        Next
-    End Sub
-
-    Private Shared Sub QuitaDesligados(bdp As parlamentoEntities, coleccion As ICollection(Of PERIODOSSILTRA), antes As List(Of PERIODOSSILTRA))
+    Private Shared Sub QuitaDesligados(Of T)(bdp As parlamentoEntities, coleccion As ICollection(Of T), antes As List(Of T))
         Dim entrada As System.Data.Entity.Core.Objects.ObjectStateEntry = Nothing
         For Each o In antes
             If Not bdp.ObjectStateManager.TryGetObjectStateEntry(o, entrada) AndAlso coleccion.Contains(o) Then coleccion.Remove(o)
