@@ -434,7 +434,7 @@ namespace DevExpress.Xpf.Grid
             dataGrid.CanUserDeleteRows = false;
             dataGrid.CanUserSortColumns = false;
             dataGrid.SelectionMode = SelectionMode == MultiSelectMode.None ? DataGridSelectionMode.Single : DataGridSelectionMode.Extended;
-            dataGrid.SetBinding(DataGrid.IsReadOnlyProperty, new Binding("View.AllowEditing") { Source = this, Converter = new NotConverter() });
+            dataGrid.SetBinding(DataGrid.IsReadOnlyProperty, new Binding("View.AllowEditing") { Source = this, Converter = DevExpress.Xpf.Editors.NotConverter.Instance });
             dataGrid.SelectionChanged += OnGridSelectionChanged;
             dataGrid.CurrentCellChanged += OnGridCurrentCellChanged;
             dataGrid.CellEditEnding += OnGridCellEditEnding;
@@ -584,12 +584,6 @@ namespace DevExpress.Xpf.Grid
             public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture) => Binding.DoNothing;
         }
 
-        /// <summary>Read-only when the view does not allow editing.</summary>
-        private sealed class NotConverter : IValueConverter
-        {
-            public object Convert(object value, Type targetType, object parameter, CultureInfo culture) => !(value is bool b && b);
-            public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture) => !(value is bool b && b);
-        }
         #endregion
     }
 }
