@@ -198,15 +198,13 @@ Namespace ControlHorario
                 Dim l = ListadosParlamento.ListadosParlamento.ObtieneHorasExtras(New List(Of PERSONAS) From {p}, #5/1/2034#, #5/31/2034#)
                 Dim pdf = bdParlamento.Utilidades.ObtieneImpreso(bd, bd.PLANTILLAS.First(Function(x) x.CODIGO = "SALHOR2"), l,
                                                                  New Hashtable From {{"FechaInicio", #5/1/2034#}, {"FechaFin", #5/31/2034#}})
-                Using d = UglyToad.PdfPig.PdfDocument.Open(pdf)
-                    Dim t = String.Join(" ", d.GetPages().Select(Function(g) UglyToad.PdfPig.DocumentLayoutAnalysis.TextExtractor.ContentOrderTextExtractor.GetText(g)))
-                    Assert.Contains("BOLSA DE HORAS EXTRAS", t)
-                    Assert.Contains("10/05/2034 09:00", t)
-                    Assert.Contains("PERIODO -02:00", t)
-                    Assert.Contains("SALDO -01:30", t)
-                    Assert.Contains("RECUPERA", t)
-                    Assert.DoesNotContain("10/06/2034", t)
-                End Using
+                Dim t = InformesCombinacion.CombinacionTests.Texto(pdf)
+                Assert.Contains("BOLSA DE HORAS EXTRAS", t)
+                Assert.Contains("10/05/2034 09:00", t)
+                Assert.Contains("PERIODO -02:00", t)
+                Assert.Contains("SALDO -01:30", t)
+                Assert.Contains("RECUPERA", t)
+                Assert.DoesNotContain("10/06/2034", t)
             End Using
         End Sub
 

@@ -9,7 +9,8 @@ Namespace InformesCombinacion
     ' Merged letters and uploaded reports (issue 13): J49, the bank letter and J40, each inside a rolled-back transaction.
     Public Class CombinacionTests
 
-        Private Shared Function Texto(pdf As Byte()) As String
+        ''' <summary>The text of a PDF's pages, runs of white space as one space.</summary>
+        Friend Shared Function Texto(pdf As Byte()) As String
             Using d = UglyToad.PdfPig.PdfDocument.Open(pdf)
                 Return Text.RegularExpressions.Regex.Replace(String.Join(" ", d.GetPages().Select(Function(g) UglyToad.PdfPig.DocumentLayoutAnalysis.TextExtractor.ContentOrderTextExtractor.GetText(g))), "\s+", " ")
             End Using

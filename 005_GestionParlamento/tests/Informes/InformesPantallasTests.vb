@@ -25,12 +25,6 @@ Namespace InformesPantallas
             Return carpeta
         End Function
 
-        Private Shared Function Texto(pdf As Byte()) As String
-            Using d = UglyToad.PdfPig.PdfDocument.Open(pdf)
-                Return String.Join(" ", d.GetPages().Select(Function(g) UglyToad.PdfPig.DocumentLayoutAnalysis.TextExtractor.ContentOrderTextExtractor.GetText(g)))
-            End Using
-        End Function
-
         Private Shared Function Enumeracion(bd As parlamentoEntities, Descripcion As String) As ENUMERACIONES
             Dim e As New ENUMERACIONES With {.CODIGO = "I16A." & Guid.NewGuid.ToString("N").Substring(0, 8), .DESCRIPCION = Descripcion}
             bd.ENUMERACIONES.AddObject(e)
@@ -80,7 +74,7 @@ Namespace InformesPantallas
                 IO.Directory.CreateDirectory(carpeta)
                 CartaTransferenciaSS.GeneraCarta(bd, carpeta & IO.Path.DirectorySeparatorChar, New List(Of NOMINAS) From {marzo, abril}, New List(Of Integer) From {tipo}, cuenta.IDENUMERACION)
 
-                Dim t = Texto(IO.File.ReadAllBytes(IO.Path.Combine(carpeta, "CARTA A SEGURIDAD SOCIAL.pdf")))
+                Dim t = InformesCombinacion.CombinacionTests.Texto(IO.File.ReadAllBytes(IO.Path.Combine(carpeta, "CARTA A SEGURIDAD SOCIAL.pdf")))
                 Assert.Contains("TESORERIA GENERAL ES7620770024003102575766 de los meses de MARZO a ABRIL de 2099", t)
                 Assert.Contains(marzo.DESCRIPCION & " 28/1111111/16 " & CStr(1234.5D) & " Liquidación: L00", t)
                 Assert.Contains("COMPLEMENTARIA ABRIL 28/1111111/16 50 Liquidación: L03", t)
@@ -120,7 +114,7 @@ Namespace InformesPantallas
                 Dim l = ResumenPartidoPolitico.NominasDelPartido(bd, n.IDNOMINAS, partido.IDPARTIDOPOLITICO)
                 Assert.Equal({nomina.IDNOMINATRABAJADOR}, l.Select(Function(x) x.IDNOMINATRABAJADOR))
                 Dim pdf = bdParlamento.Utilidades.ObtieneImpreso(bd, bd.PLANTILLAS.First(Function(x) x.CODIGO = "RESNOMPAPO"), l, New Hashtable From {{"nomioliqui", "NOMINAS"}})
-                Assert.Contains("RESUMEN DE NÓMINAS POR PARTIDO POLÍTICO", Texto(pdf))
+                Assert.Contains("RESUMEN DE NÓMINAS POR PARTIDO POLÍTICO", InformesCombinacion.CombinacionTests.Texto(pdf))
                 tx.Rollback()
             End Using
         End Sub
