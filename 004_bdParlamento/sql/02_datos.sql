@@ -480,3 +480,23 @@ INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) SELECT 'CUARET', 'CUARET
 -- Payroll comparison screen (J12, ucComparaNominas): it finds its template by this description; the COMNOM layout
 -- prints the same ComparadorNomina data.
 INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) SELECT 'COMPARADOR', 'COMPARADOR DE NOMINAS', IDFICHERO FROM FICHEROS WHERE NOMBREFICHERO = 'COMNOM.xml';
+
+
+-- Issue 21: rows the jobs of issue 21 read by code.
+
+
+-- Issue 22: rows the jobs of issue 22 read by code.
+
+
+-- Issue 23: rows the jobs of issue 23 read by code.
+
+
+-- Issue 24: rows the jobs of issue 24 read by code.
+
+
+-- Issue 25: rows the jobs of issue 25 read by code.
+
+
+-- Issue 26: rows the jobs of issue 26 read by code.
+
+
