@@ -58,9 +58,12 @@ Partial Public Class dxwInicio
     ''' <summary>Opens the screen of a menu entry (its class APLICACION) with the entry's PARAMETROS.</summary>
     Private Sub Abre(m As MENUS)
         Try
-            Dim o = Activator.CreateInstance(GetType(dxwInicio).Assembly.GetType("GestionParlamento." & m.APLICACION, True, True))
-            ' The menu's parameter string, e.g. "tarjetas", "controlhorario", "gestioneconomica"
+            ' The menu's parameter string, e.g. "tarjetas", "controlhorario", "gestioneconomica", set before the screen is
+            ' built (ucNomina's constructor reads it)
             Comun.OtrosParametros = If(m.PARAMETROS, "")
+            ' A constructor of optional arguments only (ucPosiblesEstadosAsistencia) takes their defaults
+            Dim o = Activator.CreateInstance(GetType(dxwInicio).Assembly.GetType("GestionParlamento." & m.APLICACION, True, True),
+                                             Reflection.BindingFlags.CreateInstance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.OptionalParamBinding, Nothing, Nothing, Nothing)
             If TypeOf o Is zendaVex.IApCabLin Then
                 Comun.AbrirUcCL(o, grupodoc, Nothing, Comun.dcfg, Comun.dcn, 0, bdParlamento.Utilidades.dsc, Comun.OtrosParametros, Nothing)
             ElseIf TypeOf o Is zendaVex.IApLineas Then
