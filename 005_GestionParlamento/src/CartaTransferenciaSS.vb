@@ -48,6 +48,10 @@ Public Module CartaTransferenciaSS
                                                                      idsTipos.Contains(x.IDTIPOPERSONA) And
                                                                      x.ESLIQUIDACIONDIPUTADO = False).ToList
                 If nominaTrab.Count > 0 Then
+                    ' The 998 totals (not stored) worked out from the bands, as the SILTRA screen does (ucGenerarFicheroSILTRA.2).
+                    For Each p In nominaTrab
+                        p.SUMACONCEPTO998IMPORTEGLOBAL = p.PERIODOSSILTRA.Where(AddressOf dto.EsAltaRegularMes).SelectMany(Function(x) x.TRAMOSSILTRA).Where(Function(x) x.TIPOSTRAMOS.CODIGO = "998").Sum(Function(x) x.IMPORTEGLOBAL)
+                    Next
                     ' Only lines whose insurer is "SEGURIDAD SOCIAL" form groups, one per employer
                     ' contribution account, ordered by account id so the letter lists accounts in
                     ' a stable order.

@@ -66,9 +66,19 @@ Namespace InformesPantallas
                                 Return c
                             End Function
                 Dim c1 = Linea(marzo, pA), c2 = Linea(marzo, pB), c3 = Linea(abril, pA)
+                ' the 998 totals come from the 998 bands (IMPORTEGLOBAL) of the payslip month's periods, as the SILTRA
+                ' screen works them out; pB has only a band of another type
+                Dim t998 = bd.TIPOSTRAMOS.FirstOrDefault(Function(x) x.CODIGO = "998")
+                If t998 Is Nothing Then t998 = New TIPOSTRAMOS With {.CODIGO = "998", .DESCRIPCION = "TOTAL"}
+                Dim otro As New TIPOSTRAMOS With {.CODIGO = "I16A", .DESCRIPCION = "OTRO"}
+                Dim Tramo = Sub(c As NOMINATRABAJADORCABECERA, n As NOMINAS, Clase As TIPOSTRAMOS, Importe As Decimal)
+                                c.AÑONOMINA = n.AÑO : c.MESNOMINA = n.MES
+                                Dim p As New PERIODOSSILTRA With {.FECHAINICIO = n.FECHAINICIO, .FECHAFIN = n.FECHAFIN}
+                                p.TRAMOSSILTRA.Add(New TRAMOSSILTRA With {.TIPOSTRAMOS = Clase, .IMPORTEGLOBAL = Importe})
+                                c.PERIODOSSILTRA.Add(p)
+                            End Sub
+                Tramo(c1, marzo, t998, 1000D) : Tramo(c1, marzo, t998, 234.5D) : Tramo(c2, marzo, otro, 99D) : Tramo(c3, abril, t998, 50D)
                 bd.SaveChanges()
-                ' the 998 totals are worked out in memory (not stored), as the SILTRA screen does
-                c1.SUMACONCEPTO998IMPORTEGLOBAL = 1234.5D : c2.SUMACONCEPTO998IMPORTEGLOBAL = 0 : c3.SUMACONCEPTO998IMPORTEGLOBAL = 50
 
                 Dim carpeta = IO.Path.Combine(IO.Path.GetTempPath(), "i16a" & Guid.NewGuid.ToString("N"))
                 IO.Directory.CreateDirectory(carpeta)
