@@ -7,7 +7,7 @@ Namespace Ficheros
 
     Public Class FirmadocTests
 
-        Private Shared Sub Concepto(bd As parlamentoEntities, nombre As String, descripcion As String)
+        Friend Shared Sub Concepto(bd As parlamentoEntities, nombre As String, descripcion As String)
             If Not bd.CONCEPTOSGENERALES.Any(Function(x) x.NOMBRE = nombre) Then
                 bd.CONCEPTOSGENERALES.AddObject(New CONCEPTOSGENERALES With {.NOMBRE = nombre, .DESCRIPCION = descripcion})
             End If

@@ -1,0 +1,126 @@
+Imports System.IO
+Imports System.Xml.Linq
+Imports bdParlamento
+Imports GestionParlamento.Tests.PantallasNominas
+Imports Xunit
+
+Namespace Ficheros
+
+    ''' <summary>Issue 23: the SILTRA files' settlement type (J20, J21), the Model 111 template (J28) and the Firmadoc menu row and party PDF (J19).</summary>
+    Public Class SeguridadSocialYModelosTests
+
+        Private Shared Function Xml(o As Object) As XDocument
+            Dim f = Path.GetTempFileName()
+            norbeno.Utilidades.serializar(o, f, False)
+            Dim x = XDocument.Load(f)
+            File.Delete(f)
+            Return x
+        End Function
+
+        Private Shared Function Elementos(x As XDocument, nombre As String) As List(Of String)
+            Return x.Descendants().Where(Function(e) e.Name.LocalName = nombre).Select(Function(e) e.Value).ToList
+        End Function
+
+        ' J20, J21: with the screen's default type, the seeded TIPLIQ.L00, the bases file and the draft request carry Tipo
+        ' L00, and the bases file has no control period (only other types carry one).
+        <Fact>
+        Public Sub LasBasesYElBorradorLlevanElTipoL00DeLaSemilla()
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim l00 = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPLIQ.L00")
+                Dim cuenta As New CUENTASCOTIZACIONPATRONAL With {.CODIGO = "30123456789", .AUTORIZADO = "AUT23", .REGIMEN = "0111", .LETRAIDENTIFICACIONFICHERO = "P"}
+                Dim tipo As New TIPOSTRAMOS With {.CODIGO = "I23", .DESCRIPCION = "BASE I23", .SOLICITADOALUSUARIO = True,
+                                                  .TIPOFICHEROXML = New ENUMERACIONES With {.CODIGO = "I23.I", .DESCRIPCION = "I"}}
+                Dim nomina = NominasTests.Nomina(bd, "TIPONOM.S", 3)
+                Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2099, .MESNOMINA = 3,
+                                                          .PERSONAS = New PERSONAS With {.NOMBRE = "ANA", .NUMEROAFILIACIONMUTUA = "301234567890"}}
+                Dim p As New PERIODOSSILTRA With {.FECHAINICIO = #3/1/2099#, .FECHAFIN = #3/31/2099#, .CUENTASCOTIZACIONPATRONAL = cuenta, .IDTIPOLIQUIDACION = l00.IDENUMERACION}
+                p.TRAMOSSILTRA.Add(New TRAMOSSILTRA With {.TIPOSTRAMOS = tipo, .IMPORTE = 1500.25D, .IMPORTEGLOBAL = 1500.25D})
+                c.PERIODOSSILTRA.Add(p)
+                bd.NOMINATRABAJADORCABECERA.AddObject(c)
+                bd.SaveChanges()
+                Dim lista As New List(Of NOMINATRABAJADORCABECERA) From {c}
+
+                Dim bases = Xml(GestionParlamento.FicheroBasesSiltra.ConstruyeBases(bd, lista, nomina, cuenta, "BP010203", False, l00.IDENUMERACION, #1/15/2099#, Nothing))
+                Assert.Equal({"L00"}, Elementos(bases, "Tipo"))
+                Assert.Empty(Elementos(bases, "FechaControl"))
+                Assert.Equal({"301234567890"}, Elementos(bases, "Naf"))
+                Assert.Equal({"I23", "150025"}, {Elementos(bases, "Codigo").Single, Elementos(bases, "Valor").Single})
+
+                Dim borrador = Xml(GestionParlamento.SolicitudesSiltra.ConstruyeSolicitudBorrador(bd, lista, nomina, cuenta, "P", "990315"))
+                Assert.Equal({"L00"}, Elementos(borrador, "Tipo"))
+                tx.Rollback()
+            End Using
+        End Sub
+
+        ' J28: the screen's template combo (group GRUPLA.MOD111) offers the seeded template MOD111, whose document merges the
+        ' month's accruals as CombinacionCorrespondencia.ObtieneCCCModelo111 sums them.
+        <Fact>
+        Public Sub ElModelo111SeOfreceYSeFusionaConLosDevengosDelMes()
+            Using bd = NominasTests.Conexion()
+                Dim plantilla = bd.PLANTILLAS.First(Function(x) x.CODIGO = "MOD111")
+                Assert.Contains(plantilla.IDPLANTILLA, GestionParlamento.Comun.ObtienePlantillas(bd, {"GRUPLA.MOD111"}, False).Select(Function(x) x.idPlantilla))
+                Dim clave = Function(c As String) bd.ENUMERACIONES.First(Function(x) x.CODIGO = c).IDENUMERACION
+                Dim a = clave("CLAVDEV.A"), f = clave("CLAVDEV.F")
+                Dim devengos As New List(Of DEVENGOS) From {
+                    New DEVENGOS With {.IDPERCEPTOR = 1, .IDCLAVE = a, .PERCEPCIONESINTEGRAS = 1000D, .RETENCIONES = 150D, .VALORACION = 0, .INGRESOSACUENTAEFECTUADOS = 0},
+                    New DEVENGOS With {.IDPERCEPTOR = 2, .IDCLAVE = a, .PERCEPCIONESINTEGRAS = 500D, .RETENCIONES = 75D, .VALORACION = 0, .INGRESOSACUENTAEFECTUADOS = 0},
+                    New DEVENGOS With {.IDPERCEPTOR = 3, .IDCLAVE = f, .PERCEPCIONESINTEGRAS = 300D, .RETENCIONES = 45D, .VALORACION = 0, .INGRESOSACUENTAEFECTUADOS = 0}}
+                Dim datos = GestionParlamento.CombinacionCorrespondencia.Utilidades.ObtieneCCCModelo111(bd, devengos, 2099, 6)
+
+                Dim t = InformesCombinacion.CombinacionTests.Texto(GestionParlamento.CombinacionCorrespondencia.Utilidades.FusionaPlantillaENPDF(plantilla.FICHEROS.FICHERO, datos))
+                Dim d = datos.Single
+                Assert.Contains("Periodo: " & d.Mes, t)
+                Assert.Contains("Clave A: perceptores 2, importe " & d.BaseClaveA & ", retenciones " & d.CuotaClaveA, t)
+                Assert.Contains("(claves A y F): perceptores 3, importe " & d.BaseClaveAF & ", retenciones " & d.CuotaClaveAF, t)
+                Assert.Contains("Total a ingresar: " & (270D).ToString("N2"), t)
+            End Using
+        End Sub
+
+        ' J19: the Firmadoc screen has its menu row under FICHEROS, and the withholdings document of a payroll with a party
+        ' contribution writes the party's PDF from template APOFORPOL (the payslips' person, DNI and amount).
+        <Fact>
+        Public Sub FirmadocEstaEnElMenuYEscribeElPdfDeAportacionesAlPartido()
+            Dim n = New Random().Next(100000000, 999999999).ToString
+            Dim dir = Path.Combine(Path.GetTempPath(), "firmadoc23_" & n)
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+                Assert.Contains(GestionParlamento.Inicio.ObtieneMenu(bd, 1), Function(m) m.GRUPO = "FICHEROS" AndAlso m.APLICACION = "ucDocumentosFirmadoc")
+
+                For Each c In {({"RTJU", "RETENCION JUDICIAL"}), ({"CUAPFOPO", "CUOTA APORTACION FORMACION POLITICA"}), ({"COTMUTMUF", "COTIZACION MUTUALIDAD MUFACE"}),
+                               ({"COTMUTMUG", "COTIZACION MUGEJU"}), ({"COTPHU", "COTIZACION PHU"}), ({"COTDERPAS", "COTIZACION DERECHOS PASIVOS"}), ({"CUOSIN", "CUOTA SINDICATO"})}
+                    FirmadocTests.Concepto(bd, c(0), c(1))
+                Next
+                bd.SaveChanges()
+                Dim clave = "F" & n
+                Dim grupo = bd.GRUPOSENUMERACIONES.First(Function(g) g.GRUPO = "TIPCUEN")
+                Dim cuenta As New ENUMERACIONES With {.CODIGO = "TIPCUEN." & n, .DESCRIPCION = "CUENTA " & n, .VALORALFABETICO1 = clave, .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}
+                bd.ENUMERACIONES.AddObject(cuenta)
+                For Each d In {({"IBAN", "ES9121000418450200051332"}), ({"BIC", "CAIXESBBXXX"}), ({"CIF", "S3000000A"}), ({"DOMICILIO", "PASEO"}),
+                               ({"CPO", "30203"}), ({"NUMDOMICILIO", "53"}), ({"CIUDAD", "CARTAGENA"}), ({"RAZONSOCIAL", "ASAMBLEA"})}
+                    bd.ENUMERACIONES.AddObject(New ENUMERACIONES With {.CODIGO = clave & "." & d(0), .DESCRIPCION = d(0), .VALORALFABETICO1 = d(1), .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION})
+                Next
+                Dim partido As New PARTIDOSPOLITICOS With {.NOMBRE = "PARTIDO " & n, .[ALIAS] = "P" & n, .IBAN = "ES7921000813610123456789", .DIRECCION = "CALLE MAYOR 1", .POBLACION = "30001 MURCIA"}
+                Dim persona As New PERSONAS With {.NIF = "D" & n, .NOMBRE = "LUIS", .APELLIDOS = "APORTANTE", .CUENTASCOTIZACIONPATRONAL = New CUENTASCOTIZACIONPATRONAL With {.CODIGO = "30" & n}}
+                persona.PERSONASLEGISLATURAS.Add(New PERSONASLEGISLATURAS With {.PARTIDOSPOLITICOS = partido, .FECHAINICIO = #1/1/2095#})
+                Dim nomina As New NOMINAS With {.DESCRIPCION = "NOMINA " & n, .AÑO = 2099, .MES = 3, .FECHAINICIO = #3/1/2099#}
+                Dim cabecera As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2099, .MESNOMINA = 3, .PERSONAS = persona,
+                                                                 .ENUMERACIONES3 = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO")}
+                Dim cuapfopo = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "CUAPFOPO").IDCONCEPTOSGENERALES
+                cabecera.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.IDCONCEPTOSGENERALES = cuapfopo, .TOTALDEDUCCIONES = 25.5D, .IMPORTE = 25.5D})
+                bd.NOMINATRABAJADORCABECERA.AddObject(cabecera)
+                bd.SaveChanges()
+
+                Directory.CreateDirectory(dir)
+                GestionParlamento.FirmadocFicheros.GeneraFicherosFirmadoc(bd, nomina.IDNOMINAS, New List(Of Integer), bd.ENUMERACIONES.Where(Function(x) x.CODIGO = "FIRMADOC.RELRET").ToList,
+                                                                         cuenta.IDENUMERACION, "1", #3/25/2099#, #3/28/2099#, dir)
+                Dim t = InformesCombinacion.CombinacionTests.Texto(File.ReadAllBytes(Path.Combine(dir, "P" & n & "NOMINA " & n & ".pdf")))
+                Assert.Contains("APORTACIONES A FORMACIONES POLÍTICAS", t)
+                Assert.Contains("D" & n & " " & persona.APELLIDOSNOMBRE & " " & (25.5D).ToString("N2"), t)
+                Assert.Contains("ES7921000813610123456789", t)
+                Directory.Delete(dir, True)
+                tx.Rollback()
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace
