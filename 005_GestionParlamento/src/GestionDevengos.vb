@@ -23,6 +23,17 @@ Public Module GestionDevengos
         Return Perceptor
     End Function
 
+    ''' <summary>
+    ''' Looks up the key (CLAVDEV) and subkey (SUBCLAVDEV; none when empty) of every row of the view before an import
+    ''' adds any payee: ObtienePerceptor saves a new payee at once, so an unknown code met later in the loop would leave
+    ''' the payees of the rows before it stored. First throws on an unknown code, as the loop's own lookups do.
+    ''' </summary>
+    Private Sub BuscaClaves(bd As parlamentoEntities, filas As DataRowCollection)
+        For Each codigo In (From f As DataRow In filas From c In {"CLAVDEV." & CStr(f("CLAVE")), "SUBCLAVDEV." & CStr(f("SUBCLAVE"))} Where c <> "SUBCLAVDEV." Select c).Distinct.ToList
+            bd.ENUMERACIONES.First(Function(x) x.CODIGO = codigo)
+        Next
+    End Sub
+
     ''' <summary>ucDevengos action 1: imports the Sicalwin view (CONF.SICALWIN-NV over CONF.SICALWIN-CS); imported accruals are marked reviewed today.</summary>
     Public Sub ImportaSicalwinDevengos(bd As parlamentoEntities, ByRef vNumPerceptoresInc As Integer, ByRef vNumDevengosInc As Integer)
         ' First throws when the code is missing. The caller's catch shows the error.
@@ -34,6 +45,7 @@ Public Module GestionDevengos
         Dim da As New OracleDataAdapter("Select * FROM " & vConfNV, con)
 
         da.Fill(ds, "Datos190")
+        BuscaClaves(bd, ds.Tables(0).Rows)
 
         For Each dr In ds.Tables(0).Rows
             ' CStr, CInt, CDbl and CDate throw on a null column. That stops the import
@@ -55,17 +67,16 @@ Public Module GestionDevengos
 
             Dim vPerceptor As PERCEPTORES = ObtienePerceptor(bd, vNIF, vNombre, vNumPerceptoresInc)
             ' A row counts as already imported only when this recipient has a payment
-            ' with the same base, key, subkey, withheld amount and date. Any
+            ' with the same base, key, subkey (no subkey matching no subkey), withheld amount and date. Any
             ' difference adds a new payment.
             If Not vPerceptor.DEVENGOS.Any(Function(x) x.PERCEPCIONESINTEGRAS = vBase AndAlso
                                                x.IDCLAVE.HasValue AndAlso x.CLAVE.CODIGO = "CLAVDEV." & vClave AndAlso
-                                               x.IDSUBCLAVE.HasValue AndAlso x.SUBCLAVE.CODIGO = "SUBCLAVDEV." & vSubclave AndAlso
+                                               If(vSubclave = "", Not x.IDSUBCLAVE.HasValue, x.IDSUBCLAVE.HasValue AndAlso x.SUBCLAVE.CODIGO = "SUBCLAVDEV." & vSubclave) AndAlso
                                                x.RETENCIONES = vCuota AndAlso
                                                x.FECHA = vFecha) Then
                 Dim vDevengo = New DEVENGOS
                 vDevengo.FECHA = vFecha
-                ' Throws when the key has no matching enumeration, which aborts the
-                ' whole import.
+                ' The key has a matching enumeration: BuscaClaves looked it up before the loop.
                 vDevengo.IDCLAVE = (From c In bd.ENUMERACIONES Where c.CODIGO = "CLAVDEV." & vClave).First.IDENUMERACION
                 ' An empty subkey leaves IDSUBCLAVE unset.
                 If vSubclave <> "" Then
@@ -106,6 +117,7 @@ Public Module GestionDevengos
         ' The table name comes from the setting as stored.
         adpCargo = New OracleDataAdapter("Select * FROM " & tabla, cn)
         adpCargo.Fill(dsCore, "Datos190")
+        BuscaClaves(bd, dsCore.Tables(0).Rows)
         For Each fila In dsCore.Tables(0).Rows
             ' Direct casts from the row, so a DBNull in any of these columns throws
             ' and ends the whole import.
@@ -126,13 +138,11 @@ Public Module GestionDevengos
             Dim Perceptor As bdParlamento.PERCEPTORES = ObtienePerceptor(bd, nif, nombre, contPerceptor)
 
             ' A payment counts as already recorded only when base, retention, date,
-            ' key code and subkey code all match an existing one.
-            If Not Perceptor.DEVENGOS.Any(Function(x) x.PERCEPCIONESINTEGRAS = base AndAlso x.CLAVE.CODIGO = "CLAVDEV." & clave AndAlso x.IDSUBCLAVE IsNot Nothing AndAlso x.SUBCLAVE.CODIGO = "SUBCLAVDEV." & subclave AndAlso x.RETENCIONES = cuota AndAlso x.FECHA = fecha) Then
+            ' key code and subkey code (or no subkey on both) all match an existing one.
+            If Not Perceptor.DEVENGOS.Any(Function(x) x.PERCEPCIONESINTEGRAS = base AndAlso x.CLAVE.CODIGO = "CLAVDEV." & clave AndAlso If(subclave = "", x.IDSUBCLAVE Is Nothing, x.IDSUBCLAVE IsNot Nothing AndAlso x.SUBCLAVE.CODIGO = "SUBCLAVDEV." & subclave) AndAlso x.RETENCIONES = cuota AndAlso x.FECHA = fecha) Then
                 Dim dev As New bdParlamento.DEVENGOS
                 dev.FECHA = fecha
-                ' First throws if no enumeration has this key code. The catch then
-                ' skips the SaveChanges after the loop, so recipients saved during the
-                ' loop stay and this run's payments are all lost.
+                ' The key code has an enumeration: BuscaClaves looked it up before the loop.
                 dev.IDCLAVE = (From x In bd.ENUMERACIONES Where x.CODIGO = "CLAVDEV." & clave).First.IDENUMERACION
                 ' An empty subkey leaves IDSUBCLAVE unset.
                 If subclave <> "" Then

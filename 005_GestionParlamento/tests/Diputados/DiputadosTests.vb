@@ -23,7 +23,7 @@ Namespace Diputados
         End Function
 
         ''' <summary>Empties the Sicalwin view and fills it with rows (DNI, NOMBRE, CLAVE, SUBCLAVE, FECHA, BASE, CUOTA).</summary>
-        Private Shared Sub Sicalwin(ParamArray filas As Object()())
+        Friend Shared Sub Sicalwin(ParamArray filas As Object()())
             Dim b = Utilidades.ObtieneCBD()
             Using cn As New MySqlConnection($"Server={b.Servidor};Port={b.Puerto};Uid={b.Usuario};Pwd={b.Contraseña}")
                 cn.Open()
@@ -47,7 +47,7 @@ Namespace Diputados
             End Using
         End Sub
 
-        Private Shared Function Nif() As String
+        Friend Shared Function Nif() As String
             Return "T" & Guid.NewGuid().ToString("N").Substring(0, 8).ToUpper()
         End Function
 
@@ -102,15 +102,17 @@ Namespace Diputados
         End Sub
 
         <Fact>
-        Public Sub UnaClaveSinEnumeracionDetieneLaImportacionSinGuardarDevengos()
-            Dim a = Nif()
-            Sicalwin({a, "SIN CLAVE", "Z", "01", #5/1/2026#, 10D, 1D})
+        Public Sub UnaClaveSinEnumeracionDetieneLaImportacionSinGuardarNada()
+            Dim a = Nif(), b = Nif()
+            ' the key of the later row is unknown: the import stops before it adds any payee, the earlier row's too
+            Sicalwin({a, "CON CLAVE", "L", "01", #5/1/2026#, 10D, 1D},
+                     {b, "SIN CLAVE", "Z", "01", #5/1/2026#, 10D, 1D})
             Using bd = Conexion()
                 Assert.Throws(Of InvalidOperationException)(Sub() GestionDevengos.ImportaSicalwinDevengos(bd, 0, 0))
+                Assert.Throws(Of InvalidOperationException)(Sub() GestionDevengos.ImportaSicalwinPerceptores(bd, 0, 0))
             End Using
             Using bd = Conexion()
-                ' the payee was saved at once; its accrual was not
-                Assert.Empty(bd.PERCEPTORES.Single(Function(x) x.NIFPERCEPTOR = a).DEVENGOS)
+                Assert.False(bd.PERCEPTORES.Any(Function(x) x.NIFPERCEPTOR = a OrElse x.NIFPERCEPTOR = b))
             End Using
         End Sub
 
