@@ -107,6 +107,10 @@ End Class
 
 Partial Public Class BANCOS
     Public Property IDBANCOS As Integer
+    Public Property BIC As String
+    Public Property CODIGO As String
+    Public Property NOMBRE As String
+    Public Property OBSOLETO As Boolean
 End Class
 
 Partial Public Class BLOQUEOS
@@ -250,6 +254,9 @@ End Class
 Partial Public Class CURSOS
     Public Property IDCURSO As Integer
     Public Property DENOMINACION As String
+    Public Property IDSALA As Integer?
+    Public Property MODIMP As Integer?
+    Public Overridable Property SALASTABLE As SALAS
 End Class
 
 Partial Public Class DECLARACIONESDEVENGOS
@@ -446,6 +453,7 @@ End Class
 
 Partial Public Class FIESTAS
     Public Property IDFIESTAS As Integer
+    Public Property DESCRIPCION As String
     Public Property FECHA As Date?
 End Class
 
@@ -1337,7 +1345,9 @@ Partial Public Class RETENCIONJUDICIAL
 End Class
 
 Partial Public Class SALAS
-    Public Property IDSALAS As Integer
+    Public Property IDSALA As Integer
+    Public Property DENOMINACION As String
+    Public Property IDUBICACION As Integer?
 End Class
 
 Partial Public Class SERVICIOS
