@@ -52,21 +52,7 @@ Partial Public Class ucTramoSiltra
     End Sub
 
     Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
-        Dim pstra As PERIODOSSILTRA
-        Dim Tramo As TRAMOSSILTRA
-        If ValorCampoIndice Is Nothing Then
-            Tramo = New bdParlamento.TRAMOSSILTRA
-            ' A null key means a new tranche, attached to the period given to the constructor.
-            ' First() throws if that period row does not exist.
-            pstra = (From ps In bd.PERIODOSSILTRA Where ps.IDPERIODOSILTRA = _idPeriodoSiltra).First()
-            Tramo.PERIODOSSILTRA = pstra
-        Else
-            ' The key must convert to Integer, or the cast throws. First() below throws if no
-            ' tranche has that id.
-            Dim hoh As Integer = ValorCampoIndice
-            Tramo = (From n In bd.TRAMOSSILTRA Where n.IDTRAMOSILTRA = hoh).First
-        End If
-        Return Tramo
+        Return ReglasTramoSiltra.ObtieneTramo(bd, _idPeriodoSiltra, ValorCampoIndice)
     End Function
 
     Sub New(idPeriodoSiltra As Integer)
