@@ -166,6 +166,7 @@ namespace zendaVex
 
             if (DelegadoDiseño != null && Lineas.Count > 0)
             {
+                ContenedorCL.MenuDiseño.IsVisible = true;
                 try
                 {
                     string conf = ""; bool ws = true;
@@ -367,6 +368,14 @@ namespace zendaVex
                         break;
                     case "Ayuda":
                         DelegadoAyuda?.Invoke(this);
+                        break;
+                    case "GuardarDiseño":
+                    case "EliminarDiseño":
+                        ReglasDiseño.Ejecuta(Nombre, ContenedorCL.ObtieneDiseñoActual, (o, d) =>
+                        {
+                            string c = ""; bool ws = true;
+                            return DelegadoDiseño(Contexto, o, uc.GetType().ToString(), ref c, ref ws, d);
+                        });
                         break;
                 }
             }

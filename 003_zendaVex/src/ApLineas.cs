@@ -50,6 +50,7 @@ namespace zendaVex
         public SelectionHelper<int> ElementosSeleccionados { get; } = new SelectionHelper<int>();
         private ErrorNoControlado DelegadoErrorNoControlado;
         private ApCabLin.Ayuda DelegadoAyuda;
+        private ApCabLin.Diseño DelegadoDiseño;
         private tsGridControl rejilla;
         private GridColumn columnaSeleccion;
 
@@ -107,6 +108,8 @@ namespace zendaVex
 
             if (FuncionDiseño != null && rejilla != null)
             {
+                DelegadoDiseño = FuncionDiseño;
+                ContenedorL.MenuDiseño.IsVisible = true;
                 try
                 {
                     string conf = ""; bool ws = true;
@@ -206,6 +209,14 @@ namespace zendaVex
                     case "Invertir": Invertir(); break;
                     case "Exportar": tsUserControl.Exporta(rejilla); break;
                     case "Ayuda": DelegadoAyuda?.Invoke(this); break;
+                    case "GuardarDiseño":
+                    case "EliminarDiseño":
+                        ReglasDiseño.Ejecuta(Nombre, ContenedorL.ObtieneDiseñoActual, (o, d) =>
+                        {
+                            string c = ""; bool ws = true;
+                            return DelegadoDiseño(Contexto, o, uc.GetType().ToString(), ref c, ref ws, d);
+                        });
+                        break;
                     case "Acciones":
                         if (ContenedorL.beAcciones.EditValue != null)
                             EjecutarAccion?.Invoke(sender, e, Conversions.ToInteger(ContenedorL.beAcciones.EditValue));

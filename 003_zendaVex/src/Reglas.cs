@@ -77,6 +77,29 @@ namespace zendaVex
         }
     }
 
+    /// <summary>The Diseño menu of the toolbar (f.MenuDiseño: "GuardarDiseño", "EliminarDiseño").</summary>
+    public static class ReglasDiseño
+    {
+        /// <summary>
+        /// Runs the item Orden through the screen's Diseño delegate (Llamada, given the operation and the layouts to keep):
+        /// "GuardarDiseño" hands it the current layouts as the load reads them back (Unicode XML of DiseñoRejillas),
+        /// "EliminarDiseño" none.
+        /// </summary>
+        public static void Ejecuta(string Orden, Func<DiseñoRejillas> Actual, Func<OperacionDiseñoEnum, byte[], byte[]> Llamada)
+        {
+            if (Orden == "EliminarDiseño")
+            {
+                Llamada(OperacionDiseñoEnum.Eliminar, null);
+                return;
+            }
+            using (var w = new System.IO.StringWriter())
+            {
+                new System.Xml.Serialization.XmlSerializer(typeof(DiseñoRejillas)).Serialize(w, Actual());
+                Llamada(OperacionDiseñoEnum.Guardar, System.Text.Encoding.Unicode.GetBytes(w.ToString()));
+            }
+        }
+    }
+
     /// <summary>Handler of a "before" event: sets Cancelar or adds messages to MensajesError.</summary>
     public delegate void AntesOperacion(ref bool Cancelar, ref Hashtable MensajesError);
 

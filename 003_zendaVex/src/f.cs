@@ -12,7 +12,8 @@ namespace zendaVex
     internal interface IAnfitrion
     {
         /// <summary>A toolbar button: "Nuevo", "Guardar", "GuardarYBuscar", "Buscar", "Actualizar",
-        /// "Eliminar", "ImprimirPlantilla", "Exportar", "Ayuda", "Acciones", "Seleccionar", "Invertir".</summary>
+        /// "Eliminar", "ImprimirPlantilla", "Exportar", "Ayuda", "Acciones", "Seleccionar", "Invertir";
+        /// or an item of the Diseño menu: "GuardarDiseño", "EliminarDiseño" (ReglasDiseño).</summary>
         void Boton(string Nombre, object sender, ItemClickEventArgs e);
         /// <summary>Reload after another tab saved.</summary>
         void Refrescar();
@@ -39,6 +40,7 @@ namespace zendaVex
         public ComboBoxEditSettings cbAcciones, cbPlantillaAImprimir;
         public BarStaticItem siEstado;
         public BarSubItem MenuDiseño;
+        public BarButtonItem btGuardarDiseño, btEliminarDiseño;
         public Grid contenido;
         public ListBox lpMensajes;
 
@@ -76,6 +78,8 @@ namespace zendaVex
             btImprimirPlantilla = Boton("btImprimirPlantilla", "Imprimir (F7)", "ImprimirPlantilla");
             MenuDiseño = new BarSubItem { Name = "MenuDiseño", Content = "Diseño" };
             Agrega(MenuDiseño);
+            btGuardarDiseño = Boton("btGuardarDiseño", "Guardar diseño", "GuardarDiseño", MenuDiseño.ItemLinks);
+            btEliminarDiseño = Boton("btEliminarDiseño", "Eliminar diseño", "EliminarDiseño", MenuDiseño.ItemLinks);
             btAyuda = Boton("btAyuda", "Ayuda", "Ayuda");
             siEstado = new BarStaticItem { Name = "siEstado", Content = "" };
             Agrega(siEstado);
@@ -90,18 +94,19 @@ namespace zendaVex
             Content = BarraBotones;
         }
 
-        private BarButtonItem Boton(string Nombre, string Texto, string Orden)
+        private BarButtonItem Boton(string Nombre, string Texto, string Orden, BarItemLinkCollection Enlaces = null)
         {
             var b = new BarButtonItem { Name = Nombre, Content = Texto };
             b.ItemClick += (s, e) => Anfitrion.Boton(Orden, s, e);
-            Agrega(b);
+            Agrega(b, Enlaces);
             return b;
         }
 
-        private void Agrega(BarItem Item)
+        /// <summary>Adds the item to the toolbar, its link to the main bar or to Enlaces (a sub-menu's).</summary>
+        private void Agrega(BarItem Item, BarItemLinkCollection Enlaces = null)
         {
             BarraBotones.Items.Add(Item);
-            BarraPrincipal.ItemLinks.Add(new BarItemLink { BarItemName = Item.Name, Name = "il" + Item.Name.Substring(2) });
+            (Enlaces ?? BarraPrincipal.ItemLinks).Add(new BarItemLink { BarItemName = Item.Name, Name = "il" + Item.Name.Substring(2) });
         }
 
         public void btGuardarYBuscar_ItemClick(object sender, ItemClickEventArgs e) { Anfitrion.Boton("GuardarYBuscar", sender, e); }

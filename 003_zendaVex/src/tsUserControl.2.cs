@@ -206,6 +206,14 @@ namespace zendaVex
                     case "Ayuda":
                         DelegadoAyuda?.Invoke(this);
                         break;
+                    case "GuardarDiseño":
+                    case "EliminarDiseño":
+                        ReglasDiseño.Ejecuta(Nombre, _ContenedorAplicacion.ObtieneDiseñoActual, (o, d) =>
+                        {
+                            string c = ""; bool ws = true;
+                            return DelegadoDiseño(Contexto, o, this.GetType().ToString(), ref c, ref ws, d);
+                        });
+                        break;
                 }
             }
             catch (Exception ex)

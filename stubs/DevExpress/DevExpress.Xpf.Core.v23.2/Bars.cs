@@ -1,7 +1,7 @@
 // Stand-ins for DevExpress.Xpf.Bars (v23.2) as the program uses it: BarManager, Bar, BarDockInfo,
 // ToolBarControl, the bar items (BarItem, BarButtonItem, BarCheckItem, BarEditItem, BarStaticItem,
 // BarSubItem), their links and ItemClickEventArgs. BarManager and ToolBarControl show their items
-// as plain WPF buttons; clicking one raises the item's ItemClick.
+// as plain WPF buttons; clicking one raises the item's ItemClick (a BarSubItem's opens its links as a menu).
 using System;
 using System.Collections.ObjectModel;
 using System.Collections.Specialized;
@@ -158,16 +158,16 @@ namespace DevExpress.Xpf.Bars
         public static void Fill(Panel panel, BarItemCollection items, BarItemLinkCollection links, BarItemCollection named)
         {
             panel.Children.Clear();
-            foreach (var item in items) panel.Children.Add(ButtonFor(item, null));
+            foreach (var item in items) panel.Children.Add(ButtonFor(item, null, named));
             foreach (var link in links)
             {
                 var l = link as BarItemLink;
                 var item = l?.Item ?? (l?.BarItemName == null ? null : named?.FirstOrDefault(i => i.Name == l.BarItemName));
-                if (item != null) panel.Children.Add(ButtonFor(item, link));
+                if (item != null) panel.Children.Add(ButtonFor(item, link, named));
             }
         }
 
-        private static FrameworkElement ButtonFor(BarItem item, BarItemLinkBase link)
+        private static FrameworkElement ButtonFor(BarItem item, BarItemLinkBase link, BarItemCollection named)
         {
             FrameworkElement fe;
             if (item is BarStaticItem)
@@ -176,6 +176,7 @@ namespace DevExpress.Xpf.Bars
             {
                 var b = new Button { Margin = new Thickness(1) };
                 b.Click += (s, e) => item.PerformClick(link);
+                if (item is BarSubItem sub) b.Click += (s, e) => Desplegable(b, sub, named);
                 fe = b;
             }
             fe.SetBinding(ContentControl.ContentProperty, new Binding("Content") { Source = item });
@@ -186,6 +187,21 @@ namespace DevExpress.Xpf.Bars
             fe.SetBinding(UIElement.VisibilityProperty, vis);
             fe.SetBinding(FrameworkElement.ToolTipProperty, new Binding("Hint") { Source = item });
             return fe;
+        }
+
+        /// <summary>A sub-menu's visible items (its links, by item or by name) as a drop-down under its button.</summary>
+        private static void Desplegable(Button b, BarSubItem sub, BarItemCollection named)
+        {
+            var menu = new ContextMenu { PlacementTarget = b, Placement = System.Windows.Controls.Primitives.PlacementMode.Bottom };
+            foreach (var l in sub.ItemLinks.OfType<BarItemLink>())
+            {
+                var item = l.Item ?? named?.FirstOrDefault(i => i.Name == l.BarItemName);
+                if (item == null || !item.IsVisible || !l.IsVisible) continue;
+                var mi = new MenuItem { Header = item.Content, IsEnabled = item.IsEnabled };
+                mi.Click += (s, e) => item.PerformClick(l);
+                menu.Items.Add(mi);
+            }
+            menu.IsOpen = true;
         }
 
         private sealed class VisibleConverter : IMultiValueConverter
