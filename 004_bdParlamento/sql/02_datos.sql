@@ -1,9 +1,9 @@
--- Rows the program reads by code: the administrator's group and user ("Ramiro" has every right),
+-- Rows the program reads by code: the administrator's group and user (its rights come from its group's authorisations),
 -- the permission codes AP.* with the group's authorisations, the mail accounts, and the enumeration
 -- groups and codes the program looks up by name (values it reads are left empty unless needed here).
 
 INSERT INTO GRUPOSUSUARIOS (IDGRUPO) VALUES (1);
-INSERT INTO USUARIOS (IDUSUARIO, USUARIO, NOMBRE, IDGRUPO) VALUES (1, 'Ramiro', 'ADMINISTRADOR', 1);
+INSERT INTO USUARIOS (IDUSUARIO, USUARIO, NOMBRE, IDGRUPO) VALUES (1, 'administrador', 'ADMINISTRADOR', 1);
 
 INSERT INTO PERMISOS (IDPERMISO, CODIGOPERMISO) VALUES
 (1, 'AP.ADMINISTRATIVOS'),

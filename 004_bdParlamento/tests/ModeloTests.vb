@@ -68,10 +68,12 @@ Public Class ModeloTests
         Using bd = Conexion()
             Dim permiso = bd.PERMISOS.First(Function(x) x.CODIGOPERMISO = "AP.NOMINA")
             Dim usuario As New USUARIOS With {.USUARIO = "consulta", .IDGRUPO = 2}
-            bd.USUARIOS.AddObject(usuario)
+            ' the account the rule names (the seed's administrator has a name of its own), in a group without those rights
+            Dim jefe As New USUARIOS With {.USUARIO = "Ramiro", .IDGRUPO = 2}
+            bd.USUARIOS.AddObject(usuario) : bd.USUARIOS.AddObject(jefe)
             bd.AUTORIZACIONESGRUPOS.AddObject(New AUTORIZACIONESGRUPOS With {.IDGRUPO = 2, .PERMISOS = permiso, .PERMITIRCONSULTAS = True, .PERMITIRIMPRESIONES = True})
             bd.SaveChanges()
-            Dim administrador = ModuloGeneracionInformacion.ObtienePermisos(bd, "AP.NOMINA", bd.USUARIOS.First(Function(x) x.USUARIO = "Ramiro").IDUSUARIO)
+            Dim administrador = ModuloGeneracionInformacion.ObtienePermisos(bd, "AP.NOMINA", jefe.IDUSUARIO)
             Assert.True(administrador.Modificar AndAlso administrador.Eliminar AndAlso administrador.Otros)
             Dim grupo = ModuloGeneracionInformacion.ObtienePermisos(bd, "AP.NOMINA", usuario.IDUSUARIO)
             Assert.True(grupo.Consultar AndAlso grupo.Exportar)

@@ -25,7 +25,7 @@ Public Class InicioTests
 
             Dim menu = GestionParlamento.Inicio.ObtieneMenu(bd, g.IDGRUPO)
             Assert.Equal({"ucPersonas tarjetas", "ucPersonas controlhorario"}, menu.Select(Function(m) m.APLICACION & " " & m.PARAMETROS))
-            Assert.Equal("Ramiro", GestionParlamento.Inicio.ObtieneUsuario(bd, "RAMIRO").USUARIO)
+            Assert.Equal("administrador", GestionParlamento.Inicio.ObtieneUsuario(bd, "ADMINISTRADOR").USUARIO)
             Assert.Null(GestionParlamento.Inicio.ObtieneUsuario(bd, "nadie"))
         End Using
     End Sub
