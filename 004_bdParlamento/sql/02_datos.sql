@@ -1,9 +1,9 @@
--- Rows the program reads by code: the administrator's group and user ("Ramiro" has every right),
+-- Rows the program reads by code: the administrator's group and user (its rights come from its group's authorisations),
 -- the permission codes AP.* with the group's authorisations, the mail accounts, and the enumeration
 -- groups and codes the program looks up by name (values it reads are left empty unless needed here).
 
 INSERT INTO GRUPOSUSUARIOS (IDGRUPO) VALUES (1);
-INSERT INTO USUARIOS (IDUSUARIO, USUARIO, NOMBRE, IDGRUPO) VALUES (1, 'Ramiro', 'ADMINISTRADOR', 1);
+INSERT INTO USUARIOS (IDUSUARIO, USUARIO, NOMBRE, IDGRUPO) VALUES (1, 'administrador', 'ADMINISTRADOR', 1);
 
 INSERT INTO PERMISOS (IDPERMISO, CODIGOPERMISO) VALUES
 (1, 'AP.ADMINISTRATIVOS'),
@@ -221,7 +221,6 @@ INSERT INTO MENUS (GRUPO, DESCRIPCION, APLICACION, PARAMETROS, ORDEN) VALUES
 ('MANTENIMIENTO', 'VALORES DE NÓMINA', 'ucValoresNomina', NULL, 105),
 ('MANTENIMIENTO', 'CONCEPTOS GENERALES', 'ucConceptosGenerales', NULL, 110),
 ('MANTENIMIENTO', 'TRAMOS', 'ucTramos', NULL, 115),
-('MANTENIMIENTO', 'TRAMOS SILTRA', 'uctramosiltra', NULL, 120),
 ('MANTENIMIENTO', 'CUENTAS DE COTIZACIÓN PATRONAL', 'ucCuentasCotizacionPatronal', NULL, 125),
 ('MANTENIMIENTO', 'CONTRATOS', 'ucContratos', NULL, 130),
 ('MANTENIMIENTO', 'BANCOS', 'ucBancos', NULL, 135),
