@@ -25,7 +25,8 @@ Partial Public Class ListadosParlamento
     ''' The absentees between FechaInicio and FechaFin (both days included), by department (in order of
     ''' name) and person (in order of name; every person of lp is listed, with or without absences). A
     ''' person is absent on a working day (not Saturday, Sunday or a FIESTAS date) within the person's
-    ''' hire and leave dates that has no punch (PICADAS) and no attendance record (ASISTENCIAS) covering it.
+    ''' hire and leave dates that has no punch (PICADAS) and no attendance record (ASISTENCIAS) covering it: the record's
+    ''' FECHAOCURRENCIA to FECHAOCURRENCIAFIN (its one day when that is empty), the dates the program gives the records.
     ''' </summary>
     Public Shared Function ObtieneAusenciasEF(bd As parlamentoEntities, lp As List(Of PERSONAS), FechaInicio As Date, FechaFin As Date) As List(Of AusenciasDepartamento)
         Dim desde = FechaInicio.Date, hasta = FechaFin.Date
@@ -40,7 +41,7 @@ Partial Public Class ListadosParlamento
                     If dia.DayOfWeek = DayOfWeek.Saturday OrElse dia.DayOfWeek = DayOfWeek.Sunday OrElse fiestas.Contains(dia) Then Continue For
                     If (p.FECHAALTA.HasValue AndAlso p.FECHAALTA.Value.Date > dia) OrElse (p.FECHABAJA.HasValue AndAlso p.FECHABAJA.Value.Date < dia) Then Continue For
                     If p.PICADAS.Any(Function(x) x.HORA.HasValue AndAlso x.HORA.Value.Date = dia) Then Continue For
-                    If p.ASISTENCIAS.Any(Function(x) x.FECHAINICIO.Date <= dia AndAlso (Not x.FECHAFIN.HasValue OrElse x.FECHAFIN.Value.Date >= dia)) Then Continue For
+                    If p.ASISTENCIAS.Any(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= dia AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= dia) Then Continue For
                     per.LisAusencias.Add(New Ausencia With {.Fecha = dia, .Motivo = "AUSENTE"})
                 Next
                 dep.LisPerAuse.Add(per)

@@ -205,12 +205,12 @@ Public Class ListadosParlamento
                                                 leCFAU.ToList.Sum(Function(y) y.HORASTRABAJADASMAÑANA_D) + _
                                                 leCFAU.ToList.Sum(Function(y) y.HORASTRABAJADASTARDE_D)).Value))
 
-                tVac.LibreAlfabetico7 = tsCfau.Hours.ToString.PadLeft(2, "0") & ":" & tsCfau.Minutes.ToString.PadLeft(2, "0")
-                tVac.LibreAlfabetico8 = vHORASDefault.Hours.ToString.PadLeft(2, "0") & ":" & vHORASDefault.Minutes.ToString.PadLeft(2, "0")
+                tVac.LibreAlfabetico7 = Fix(tsCfau.TotalHours).ToString.PadLeft(2, "0") & ":" & tsCfau.Minutes.ToString.PadLeft(2, "0")
+                tVac.LibreAlfabetico8 = Fix(vHORASDefault.TotalHours).ToString.PadLeft(2, "0") & ":" & vHORASDefault.Minutes.ToString.PadLeft(2, "0")
 
 
                 Dim vrHORAS = New TimeSpan(vHORASDefault.Ticks - tsCfau.Ticks)
-                tVac.LibreAlfabetico9 = vrHORAS.Hours.ToString.PadLeft(2, "0") & ":" & vrHORAS.Minutes.ToString.PadLeft(2, "0")
+                tVac.LibreAlfabetico9 = Fix(vrHORAS.TotalHours).ToString.PadLeft(2, "0") & ":" & vrHORAS.Minutes.ToString.PadLeft(2, "0")
                 lePer.Add(tVac)
 #End Region
             Next
