@@ -495,6 +495,27 @@ INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) SELECT 'COMPARADOR', 'CO
 
 
 -- Issue 25: rows the jobs of issue 25 read by code.
+-- The state ucAsistencia logs on every save (J75).
+INSERT INTO TIPOSESTADOSASISTENCIA (ESTADO) VALUES ('ACEPTADA');
+-- The punches listing that ucPicadasEF opens from the menu (J78): GeneraXHTMLPicadasEF's blocks, per person a table
+-- (LISTHOR: $001 class of every table but the first, $002 period, $003 time made) headed by the department (CABEDEPA)
+-- and the person (CABENOMB: name, NIF), a line per day (CABEFECH) and per punch (DATOSHOR: $002 punched, $003 counted,
+-- $005 expected, $006 worked, $011 afternoon, $009 difference, $010 absence, $007 bonus, $008 extra, $013 courses,
+-- $014 recoverable, $004 incidence; $100-$102 classes) and the totals (DATOSTOT).
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('LISTADO DE PICADAS', 'PICADAS.html',
+'<!DOCTYPE html>
+<html><head><meta charset="utf-8" /><title>LISTADO DE PICADAS</title>
+<style>body{font-family:Arial,sans-serif;font-size:9pt} table{border-collapse:collapse;width:100%;margin-bottom:12pt} table.tablaNoPrimera{page-break-before:always} th,td{border:1px solid #999;padding:1pt 3pt} .rojo{color:#c00000} .verde{background:#c6efce}</style>
+</head><body>
+<!--BLOQUE LISTHOR--><table class="$001"><tr><th colspan="13">LISTADO DE PICADAS DEL $002 (generado el $003)</th></tr><!--FIN LISTHOR-->
+<!--BLOQUE CABEDEPA--><tr><th colspan="13">$001</th></tr><!--FIN CABEDEPA-->
+<!--BLOQUE CABENOMB--><tr><th colspan="13">$001 - $002</th></tr>
+<tr><th>Fecha</th><th>Picada</th><th>Computada</th><th>Jornada</th><th>Trabajado</th><th>Tarde</th><th>Diferencia</th><th>Ausencia</th><th>Bonificadas</th><th>Extra</th><th>Cursos</th><th>Recuperables</th><th>Incidencia</th></tr><!--FIN CABENOMB-->
+<!--BLOQUE CABEFECH--><tr><td colspan="13"><b>$001</b></td></tr><!--FIN CABEFECH-->
+<!--BLOQUE DATOSHOR--><tr class="$100"><td>$001</td><td>$002</td><td>$003</td><td>$005</td><td>$006</td><td>$011</td><td>$009</td><td>$010</td><td class="$101">$007</td><td class="$102">$008</td><td>$013</td><td>$014</td><td>$004</td></tr><!--FIN DATOSHOR-->
+<!--BLOQUE DATOSTOT--><tr class="$100"><td colspan="3"><b>TOTALES</b></td><td>$001</td><td>$002</td><td>$007</td><td>SALDO $005</td><td>$006</td><td class="$101">$003</td><td class="$102">$004</td><td>$009</td><td>$010</td><td></td></tr></table><!--FIN DATOSTOT-->
+</body></html>');
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('PICADAS', 'LISTADO DE PICADAS ENTRE FECHAS', LAST_INSERT_ID());
 
 
 -- Issue 26: rows the jobs of issue 26 read by code.

@@ -55,7 +55,7 @@ Partial Public Class ASISTENCIAS
     Public Property HORAINICIOTARDEEXTRA_D As Decimal?
     Public Property HORAINICIOTARDE_D As Decimal?
     Public Property HORASCOMPENSACION_D As Decimal?
-    Public Property HORASDURACION As Decimal?
+    Public Property HORASDURACION As Boolean
     Public Property HORASTRABAJADASMAÑANA As TimeSpan?
     Public Property HORASTRABAJADASMAÑANAEXTRA_D As Decimal?
     Public Property HORASTRABAJADASMAÑANASTRING As String

@@ -96,4 +96,33 @@ Public Module RegistrosControlHorario
         End If
     End Function
 
+    ''' <summary>
+    ''' ucPicadasEF opened from the menu (J78), where no caller hands it persons: every person listable for the schedule
+    ''' who had not left before FechaInicio (as GeneraXHTMLPicadasEF heads a person) and has what the listing reads of
+    ''' each, a department (CABEDEPA) and a schedule (DATOSTOT), by department and name.
+    ''' </summary>
+    Public Function PersonasListadoPicadas(bd As parlamentoEntities, FechaInicio As Date) As List(Of PERSONAS)
+        Return (From x In bd.PERSONAS Where x.LISTABLEPARAELHORARIO AndAlso x.IDDEPARTAMENTO IsNot Nothing AndAlso x.HORARIOSPERSONAS.Any() AndAlso
+                                            (x.FECHABAJA Is Nothing OrElse x.FECHABAJA >= FechaInicio)
+                Order By x.ENUMERACIONES6.DESCRIPCION, x.APELLIDOSNOMBRE).ToList
+    End Function
+
+    ''' <summary>
+    ''' ucAsistencia after a save (J75): the record is logged as "ACEPTADA" by the session's user. Moved here from
+    ''' ucAsistencia.apCL_DespuesGuardar so that it runs without WPF; the state goes to IDTIPOESTADOASISTENCIA, the
+    ''' column the screen's states grid shows.
+    ''' </summary>
+    Public Sub AñadeEstadoAceptada(bd As parlamentoEntities, ra As ASISTENCIAS)
+        ' First throws if no "ACEPTADA" state exists, and then no status is logged.
+        Dim cSA As Integer = (From x In bd.TIPOSESTADOSASISTENCIA Where x.ESTADO = "ACEPTADA").First.IDTIPOESTADOASISTENCIA
+        Dim nea As New bdParlamento.ESTADOSASISTENCIA
+        ' Every save adds another status row, so repeated saves log several accepted entries.
+        ra.ESTADOSASISTENCIA.Add(nea)
+        nea.FECHAHORA = Now()
+        nea.IDTIPOESTADOASISTENCIA = cSA
+        nea.USUARIO = (From x In bd.USUARIOS Where x.IDUSUARIO = bdParlamento.Utilidades.dsc.idUsuario).First.NOMBRE
+        ' A second save is needed because the status row is created after the main save.
+        bd.SaveChanges()
+    End Sub
+
 End Module

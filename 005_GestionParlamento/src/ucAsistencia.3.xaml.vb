@@ -109,15 +109,6 @@ Partial Public Class ucAsistencia
     Private Sub apCL_DespuesGuardar(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, Cancelar As Boolean) Handles apCL.DespuesGuardar
         ' The bound record comes from the DataContext, not from the class field of the same name.
         Dim ra As bdParlamento.ASISTENCIAS = apCL.DataContext
-        ' First throws if no "ACEPTADA" state exists, and then no status is logged.
-        Dim cSA As Integer = (From x In bd.TIPOSESTADOSASISTENCIA Where x.ESTADO = "ACEPTADA").First.IDTIPOESTADOASISTENCIA
-        Dim nea As New bdParlamento.ESTADOSASISTENCIA
-        ' Every save adds another status row, so repeated saves log several accepted entries.
-        ra.ESTADOSASISTENCIA.Add(nea)
-        nea.FECHAHORA = Now()
-        nea.IDESTADO = cSA
-        nea.USUARIO = (From x In bd.USUARIOS Where x.IDUSUARIO = bdParlamento.Utilidades.dsc.idUsuario).First.NOMBRE
-        ' A second save is needed because the status row is created after the main save.
-        bd.SaveChanges()
+        RegistrosControlHorario.AñadeEstadoAceptada(bd, ra)
     End Sub
 End Class

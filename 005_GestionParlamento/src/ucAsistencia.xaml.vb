@@ -14,8 +14,6 @@ Partial Public Class ucAsistencia
     Private bd As parlamentoEntities
     Friend IDPERSONA As Integer?
     Dim ra As ASISTENCIAS
-    Friend WithEvents hlAdjunto As System.Windows.Documents.Hyperlink
-    Friend WithEvents DXTabPersonal As DevExpress.Xpf.Core.DXTabControl
 
 #Region "ApCabLin"
     Private Sub ucpersona_ValidarControl(ByVal sender As Object, ByVal e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl

@@ -115,11 +115,13 @@ Public Class ucPicadasEF
                         Throw New Exception("Para Actualizar datos Horas Mes debe ser inicio y fin de mes")
                     End If
 
-                    Dim glp As New GeneraXHTMLPicadasEF(pl)
+                    ' Opened from the menu, nobody hands the screen a template or persons: it takes the
+                    ' punches template PICADAS and the persons of RegistrosControlHorario.PersonasListadoPicadas.
+                    Dim glp As New GeneraXHTMLPicadasEF(If(pl, bd.PLANTILLAS.First(Function(x) x.CODIGO = "PICADAS")))
                     ' Each run writes to a new random .html file, which is opened with the program
                     ' associated to that extension.
                     Dim fich As String = norbeno.Utilidades.ObtieneFicheroAleatorio("html")
-                    glp.Generar(bd, FechaInicial, FechaFinal, ActualizarMes, lp, fich, False, False)
+                    glp.Generar(bd, FechaInicial, FechaFinal, ActualizarMes, If(lp, RegistrosControlHorario.PersonasListadoPicadas(bd, FechaInicial.Value)), fich, False, False)
                     Process.Start(fich)
 
                     ' The tab closes only after the report is generated and opened. On any failure
