@@ -65,4 +65,24 @@ Partial Public Class Comun
         Return n
     End Function
 
+    ''' <summary>
+    ''' "COPIAR HORARIO ENTRE FECHAS" (uchorariopersona Act 1, J74): one copy of the person's schedule assignment Origen
+    ''' (every column but the key) from FechaInicio to FechaFin, unless the person already has that schedule for those
+    ''' dates, as CopiaAsistenciaEntreFechas copies an attendance record. Saves and returns the number of copies.
+    ''' </summary>
+    Public Shared Function CopiaHorarioEntreFechas(bd As parlamentoEntities, Origen As HORARIOSPERSONAS, FechaInicio As Date, FechaFin As Date) As Integer
+        Dim desde As Date = FechaInicio.Date, hasta As Date? = FechaFin.Date
+        If bd.HORARIOSPERSONAS.Any(Function(x) x.IDPERSONA = Origen.IDPERSONA And x.IDHORARIO = Origen.IDHORARIO And x.FECHAINICIO = desde And x.FECHAFIN = hasta) Then Return 0
+        Dim valores = bd.ObjectStateManager.GetObjectStateEntry(Origen).CurrentValues
+        Dim copia As New HORARIOSPERSONAS
+        For i As Integer = 0 To valores.FieldCount - 1
+            If valores.GetName(i) <> "IDHORARIOPERSONA" Then GetType(HORARIOSPERSONAS).GetProperty(valores.GetName(i)).SetValue(copia, If(valores.IsDBNull(i), Nothing, valores(i)))
+        Next
+        copia.FECHAINICIO = desde
+        copia.FECHAFIN = hasta
+        bd.HORARIOSPERSONAS.AddObject(copia)
+        bd.SaveChanges()
+        Return 1
+    End Function
+
 End Class

@@ -141,7 +141,18 @@ Public Class ucHorarioPersona
     Private Sub apCL_EjecutarAccion(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idAccion As Integer) Handles apCL.EjecutarAccion
         Select Case idAccion
             Case 1
-
+                Try
+                    ' The assignment is saved first, then copied to the dates asked for.
+                    If apCL.Guardar(Nothing, Nothing, True, True) Then Exit Sub
+                    Dim w As New dxwGenerarAsistenciaEntreFechas With {.Title = "Copiar horario entre fechas"}
+                    w.tbPregunta.Text = "Copiar el horario de la persona a las fechas"
+                    If w.ShowDialog() = True Then
+                        Dim n As Integer = Comun.CopiaHorarioEntreFechas(bd, apCL.DataContext, w.FechaInicio, w.FechaFin)
+                        DevExpress.Xpf.Core.DXMessageBox.Show(n.ToString & " horarios generados", "Atención")
+                    End If
+                Catch ex As Exception
+                    DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Atención")
+                End Try
         End Select
     End Sub
 
