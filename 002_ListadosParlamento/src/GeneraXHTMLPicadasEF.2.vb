@@ -146,7 +146,7 @@ Partial Public Class GeneraXHTMLPicadasEF
                     ' but not below, and with no open-ended schedule HayHorario ends False and the
                     ' day produces no rows. Horario is not local, so when nothing is found it
                     ' keeps its value from an earlier day or person.
-                    HayHorario = p.HORARIOSPERSONAS.Any(Function(x) x.FECHAINICIO.Date <= Fecha.Date And x.FECHAFIN.Value.Date >= Fecha.Date)
+                    HayHorario = p.HORARIOSPERSONAS.Any(Function(x) x.FECHAINICIO.Date <= Fecha.Date AndAlso x.FECHAFIN.HasValue AndAlso x.FECHAFIN.Value.Date >= Fecha.Date)
                     If Not HayHorario Then
                         HayHorario = p.HORARIOSPERSONAS.Any(Function(x) Not x.FECHAFIN.HasValue)
                         If HayHorario Then Horario = p.HORARIOSPERSONAS.Where(Function(x) Not x.FECHAFIN.HasValue).First
@@ -155,9 +155,9 @@ Partial Public Class GeneraXHTMLPicadasEF
                         If HayHorario Then
                             Horario = p.HORARIOSPERSONAS.Where(Function(x) x.FECHAINICIO.Date <= Fecha.Date And Not (x.FECHAFIN.HasValue)).OrderByDescending(Function(x) x.FECHAFIN).First
                         Else
-                            HayHorario = p.HORARIOSPERSONAS.Any(Function(x) x.FECHAINICIO.Date <= Fecha.Date And x.FECHAFIN.Value.Date > Fecha.Date)
+                            HayHorario = p.HORARIOSPERSONAS.Any(Function(x) x.FECHAINICIO.Date <= Fecha.Date AndAlso x.FECHAFIN.Value.Date > Fecha.Date)
                             If HayHorario Then
-                                Horario = p.HORARIOSPERSONAS.Where(Function(x) x.FECHAINICIO.Date <= Fecha.Date And x.FECHAFIN.Value.Date > Fecha.Date).OrderByDescending(Function(x) x.FECHAFIN).First
+                                Horario = p.HORARIOSPERSONAS.Where(Function(x) x.FECHAINICIO.Date <= Fecha.Date AndAlso x.FECHAFIN.Value.Date > Fecha.Date).OrderByDescending(Function(x) x.FECHAFIN).First
                             End If
                         End If
                     End If

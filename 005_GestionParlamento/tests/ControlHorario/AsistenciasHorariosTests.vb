@@ -38,7 +38,7 @@ Namespace ControlHorarioAsistencias
             bd.HORARIOS.AddObject(h)
             If Not bd.FIESTAS.Any(Function(x) x.FECHA = #4/4/2041#) Then bd.FIESTAS.AddObject(New FIESTAS With {.FECHA = #4/4/2041#})
             bd.SaveChanges()
-            p.HORARIOSPERSONAS.Add(New HORARIOSPERSONAS With {.IDHORARIO = h.IDHORARIO, .FECHAINICIO = #1/1/2041#, .FECHAFIN = #12/31/2041#})
+            p.HORARIOSPERSONAS.Add(New HORARIOSPERSONAS With {.IDHORARIO = h.IDHORARIO, .FECHAINICIO = #1/1/2041#})
             For d = 1 To 30
                 Dim dia = New Date(2041, 4, d)
                 If dia.DayOfWeek = DayOfWeek.Saturday OrElse dia.DayOfWeek = DayOfWeek.Sunday OrElse d = 4 OrElse (d >= 15 AndAlso d <= 19) Then Continue For
