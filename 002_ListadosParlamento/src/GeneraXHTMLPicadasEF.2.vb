@@ -222,10 +222,10 @@ Partial Public Class GeneraXHTMLPicadasEF
                             ' covering it; without one, the day is charged as absent.
                             If PichasNCT.Count = 0 And Not EsSabadoDomingo Then
                                 Dim ha As Boolean
-                                ha = p.ASISTENCIAS.Any(Function(x) x.FECHAINICIO.Date <= Fecha AndAlso (Not x.FECHAFIN.HasValue OrElse x.FECHAFIN.Value.Date >= Fecha))
+                                ha = p.ASISTENCIAS.Any(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= Fecha AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= Fecha)
                                 Maota = "DIA"
                                 If ha Then
-                                    Dim asis = p.ASISTENCIAS.Where(Function(x) x.FECHAINICIO.Date <= Fecha And (Not (x.FECHAFIN.HasValue) OrElse x.FECHAFIN.Value.Date >= Fecha)).ToList
+                                    Dim asis = p.ASISTENCIAS.Where(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= Fecha AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= Fecha).ToList
                                     LeeAsistencias(bd, asis, BloquesPlantilla, p, Fecha, horDia, False, Turno, Numpicha, Numpichatar)
                                 Else
                                     ' Built by hand as dd/MM/yyyy so the text doesn't depend on
@@ -258,8 +258,8 @@ Partial Public Class GeneraXHTMLPicadasEF
                                 ' HORASDURACION and with COMPENSACIONESYDESCUENTOS. Ho decides the
                                 ' absent-morning charge below, the extra accumulation after the
                                 ' punch loop and the final LeeAsistencias call.
-                                Ho = p.ASISTENCIAS.Any(Function(x) x.FECHAINICIO.Date <= Fecha AndAlso (Not x.FECHAFIN.HasValue OrElse x.FECHAFIN.Value.Date >= Fecha) AndAlso x.HORASDURACION)
-                                ac = p.ASISTENCIAS.Any(Function(x) x.FECHAINICIO.Date <= Fecha AndAlso (Not x.FECHAFIN.HasValue OrElse x.FECHAFIN.Value.Date >= Fecha) AndAlso x.COMPENSACIONESYDESCUENTOS)
+                                Ho = p.ASISTENCIAS.Any(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= Fecha AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= Fecha AndAlso x.HORASDURACION)
+                                ac = p.ASISTENCIAS.Any(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= Fecha AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= Fecha AndAlso x.COMPENSACIONESYDESCUENTOS)
                                 Maota = "DIA"
                                 Htratar = HoraCero
                                 Dim NH As Integer = 0
@@ -1003,7 +1003,7 @@ Partial Public Class GeneraXHTMLPicadasEF
                                 ' Compensation records are read after the punches; ForzarLeer
                                 ' tells LeeAsistencias the day had punches.
                                 If Ho = True Then
-                                    Dim aaa = p.ASISTENCIAS.Where(Function(x) x.FECHAINICIO.Date <= Fecha AndAlso (Not x.FECHAFIN.HasValue OrElse x.FECHAFIN.Value >= Fecha) AndAlso x.COMPENSACIONESYDESCUENTOS).ToList
+                                    Dim aaa = p.ASISTENCIAS.Where(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= Fecha AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= Fecha AndAlso x.COMPENSACIONESYDESCUENTOS).ToList
                                     Dim ForzarLeer = False
                                     If PichasNCT.Count > 0 Then ForzarLeer = True
                                     LeeAsistencias(bd, aaa, BloquesPlantilla, p, Fecha, horDia, ForzarLeer, Turno, Numpicha, Numpichatar)

@@ -43,7 +43,7 @@ Namespace ControlHorarioAsistencias
                 Dim dia = New Date(2041, 4, d)
                 If dia.DayOfWeek = DayOfWeek.Saturday OrElse dia.DayOfWeek = DayOfWeek.Sunday OrElse d = 4 OrElse (d >= 15 AndAlso d <= 19) Then Continue For
                 If d >= 8 AndAlso d <= 12 Then
-                    p.ASISTENCIAS.Add(New ASISTENCIAS With {.INCIDENCIASCONTROLHORARIO = vacaciones, .FECHAINICIO = dia, .FECHAFIN = dia,
+                    p.ASISTENCIAS.Add(New ASISTENCIAS With {.INCIDENCIASCONTROLHORARIO = vacaciones,
                                       .FECHAOCURRENCIA = dia, .FECHAOCURRENCIAFIN = dia, .NUMERODEDIAS = 1})
                     Continue For
                 End If
@@ -103,7 +103,7 @@ Namespace ControlHorarioAsistencias
                 Dim dep As New ENUMERACIONES With {.CODIGO = "DEP.ABRIL", .DESCRIPCION = "ZZ DEPARTAMENTO ABRIL"}
                 Dim p = PersonaDeAbril(bd, dep, Incidencia("PRUEBA.VA41", "VACACIONES PRUEBA"))
                 p.ASISTENCIAS.Add(New ASISTENCIAS With {.INCIDENCIASCONTROLHORARIO = Incidencia("PRUEBA.CURSO", "CURSO PRUEBA"),
-                                  .FECHAINICIO = #4/2/2041#, .FECHAFIN = #4/2/2041#, .FECHAOCURRENCIA = #4/2/2041#, .FECHAOCURRENCIAFIN = #4/2/2041#})
+                                  .FECHAOCURRENCIA = #4/2/2041#, .FECHAOCURRENCIAFIN = #4/2/2041#})
                 ' Another of the department, with no punches, and four the listing leaves out
                 Dim otras = {"ANTES", "BAJA", "NOLISTABLE", "SINHORARIO", "SINDEPARTAMENTO"}.Select(Function(n) New PERSONAS With {.NOMBRE = n, .APELLIDOS = "AAA",
                     .LISTABLEPARAELHORARIO = n <> "NOLISTABLE", .ENUMERACIONES6 = If(n = "SINDEPARTAMENTO", Nothing, dep), .FECHABAJA = If(n = "BAJA", #3/31/2041#, CType(Nothing, Date?))}).ToList
@@ -156,7 +156,7 @@ Namespace ControlHorarioAsistencias
                 Assert.Equal(1.5D, copia.FACTORVIESABDOM)
                 Assert.Equal({#1/1/2042#, #6/30/2042#}, {copia.FECHAINICIO, copia.FECHAFIN.Value})
                 Assert.Equal(0, Comun.CopiaHorarioEntreFechas(bd, origen, #1/1/2042#, #6/30/2042#))
-                Assert.Equal(#12/31/2041#, origen.FECHAFIN.Value)
+                Assert.False(origen.FECHAFIN.HasValue)
                 tx.Rollback()
             End Using
         End Sub
