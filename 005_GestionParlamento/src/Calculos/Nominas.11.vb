@@ -172,9 +172,10 @@ Partial Public Class Nominas
                 QuitaDesligados(bdp, nc.NOMINATRABAJADORLINEA, lineasAgrupar)
                 AsignaConceptos(nc, conceptos)
 
-                ' Activity periods for the days of each stretch no other period covers.
+                ' Activity periods for the days of each stretch no other period covers. AñadePeriodoTramoSiltra
+                ' prorates a month's base (30 days) to a period's days: the month pays basemes for diasPuestos days.
                 For Each tramo In puestosMes.puestos
-                    CompletaPeriodosActividad(per, nc, nomina, tramo, basemes, Tmiss, Tmxss, bdp, GrupoTarifa)
+                    CompletaPeriodosActividad(per, nc, nomina, tramo, If(diasPuestos > 0, basemes / diasPuestos * 30, basemes), Tmiss, Tmxss, bdp, GrupoTarifa)
                 Next
 
                 ' Solidarity contribution on what exceeds the maximum base (from 2025).
@@ -187,7 +188,7 @@ Partial Public Class Nominas
                 Next
 
                 ' Worker's contribution and IRPF withholding.
-                Dim cotizacion As Double = AñadeLineaCotizacion(nc, per, conceptos, basemes, Tmiss, Tmxss, cotizacionSolidaria)
+                Dim cotizacion As Double = AñadeLineaCotizacion(nc, per, conceptos, basemes, Tmiss, Tmxss, cotizacionSolidaria, If(puestosMes.puestos.Count > 0, diasPuestos, 30))
                 Dim retencion As Double = AñadeLineasIRPF(nc, conceptos)
 
                 ' Header totals.
@@ -426,13 +427,14 @@ Partial Public Class Nominas
     End Function
 
     ''' <summary>Worker's contribution line "COTIZACION SEGURIDAD SOCIAL" (concept CSS): IMPORTE the
-    ''' base (the month's base within the minimum and maximum bases), CANTIDAD the contract's
+    ''' base (the month's base within the minimum and maximum bases for the Dias of the month the
+    ''' person is at work, as the SILTRA periods prorate them), CANTIDAD the contract's
     ''' common-contingencies worker rate; plus the solidarity share. Returns the total deducted.</summary>
     Private Shared Function AñadeLineaCotizacion(nc As NOMINATRABAJADORCABECERA, per As PERSONAS, conceptos As List(Of CONCEPTOSGENERALES), basemes As Double,
-                                                 Tmiss As Double, Tmxss As Double, solidaria As Double) As Double
+                                                 Tmiss As Double, Tmxss As Double, solidaria As Double, Dias As Double) As Double
         Dim baseCot As Double = basemes
-        If Tmxss > 0 Then baseCot = Math.Min(baseCot, Tmxss)
-        If Tmiss > 0 AndAlso baseCot > 0 Then baseCot = Math.Max(baseCot, Tmiss)
+        If Tmxss > 0 Then baseCot = Math.Min(baseCot, Math.Round(Tmxss / 30 * Dias, 2, MidpointRounding.AwayFromZero))
+        If Tmiss > 0 AndAlso baseCot > 0 Then baseCot = Math.Max(baseCot, Math.Round(Tmiss / 30 * Dias, 2, MidpointRounding.AwayFromZero))
         Dim porcentaje As Double = If(per.CONTRATOS Is Nothing, 0, CDbl(If(per.CONTRATOS.CONTINGENCIASCOMUNESPORCENTAJETRABAJADOR, 0)))
         Dim cuota As Double = Math.Round(baseCot * porcentaje / 100, 2, MidpointRounding.AwayFromZero)
         Dim cg = conceptos.FirstOrDefault(Function(x) x.NOMBRE = "CSS")
