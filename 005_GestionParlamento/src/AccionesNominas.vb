@@ -137,7 +137,9 @@ Public Module AccionesNominas
                     i.IRPFFICHA = True
                     i.AÑONOMINA = nom.AÑO
                     i.MESNOMINA = nom.MES
-                    i.IDCONCEPTONOMINA = IdConcepto
+                    i.IDCONCEPTOSGENERALES = IdConcepto
+                    i.FECHAINICIO = nom.FECHAINICIO
+                    i.FECHAFIN = nom.FECHAFIN
                     ' Every line needs at least three fields; a shorter line throws and
                     ' stops the import. Quantity and amount are converted from text by the
                     ' current culture's rules.
@@ -368,6 +370,11 @@ Public Module AccionesNominas
         'Leo todas las ssTrabajadores de la nómina de cierre
         Dim listaSSTrabajadorCierre As List(Of NOMINATRABAJADORCABECERA) = bd.NOMINATRABAJADORCABECERA.Include("NOMINATRABAJADORLINEA.CONCEPTOSGENERALES").Where(Function(x) x.NOMINAS.IDTIPO = idTipoTipoNominaAdelanto AndAlso x.NOMINAS.MES = numMesDevengoOrigen AndAlso x.NOMINAS.AÑO = numAnyoDevengoOrigen AndAlso x.ESLIQUIDACIONDIPUTADO = False AndAlso x.TOTALSEGURIDADSOCIAL > 0 AndAlso x.PERSONAS.IDMUTUA = idTipoMutualidadSS).ToList
 
+        ' SUMACONCEPTO500IMPORTE is not stored: the band-500 amounts of the month's periods, as the SILTRA file sums them.
+        For Each c In listaSSTrabajador.Concat(listaSSTrabajadorCierre)
+            c.SUMACONCEPTO500IMPORTE = c.PERIODOSSILTRA.Where(AddressOf dto.EsAltaRegularMes).SelectMany(Function(x) x.TRAMOSSILTRA).Where(Function(x) x.TIPOSTRAMOS.CODIGO = "500").Sum(Function(x) x.IMPORTE)
+        Next
+
         Dim listaCierre As List(Of NOMINATRABAJADORCABECERA)
         Dim importeCierre As Double
         Dim importeMensualidad As Double
@@ -391,10 +398,10 @@ Public Module AccionesNominas
                     importeCierre = listaCierre.First.NOMINATRABAJADORLINEA.Where(Function(x) x.CONCEPTOSGENERALES.TIPO = "CM").Sum(Function(x) x.TOTALDEDUCCIONES)
                 End If
 
-                Dim incSS As Boolean = (importeCierre <> importeMensualidad) And listaCierre.Count > 0 And listaCierre.First.TOTALDEVENGADO > 0
-                ' Or does not short-circuit in Visual Basic, so every operand here is
-                ' evaluated, including the ones on listaCierre.First.
-                Dim incConceptos As Boolean = cabE.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Enfermedad")) Or cabE.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Accidente")) Or (listaCierre.First.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Enfermedad"))) Or (cabE.SUMACONCEPTO500IMPORTE <> listaCierre.First.SUMACONCEPTO500IMPORTE) Or (listaCierre.First.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Accidente")))
+                Dim incSS As Boolean = (importeCierre <> importeMensualidad) AndAlso listaCierre.Count > 0 AndAlso listaCierre.First.TOTALDEVENGADO > 0
+                ' And and Or do not short-circuit in Visual Basic: the operands on listaCierre.First are only
+                ' reached when the worker is in the closing payroll.
+                Dim incConceptos As Boolean = listaCierre.Count > 0 AndAlso (cabE.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Enfermedad")) Or cabE.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Accidente")) Or (listaCierre.First.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Enfermedad"))) Or (cabE.SUMACONCEPTO500IMPORTE <> listaCierre.First.SUMACONCEPTO500IMPORTE) Or (listaCierre.First.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Accidente"))))
                 ' A RESS incidence needs both conditions. The CM deduction totals must
                 ' differ while the closing header has something accrued. There must also
                 ' be a sick-leave or accident period on either header, or
@@ -424,7 +431,7 @@ Public Module AccionesNominas
                 End If
 
                 'comprobamos si en la nómina de devengo de cierre hay periodos, en caso de que no haya miramos si en la nómina de abono sí que los hay porque puede ser un trabajador reincorporado y en la nómina de devengo no hay periodos.
-                Dim incConceptosPeriodos As Boolean = (listaCierre.First.TOTALDEVENGADO > 0) And (cabE.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Enfermedad")) Or cabE.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Accidente")) Or listaCierre.First.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Enfermedad")) Or listaCierre.First.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Accidente")))
+                Dim incConceptosPeriodos As Boolean = listaCierre.Count > 0 AndAlso (listaCierre.First.TOTALDEVENGADO > 0) AndAlso (cabE.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Enfermedad")) Or cabE.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Accidente")) Or listaCierre.First.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Enfermedad")) Or listaCierre.First.PERIODOSSILTRA.Any(Function(x) x.TIPOPERIODOSTRAMOS.DESCRIPCION.Contains("Accidente")))
                 ' The televenta reduction concept on either header is what triggers the
                 ' per-concept IT regularisation below.
                 Dim incIT As Boolean = cabE.NOMINATRABAJADORLINEA.Any(Function(x) x.IDCONCEPTOGENERAL = idConceptoReduccionCuotaTelevenda) Or (listaCierre.Count > 0 AndAlso listaCierre.First.NOMINATRABAJADORLINEA.Any(Function(x) x.IDCONCEPTOGENERAL = idConceptoReduccionCuotaTelevenda))
@@ -1320,7 +1327,9 @@ Public Module AccionesNominas
                 ' throws.
                 Dim nomNormal = (From x In bd.NOMINAS Where x.AÑO = nomP.AÑO And x.MES = nomP.MES And x.IDTIPO = tipoI).First
                 incc.IDNOMINA = nomNormal.IDNOMINAS
-                incc.IDCONCEPTONOMINA = conceptoT
+                incc.IDCONCEPTOSGENERALES = conceptoT
+                incc.FECHAINICIO = nomNormal.FECHAINICIO
+                incc.FECHAFIN = nomNormal.FECHAFIN
                 incc.AÑONOMINA = nomP.AÑO
                 incc.MESNOMINA = nomP.MES
                 incc.CANTIDAD = 1

@@ -129,7 +129,7 @@ Namespace PantallasNominas
                 Assert.Equal(30D, CDec(a.CANTIDAD * a.IMPORTE)) : Assert.Equal("DEL FORMULARIO", a.TEXTO)
                 Assert.True(a.NOMINANORMAL) : Assert.False(a.NOMINASEGURIDADSOCIAL) : Assert.False(a.IRPFFICHA)
                 Assert.Equal("DEL FICHERO", b.TEXTO) : Assert.False(b.NOMINANORMAL) : Assert.True(b.NOMINASEGURIDADSOCIAL)
-                Assert.Equal(n.IDNOMINAS, b.IDNOMINA) : Assert.Equal(6, b.MESNOMINA) : Assert.Equal(c.IDCONCEPTOSGENERALES, b.IDCONCEPTONOMINA)
+                Assert.Equal(n.IDNOMINAS, b.IDNOMINA) : Assert.Equal(6, b.MESNOMINA) : Assert.Equal(c.IDCONCEPTOSGENERALES, b.IDCONCEPTOSGENERALES)
                 tx.Rollback()
             End Using
         End Sub
