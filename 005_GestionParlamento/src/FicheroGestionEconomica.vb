@@ -216,4 +216,20 @@ Public Module FicheroGestionEconomica
         sw.Close()
     End Sub
 
+    ''' <summary>
+    ''' J15 logic of ucExportarFichero.ExportarFichero_ItemClick after its save dialog, moved here so that it runs without
+    ''' WPF: the file of type TipoFichero (the value of cbTipoFichero) of the payroll NOMINA, for the staff TipoPersona (the
+    ''' value of cbTipoPersona, all when none), written to Fichero. GESTION_ECONOMICA is the economic-management interchange
+    ''' file (GESTIONECONOMICA&lt;yyyymm&gt;.txt); nothing in the code says what DFERIA_PERSONAL holds, so it writes nothing.
+    ''' </summary>
+    Public Sub ExportaFichero(bd As parlamentoEntities, NOMINA As NOMINAS, TipoFichero As Object, TipoPersona As Object, Fichero As String)
+        Dim Tipo As EnumTiposFicherosExportacion = TipoFichero
+        Select Case Tipo
+            Case EnumTiposFicherosExportacion.DFERIA_PERSONAL
+
+            Case Else
+                EscribeFicheroGestionEconomica(FuncionesNominas.ObtieneNominaTrabajadorCabecera(bd, NOMINA.IDNOMINAS, CType(TipoPersona, EnumPersonasExportacion), False), Fichero)
+        End Select
+    End Sub
+
 End Module

@@ -40,7 +40,7 @@ Public Class ucExportarFichero
             ' Generar runs on the screen's context before the save dialog opens, so it has already
             ' run even if the user cancels.
             Calculos.GrabacionFicheroNominas.Generar(bd, CInt(cbNominaOrigen.EditValue))
-            Dim NOMINA As bdParlamento.NOMINAS = cbNominaOrigen.EditValue
+            Dim NOMINA As bdParlamento.NOMINAS = cbNominaOrigen.SelectedItem
             Dim odlg As New Microsoft.Win32.SaveFileDialog
             ' The month is padded to two digits: month 7 gives "07", so the name is
             ' GESTIONECONOMICA, the year, the two-digit month and ".txt".
@@ -57,13 +57,7 @@ Public Class ucExportarFichero
 
                 Dim C1 As String = ""
                 Dim C2 As String = ""
-                Dim TipoFichero As EnumeracionesApp.EnumTiposFicherosExportacion = cbTipoFichero.EditValue
-                Select Case TipoFichero
-                    Case EnumeracionesApp.EnumTiposFicherosExportacion.DFERIA_PERSONAL
-
-                    Case Else
-
-                End Select
+                FicheroGestionEconomica.ExportaFichero(bd, NOMINA, cbTipoFichero.EditValue, cbTipoPersona.EditValue, odlg.FileName)
                 bdgrabar.SaveChanges()
             End If
         Catch ex As Exception
