@@ -32,11 +32,11 @@ Public Class CalculosTests
         End Try
     End Sub
 
-    Private Shared Function Conexion() As parlamentoEntities
+    Friend Shared Function Conexion() As parlamentoEntities
         Return bdParlamento.Utilidades.NuevaConexion(bdParlamento.Utilidades.ObtieneCBD(), NivelLogs.NINGUNO, "", "")
     End Function
 
-    Private Shared Function Enumeracion(bd As parlamentoEntities, codigo As String) As ENUMERACIONES
+    Friend Shared Function Enumeracion(bd As parlamentoEntities, codigo As String) As ENUMERACIONES
         Dim e = bd.ENUMERACIONES.FirstOrDefault(Function(x) x.CODIGO = codigo)
         If e Is Nothing Then
             e = New ENUMERACIONES With {.CODIGO = codigo, .DESCRIPCION = codigo, .ACTIVO = True}
@@ -46,7 +46,7 @@ Public Class CalculosTests
         Return e
     End Function
 
-    Private Shared Function Concepto(bd As parlamentoEntities, nombre As String) As CONCEPTOSGENERALES
+    Friend Shared Function Concepto(bd As parlamentoEntities, nombre As String) As CONCEPTOSGENERALES
         Dim c = bd.CONCEPTOSGENERALES.FirstOrDefault(Function(x) x.NOMBRE = nombre)
         If c Is Nothing Then
             c = New CONCEPTOSGENERALES With {.NOMBRE = nombre, .DESCRIPCION = nombre, .RETRIBUCIONES = True, .COTIZAIRPF = True, .COTIZASEGURIDADSOCIAL = True,
@@ -67,7 +67,7 @@ Public Class CalculosTests
     End Sub
 
     ''' <summary>A civil servant with a job post paying the given monthly and extra-pay amounts.</summary>
-    Private Shared Function Persona(bd As parlamentoEntities, nombre As String, mensual As Decimal, extra As Decimal) As PERSONAS
+    Friend Shared Function Persona(bd As parlamentoEntities, nombre As String, mensual As Decimal, extra As Decimal) As PERSONAS
         Dim sueldo = Concepto(bd, "SUELDO " & Sufijo)
         Dim p As New PERSONAS With {.NOMBRE = nombre, .APELLIDOS = "PRUEBA " & Sufijo, .NIF = "T" & Sufijo, .FECHAALTA = #1/1/2020#, .FECHANACIMIENTO = #5/1/1980#,
                                     .IDTIPO = Enumeracion(bd, "TIPPER.FUNCIONARIO").IDENUMERACION, .TIPOPERSONALDESCRIPCION = "FUNCIONARIO"}

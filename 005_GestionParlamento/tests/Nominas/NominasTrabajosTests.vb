@@ -9,13 +9,13 @@ Namespace PantallasNominas
     ' (connection and payrolls made as in NominasTests).
     Public Class NominasTrabajosTests
 
-        Private Shared Function Persona(bd As parlamentoEntities, Nombre As String) As PERSONAS
+        Friend Shared Function Persona(bd As parlamentoEntities, Nombre As String) As PERSONAS
             Dim p As New PERSONAS With {.NOMBRE = Nombre, .APELLIDOS = "PRUEBA", .NIF = "T" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper, .TIPOPERSONALDESCRIPCION = "FUNCIONARIO"}
             bd.PERSONAS.AddObject(p)
             Return p
         End Function
 
-        Private Shared Function Cabecera(n As NOMINAS, p As PERSONAS, Devengado As Decimal, ParamArray Lineas() As NOMINATRABAJADORLINEA) As NOMINATRABAJADORCABECERA
+        Friend Shared Function Cabecera(n As NOMINAS, p As PERSONAS, Devengado As Decimal, ParamArray Lineas() As NOMINATRABAJADORLINEA) As NOMINATRABAJADORCABECERA
             Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = n, .PERSONAS = p, .AÑONOMINA = n.AÑO, .MESNOMINA = n.MES, .TOTALDEVENGADO = Devengado, .TOTALLIQUIDO = Devengado, .TOTALIRPF = 0, .TOTALSEGURIDADSOCIAL = 0, .ESLIQUIDACIONDIPUTADO = False}
             For Each l In Lineas
                 c.NOMINATRABAJADORLINEA.Add(l)
@@ -24,12 +24,12 @@ Namespace PantallasNominas
             Return c
         End Function
 
-        Private Shared Function Linea(c As CONCEPTOSGENERALES, Retribuciones As Decimal, Optional Deducciones As Decimal = 0) As NOMINATRABAJADORLINEA
+        Friend Shared Function Linea(c As CONCEPTOSGENERALES, Retribuciones As Decimal, Optional Deducciones As Decimal = 0) As NOMINATRABAJADORLINEA
             Return New NOMINATRABAJADORLINEA With {.CONCEPTOSGENERALES = c, .IDCONCEPTOGENERAL = c.IDCONCEPTOSGENERALES, .DESCRIPCIONCONCEPTO = c.DESCRIPCION, .APLICACIONPRESUPUESTARIA = c.NOMBRE,
                                                    .TOTALRETRIBUCIONES = Retribuciones, .TOTALDEDUCCIONES = Deducciones}
         End Function
 
-        Private Shared Function Concepto(bd As parlamentoEntities, Nombre As String, Optional Tipo As String = Nothing) As CONCEPTOSGENERALES
+        Friend Shared Function Concepto(bd As parlamentoEntities, Nombre As String, Optional Tipo As String = Nothing) As CONCEPTOSGENERALES
             Dim c As New CONCEPTOSGENERALES With {.NOMBRE = Nombre, .DESCRIPCION = Nombre, .TIPO = Tipo}
             bd.CONCEPTOSGENERALES.AddObject(c)
             bd.SaveChanges()
