@@ -46,6 +46,8 @@ namespace DevExpress.Xpf.Grid
         public object HeaderToolTip { get; set; }
         public HorizontalAlignment HorizontalHeaderContentAlignment { get; set; }
         public int SortIndex { get; set; } = -1;
+        /// <summary>The column's grouping level (-1: not grouped); kept, the stand-in does not group.</summary>
+        public int GroupIndex { get; set; } = -1;
         public ColumnSortOrder SortOrder { get; set; }
 
         /// <summary>The caption the column chooser shows: the header, else the field name.</summary>
