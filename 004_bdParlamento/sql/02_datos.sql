@@ -483,6 +483,27 @@ INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) SELECT 'COMPARADOR', 'CO
 
 
 -- Issue 21: rows the jobs of issue 21 read by code.
+-- IRPF regularisation causes (J60: dxwCausasRegularizacion lists group CAUREG; AccionesPersonas.EstableceCausaRegularizacion
+-- sets SITUACIONACTUALIRPF.CAUSAREGULARIZACION & VALORALFABETICO1, flags 1 to 11).
+INSERT INTO ENUMERACIONES (CODIGO, DESCRIPCION, VALORALFABETICO1, IDGRUPOENUMERACION, OCULTO, ACTIVO)
+SELECT CONCAT('CAUREG.', n), CONCAT('CAUSA DE REGULARIZACIÓN ', LPAD(n, 2, '0')), n, g.IDGRUPOENUMERACION, 0, 1
+FROM (SELECT 1 AS n UNION ALL SELECT 2 UNION ALL SELECT 3 UNION ALL SELECT 4 UNION ALL SELECT 5 UNION ALL SELECT 6 UNION ALL SELECT 7
+      UNION ALL SELECT 8 UNION ALL SELECT 9 UNION ALL SELECT 10 UNION ALL SELECT 11) v JOIN GRUPOSENUMERACIONES g ON g.GRUPO = 'CAUREG';
+-- Model 190 subkeys (SUBCLAVDEV.<subkey>, read by the Sicalwin and accruals imports): Modelo190Parlamento writes subkey
+-- 00 for key A and 01 for keys F, G, K and L.
+INSERT INTO ENUMERACIONES (CODIGO, DESCRIPCION, IDGRUPOENUMERACION, OCULTO, ACTIVO)
+SELECT v.CODIGO, v.DESCRIPCION, g.IDGRUPOENUMERACION, 0, 1 FROM (
+SELECT 'SUBCLAVDEV.00' AS CODIGO, '00' AS DESCRIPCION
+UNION ALL SELECT 'SUBCLAVDEV.01', '01'
+) v JOIN GRUPOSENUMERACIONES g ON g.GRUPO = 'SUBCLAVDEV';
+-- The listing after an IRPF regularisation (ucPersona action 1 -> Informes.ListadoRegularizacionIrpf): one line per
+-- HISTORICOIRPF the run made.
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('REGULARIZACIÓN IRPF', 'CALIRPF16.xml',
+'<XtraReport PageWidth="827" PageHeight="1169" Margins="40,40,40,40" Font="Arial,9">
+  <TopMarginBand HeightF="40"><XRLabel LocationFloat="0,12" SizeF="747,20" Font="Arial,12,Bold" Text="REGULARIZACIÓN IRPF" /></TopMarginBand>
+  <DetailBand HeightF="18"><XRLabel LocationFloat="0,0" SizeF="90,18" Text="[PERSONAS.NIF]" /><XRLabel LocationFloat="90,0" SizeF="300,18" Text="[PERSONAS.APELLIDOSNOMBRE]" /><XRLabel LocationFloat="390,0" SizeF="50,18" Text="[ANNO]" /><XRLabel LocationFloat="440,0" SizeF="90,18"><XRBinding PropertyName="Text" DataMember="FECHACALCULO" FormatString="{0:dd/MM/yyyy}" /></XRLabel><XRLabel LocationFloat="530,0" SizeF="110,18" TextAlignment="TopRight"><XRBinding PropertyName="Text" DataMember="TIPODERETENCIONCALCULADO" FormatString="CALC. {0:N2} %" /></XRLabel><XRLabel LocationFloat="640,0" SizeF="107,18" TextAlignment="TopRight"><XRBinding PropertyName="Text" DataMember="TIPODERETENCIONAAPLICAR" FormatString="APLIC. {0:N2} %" /></XRLabel></DetailBand>
+</XtraReport>');
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('CALIRPF16', 'REGULARIZACIÓN IRPF', LAST_INSERT_ID());
 
 
 -- Issue 22: rows the jobs of issue 22 read by code.

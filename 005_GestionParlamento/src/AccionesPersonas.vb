@@ -120,6 +120,18 @@ Public Module AccionesPersonas
         bd.SaveChanges()
     End Sub
 
+    ''' <summary>J60, dxwCausasRegularizacion (moved unchanged): the enumerations of group CAUREG, by description.</summary>
+    Public Function CausasRegularizacion(bd As parlamentoEntities) As List(Of ENUMERACIONES)
+        Return (From x In bd.ENUMERACIONES Where x.GRUPOSENUMERACIONES.GRUPO = "CAUREG" Order By x.DESCRIPCION).ToList()
+    End Function
+
+    ''' <summary>J54 "Impresión de varias nóminas" (dxwImpresionVariasNominas, ucPersona.12 template -1): the person's
+    ''' payslips that have their PDF (the FICHEROS of IDFICHERONOMINA, whose bytes the print merges), newest first.</summary>
+    Public Function NominasConPdf(bd As parlamentoEntities, IDPERSONA As Integer) As List(Of NOMINATRABAJADORCABECERA)
+        Return (From x In bd.NOMINATRABAJADORCABECERA Where x.IDPERSONA = IDPERSONA AndAlso x.FICHEROS.FICHERO IsNot Nothing
+                Order By x.AÑONOMINA Descending, x.MESNOMINA Descending).ToList()
+    End Function
+
     ''' <summary>Year-to-date of a payslip (ucPersona "Acumulado del Año"): the person's payslip lines of that year up to
     ''' that month, summed by concept code and description.</summary>
     Public Function AcumuladoAño(n As NOMINATRABAJADORCABECERA) As List(Of AcumuladoConcepto)
@@ -316,9 +328,9 @@ Public Module AccionesPersonas
                         Dim per1 As NOMINATRABAJADORCABECERA = elenco(i)
                         If per1.ESLIQUIDACIONDIPUTADO Then ruta = "nominas/dietas/"
                         ' The month is padded to two digits, so month 3 becomes "03". The file
-                        ' name is built from surname, first name and NIF, so it must match how the
-                        ' file was uploaded.
-                        Dim file As String = ruta & "/" & per1.NOMINAS.AÑO.ToString & "/" & per1.NOMINAS.MES.ToString.PadLeft(2, "0") & "/" & per1.PERSONAS.APELLIDOS & "_" & per1.PERSONAS.NOMBRE & "_" & per1.PERSONAS.NIF & ".pdf"
+                        ' name is the one the payslip run uploads (Informes.GeneraNominilla):
+                        ' YYYYMM-IDPERSONA.pdf.
+                        Dim file As String = ruta & "/" & per1.NOMINAS.AÑO.ToString & "/" & per1.NOMINAS.MES.ToString.PadLeft(2, "0") & "/" & per1.NOMINAS.AÑO.ToString & per1.NOMINAS.MES.ToString.PadLeft(2, "0") & "-" & per1.IDPERSONA.ToString & ".pdf"
                         ' The file is deleted only if it exists, so a payslip without a file on
                         ' the server is still removed from the database.
                         If sftp.Exists(file) Then
@@ -349,7 +361,7 @@ Public Module AccionesPersonas
                         Dim ruta As String = "nominas/ordinarias/"
                         Dim per1 As NOMINATRABAJADORCABECERA = elenco(i)
                         If per1.ESLIQUIDACIONDIPUTADO Then ruta = "nominas/dietas/"
-                        Dim file As String = ruta & "/" & per1.NOMINAS.AÑO.ToString & "/" & per1.NOMINAS.MES.ToString.PadLeft(2, "0") & "/" & per1.PERSONAS.APELLIDOS & "_" & per1.PERSONAS.NOMBRE & "_" & per1.PERSONAS.NIF & ".pdf"
+                        Dim file As String = ruta & "/" & per1.NOMINAS.AÑO.ToString & "/" & per1.NOMINAS.MES.ToString.PadLeft(2, "0") & "/" & per1.NOMINAS.AÑO.ToString & per1.NOMINAS.MES.ToString.PadLeft(2, "0") & "-" & per1.IDPERSONA.ToString & ".pdf"
                         If sftp.Exists(file) Then
                             sftp.DeleteFile(file)
                         End If

@@ -13,7 +13,7 @@ Public Class dxwCausasRegularizacion
         Try
             bd = bdParlamento.Utilidades.NuevaConexion(_dcn.BasesDatos(0))
             ' Only enumerations of group CAUREG, sorted by description.
-            Dim Causas = (From x In bd.ENUMERACIONES Where x.GRUPOSENUMERACIONES.GRUPO = "CAUREG" Order By x.DESCRIPCION).ToList()
+            Dim Causas = AccionesPersonas.CausasRegularizacion(bd)
 
             gc.ItemsSource = Causas
 

@@ -18,6 +18,7 @@ Public Class dxwImpresionVariasNominas
         _bd = bd
         _IDPERSONA = IDPERSONA
         ' Agregue cualquier inicialización después de la llamada a InitializeComponent().
+        gcNominas.ItemsSource = AccionesPersonas.NominasConPdf(_bd, _IDPERSONA)
     End Sub
     Private Sub btAceptar_Click(sender As Object, e As RoutedEventArgs)
         ' Cast throws if any selected item is not a NOMINATRABAJADORCABECERA.

@@ -101,6 +101,7 @@ Partial Public Class ucPersona
 
     Private Sub RetribucionesPuestoPersona(ByVal sender As Object, ByVal e As RoutedEventArgs)
         Dim _PT As PUESTOSTRABAJO = CType(gcPuestosTrabajo.CurrentItem, PUESTOSTRABAJO)
+        Process.Start(RetribucionesPuestos.HojaPuestoBasico(bd, _PT))
     End Sub
 
 End Class

@@ -22,7 +22,8 @@ Namespace PersonaPantallas
         End Function
 
         ' J53: on save a 1200x900 photo is stored as a 600x450 JPEG; after a leave on 15/03, the April payslip without
-        ' incidences goes with its PDF on the SFTP server (first question), the April allowance stays (second question: No).
+        ' incidences goes with its PDF on the SFTP server (first question; the name the payslip run uploads,
+        ' YYYYMM-IDPERSONA.pdf), the April allowance stays (second question: No).
         <Fact>
         Public Sub J53_FotoA600JpegYLaBajaBorraLasNominasPosterioresYSuPdf()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction(), sftp = Utilidades.ConectaServidorSftp(bd)
@@ -51,7 +52,7 @@ Namespace PersonaPantallas
                     ruta &= d & "/"
                     If Not sftp.Exists(ruta) Then sftp.CreateDirectory(ruta)
                 Next
-                Dim pdf = ruta & p.APELLIDOS & "_" & p.NOMBRE & "_" & p.NIF & ".pdf"
+                Dim pdf = ruta & "209904-" & p.IDPERSONA & ".pdf"
                 sftp.UploadFile(New IO.MemoryStream({1, 2, 3}), pdf)
                 Dim preguntas As New List(Of String)
                 AccionesPersonas.EliminaNominasPosterioresBaja(bd, p, Function(m)
