@@ -1701,7 +1701,7 @@ Public Module AccionesNominas
 
     ''' <summary>ucNomina's new incidence row (J02): of payroll n, its year and month, of the kind EsLiquidacion, quantity 1.</summary>
     Public Function NuevaIncidencia(n As NOMINAS, _EsLiquidacion As Boolean) As INCIDENCIAS
-        Dim i As New INCIDENCIAS With {.IDNOMINA = n.IDNOMINAS, .AÑONOMINA = n.AÑO, .MESNOMINA = n.MES, .ESDELIQUIDACION = _EsLiquidacion, .CANTIDAD = 1}
+        Dim i As New INCIDENCIAS With {.IDNOMINA = n.IDNOMINAS, .AÑONOMINA = n.AÑO, .MESNOMINA = n.MES, .FECHAINICIO = n.FECHAINICIO, .FECHAFIN = n.FECHAFIN, .ESDELIQUIDACION = _EsLiquidacion, .CANTIDAD = 1}
         n.INCIDENCIAS.Add(i)
         Return i
     End Function

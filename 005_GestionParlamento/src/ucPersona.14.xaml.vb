@@ -112,7 +112,7 @@ Partial Public Class ucPersona
         If w.ShowDialog Then
 
             Dim ninc As New INCIDENCIAS
-            ninc.IDCONCEPTONOMINA = n.IDCONCEPTOGENERAL
+            ninc.IDCONCEPTOSGENERALES = n.IDCONCEPTOGENERAL
             ninc.IDNOMINA = w.Nomina.IDNOMINAS
             ninc.CANTIDAD = 1
             ' The adjustment carries the line's total, price times quantity, so its own quantity
