@@ -535,9 +535,6 @@ INSERT INTO TIPOSTRAMOS (CODIGO, DESCRIPCION, COTIZACIONTRABAJADORDYFP, COTIZATR
 
 
 -- Issue 23: rows the jobs of issue 23 read by code.
--- Firmadoc documents of a payroll (J19): the menu row of its root screen.
-INSERT INTO MENUS (GRUPO, DESCRIPCION, APLICACION, PARAMETROS, ORDEN) VALUES ('FICHEROS', 'DOCUMENTOS FIRMADOC', 'ucDocumentosFirmadoc', NULL, 450);
-INSERT INTO GRUPOSMENUS (IDGRUPO, IDMENU) SELECT 1, IDMENUS FROM MENUS WHERE IDMENUS NOT IN (SELECT IDMENU FROM GRUPOSMENUS);
 -- Party contributions of the Firmadoc pack (J19, FirmadocCabecera.ObtieneClaseFirmadocs): one PDF per party over its
 -- PersonaConAporPartido rows, in the stand-in's report layout.
 INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('APORTACIONES A FORMACIONES POLÍTICAS', 'APOFORPOL.xml',

@@ -99,6 +99,8 @@ Public Module FirmadocCabecera
                                 Group By pi = l.NOMINATRABAJADORCABECERA.PERSONAS.PERSONASLEGISLATURAS.OrderBy(Function(x) x.FECHAINICIO).Last().IDPARTIDOPOLITICO Into lineasagrupadas = Group, Count()
                                 Order By pi
             For Each parti In aporpartidoLn.ToList()
+                ' Each party's PDF lists its own contributors only
+                par.Clear()
                 Dim crd As New ConceptoRetencion
                 Dim idpartido = parti.pi
                 Dim partidos = bd.PARTIDOSPOLITICOS.First(Function(x) x.IDPARTIDOPOLITICO = idpartido)

@@ -76,15 +76,13 @@ Namespace Ficheros
             End Using
         End Sub
 
-        ' J19: the Firmadoc screen has its menu row under FICHEROS, and the withholdings document of a payroll with a party
-        ' contribution writes the party's PDF from template APOFORPOL (the payslips' person, DNI and amount).
+        ' J19: the withholdings document of a payroll with party contributions writes each party's PDF from template APOFORPOL
+        ' (the payslips' person, DNI and amount), with that party's contributors only.
         <Fact>
-        Public Sub FirmadocEstaEnElMenuYEscribeElPdfDeAportacionesAlPartido()
+        Public Sub FirmadocEscribeElPdfDeAportacionesDeCadaPartido()
             Dim n = New Random().Next(100000000, 999999999).ToString
             Dim dir = Path.Combine(Path.GetTempPath(), "firmadoc23_" & n)
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
-                Assert.Contains(GestionParlamento.Inicio.ObtieneMenu(bd, 1), Function(m) m.GRUPO = "FICHEROS" AndAlso m.APLICACION = "ucDocumentosFirmadoc")
-
                 For Each c In {({"RTJU", "RETENCION JUDICIAL"}), ({"CUAPFOPO", "CUOTA APORTACION FORMACION POLITICA"}), ({"COTMUTMUF", "COTIZACION MUTUALIDAD MUFACE"}),
                                ({"COTMUTMUG", "COTIZACION MUGEJU"}), ({"COTPHU", "COTIZACION PHU"}), ({"COTDERPAS", "COTIZACION DERECHOS PASIVOS"}), ({"CUOSIN", "CUOTA SINDICATO"})}
                     FirmadocTests.Concepto(bd, c(0), c(1))
@@ -107,6 +105,12 @@ Namespace Ficheros
                 Dim cuapfopo = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "CUAPFOPO").IDCONCEPTOSGENERALES
                 cabecera.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.IDCONCEPTOSGENERALES = cuapfopo, .TOTALDEDUCCIONES = 25.5D, .IMPORTE = 25.5D})
                 bd.NOMINATRABAJADORCABECERA.AddObject(cabecera)
+                ' A member of a second party, listed after the first
+                Dim otra As New PERSONAS With {.NIF = "E" & n, .NOMBRE = "ANA", .APELLIDOS = "OTRA", .CUENTASCOTIZACIONPATRONAL = persona.CUENTASCOTIZACIONPATRONAL}
+                otra.PERSONASLEGISLATURAS.Add(New PERSONASLEGISLATURAS With {.PARTIDOSPOLITICOS = New PARTIDOSPOLITICOS With {.NOMBRE = "PARTIDO Z" & n, .[ALIAS] = "Z" & n, .IBAN = "ES7921000813610123456789"}, .FECHAINICIO = #1/1/2095#})
+                Dim segunda As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2099, .MESNOMINA = 3, .PERSONAS = otra, .ENUMERACIONES3 = cabecera.ENUMERACIONES3}
+                segunda.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.IDCONCEPTOSGENERALES = cuapfopo, .TOTALDEDUCCIONES = 10D, .IMPORTE = 10D})
+                bd.NOMINATRABAJADORCABECERA.AddObject(segunda)
                 bd.SaveChanges()
 
                 Directory.CreateDirectory(dir)
@@ -116,6 +120,9 @@ Namespace Ficheros
                 Assert.Contains("APORTACIONES A FORMACIONES POLÍTICAS", t)
                 Assert.Contains("D" & n & " " & persona.APELLIDOSNOMBRE & " " & (25.5D).ToString("N2"), t)
                 Assert.Contains("ES7921000813610123456789", t)
+                Dim t2 = InformesCombinacion.CombinacionTests.Texto(File.ReadAllBytes(Path.Combine(dir, "Z" & n & "NOMINA " & n & ".pdf")))
+                Assert.Contains("E" & n, t2)
+                Assert.DoesNotContain("D" & n, t2)
                 Directory.Delete(dir, True)
                 tx.Rollback()
             End Using
