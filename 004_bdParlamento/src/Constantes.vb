@@ -1,7 +1,7 @@
 ''' <summary>Codes of the templates (PLANTILLAS.CODIGO) the program looks up by name.</summary>
 Public Class cPLANTILLAS
-    Public Const TRANSPARENCIAWEB As String = "TRANSPARENCIAWEB"
-    Public Const TRANSPARENCIAWEBSE As String = "TRANSPARENCIAWEBSE"
+    Public Const TRANSPARENCIAWEB As String = "TRAWEB"
+    Public Const TRANSPARENCIAWEBSE As String = "TRAWEBSE"
 End Class
 
 ''' <summary>Codes of enumerations (ENUMERACIONES.CODIGO) the program looks up by name.</summary>

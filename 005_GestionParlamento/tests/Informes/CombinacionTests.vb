@@ -60,7 +60,7 @@ Namespace InformesCombinacion
 
         ' J40: a deputies' liquidation gives one file per senior official and per member of the current term on the SFTP
         ' store (retribuciones_diputados/YYYY/MM, cleared first); the official without extra pay gets template TRAWEBSE,
-        ' a member with no payslip the template asked for.
+        ' a member with no payslip the template asked for (the one ucTransparencia looks up for a run with extra pay).
         <Fact>
         Public Sub J40_TransparenciaSubeUnFicheroPorDiputadoAlSftp()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction(), sftp = Utilidades.ConectaServidorSftp(bd)
@@ -84,7 +84,7 @@ Namespace InformesCombinacion
                 bd.PERSONASLEGISLATURAS.AddObject(New PERSONASLEGISLATURAS With {.IDLEGISLATURA = l.IDLEGISLATURA, .IDPERSONA = miembro.IDPERSONA})
                 bd.SaveChanges()
 
-                Informes.Transparencia(bd, n, bd.PLANTILLAS.First(Function(x) x.CODIGO = "TRAWEB").IDPLANTILLA, Nothing, Nothing, #4/30/2099#, "")
+                Informes.Transparencia(bd, n, bd.PLANTILLAS.First(Function(x) x.CODIGO = cPLANTILLAS.TRANSPARENCIAWEB).IDPLANTILLA, Nothing, Nothing, #4/30/2099#, "")
                 sftp.Connect()
                 Dim ficheros = sftp.ListDirectory("retribuciones_diputados/2099/04").Where(Function(x) x.Name.EndsWith(".rtf")).ToDictionary(Function(x) x.Name, Function(x) sftp.ReadAllText(x.FullName))
                 For Each f In ficheros.Keys : sftp.DeleteFile("retribuciones_diputados/2099/04/" & f) : Next
