@@ -492,6 +492,27 @@ INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) SELECT 'COMPARADOR', 'CO
 
 
 -- Issue 24: rows the jobs of issue 24 read by code.
+-- Persons who changed job post (J43, ucLisPerCamPues): one line per post of CambiosPuesto.CambioPuesto's list
+-- (PUESTOSTRABAJO with its person and post type), the screen's dates as parameters FechaInicio/FechaFin.
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('PERSONAS QUE CAMBIAN DE PUESTO', 'LIPECAPU.xml',
+'<XtraReport PageWidth="827" PageHeight="1169" Margins="40,40,40,40" Font="Arial,9">
+  <Parameter Name="FechaInicio" Type="System.DateTime" /><Parameter Name="FechaFin" Type="System.DateTime" />
+  <TopMarginBand HeightF="40"><XRLabel LocationFloat="0,12" SizeF="747,20" Font="Arial,12,Bold" Text="PERSONAS QUE HAN CAMBIADO DE PUESTO" /></TopMarginBand>
+  <GroupHeaderBand HeightF="42" RepeatEveryPage="true">
+    <XRLabel LocationFloat="0,0" SizeF="40,18" Text="DEL" /><XRLabel LocationFloat="40,0" SizeF="80,18"><XRBinding PropertyName="Text" Parameter="FechaInicio" FormatString="{0:dd/MM/yyyy}" /></XRLabel>
+    <XRLabel LocationFloat="120,0" SizeF="30,18" Text="AL" /><XRLabel LocationFloat="150,0" SizeF="80,18"><XRBinding PropertyName="Text" Parameter="FechaFin" FormatString="{0:dd/MM/yyyy}" /></XRLabel>
+    <XRLabel LocationFloat="0,22" SizeF="80,18" Font="Arial,9,Bold" Text="NIF" /><XRLabel LocationFloat="80,22" SizeF="240,18" Font="Arial,9,Bold" Text="APELLIDOS Y NOMBRE" />
+    <XRLabel LocationFloat="320,22" SizeF="220,18" Font="Arial,9,Bold" Text="PUESTO" /><XRLabel LocationFloat="540,22" SizeF="47,18" Font="Arial,9,Bold" Text="NIVEL" />
+    <XRLabel LocationFloat="587,22" SizeF="80,18" Font="Arial,9,Bold" Text="INICIO" /><XRLabel LocationFloat="667,22" SizeF="80,18" Font="Arial,9,Bold" Text="FIN" />
+  </GroupHeaderBand>
+  <DetailBand HeightF="18">
+    <XRLabel LocationFloat="0,0" SizeF="80,18" Text="[PERSONAS.NIF]" /><XRLabel LocationFloat="80,0" SizeF="240,18" Text="[PERSONAS.APELLIDOSNOMBRE]" />
+    <XRLabel LocationFloat="320,0" SizeF="220,18" Text="[TIPOSPUESTOSTRABAJO.DESCRIPCION]" /><XRLabel LocationFloat="540,0" SizeF="47,18" Text="[NIVEL]" />
+    <XRLabel LocationFloat="587,0" SizeF="80,18"><XRBinding PropertyName="Text" DataMember="FECHAINICIO" FormatString="{0:dd/MM/yyyy}" /></XRLabel>
+    <XRLabel LocationFloat="667,0" SizeF="80,18"><XRBinding PropertyName="Text" DataMember="FECHAFIN" FormatString="{0:dd/MM/yyyy}" /></XRLabel>
+  </DetailBand>
+</XtraReport>');
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('LIPECAPU', 'PERSONAS QUE CAMBIAN DE PUESTO', LAST_INSERT_ID());
 
 
 -- Issue 25: rows the jobs of issue 25 read by code.
