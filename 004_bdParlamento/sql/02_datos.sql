@@ -513,6 +513,24 @@ INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('PERSONAS QUE
   </DetailBand>
 </XtraReport>');
 INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('LIPECAPU', 'PERSONAS QUE CAMBIAN DE PUESTO', LAST_INSERT_ID());
+-- Time-balance notices (J48, ucEnvioCorreosSaldo -> CorreosSaldos): the screen types a month's rows TIPCOR.1 (previous
+-- half-year balance not negative) or TIPCOR.2 (negative) from January to May and July to November, and TIPCOR.3 to
+-- TIPCOR.36 (the half-year closing cases) in June and December; CorreosSaldos reads the bodies by codes "1", "2" and
+-- the TIPCOR code, and fills $001 month, $002 name, $003 MONTH, $004/$005 month/half-year balance, $006 the date it
+-- computes, $007 the half-year (1/2), $010/$011 month/half-year recoverable hours, $012 the previous (1, 2) or final
+-- (3-36) half-year balance. The 34 closing cases share one body.
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('CORREO SALDO MENSUAL', 'SALDOMES1.txt',
+'Estimado/a $002:\n\nLe comunicamos su saldo horario del mes de $001.\n\nSALDO DEL MES DE $003: $004\nSALDO ACUMULADO DEL $007º SEMESTRE: $005\nHORAS RECUPERABLES DEL MES: $010\nHORAS RECUPERABLES DEL SEMESTRE: $011\nSALDO DEL SEMESTRE ANTERIOR: $012\n\nEl semestre se cierra el $006\n\nUn saludo.');
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('1', 'CORREO SALDO MENSUAL', LAST_INSERT_ID());
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('CORREO SALDO MENSUAL (SEMESTRE ANTERIOR NEGATIVO)', 'SALDOMES2.txt',
+'Estimado/a $002:\n\nLe comunicamos su saldo horario del mes de $001.\n\nSALDO DEL MES DE $003: $004\nSALDO ACUMULADO DEL $007º SEMESTRE: $005\nHORAS RECUPERABLES DEL MES: $010\nHORAS RECUPERABLES DEL SEMESTRE: $011\n\nSu saldo del semestre anterior es negativo: $012\n\nEl semestre se cierra el $006\n\nUn saludo.');
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('2', 'CORREO SALDO MENSUAL (SEMESTRE ANTERIOR NEGATIVO)', LAST_INSERT_ID());
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('CORREO SALDO CIERRE DE SEMESTRE', 'SALDOSEM.txt',
+'Estimado/a $002:\n\nCon el mes de $001 se cierra el $007º semestre. Le comunicamos su saldo horario.\n\nSALDO DEL MES DE $003: $004\nSALDO DEL SEMESTRE: $005\nHORAS RECUPERABLES DEL MES: $010\nHORAS RECUPERABLES DEL SEMESTRE: $011\nSALDO FINAL DEL SEMESTRE: $012\n\nPlazo: hasta el $006\n\nUn saludo.');
+SET @cierre = LAST_INSERT_ID();
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO)
+WITH RECURSIVE n AS (SELECT 3 AS i UNION ALL SELECT i + 1 FROM n WHERE i < 36)
+SELECT CONCAT('TIPCOR.', i), CONCAT('CORREO SALDO CIERRE DE SEMESTRE (TIPCOR.', i, ')'), @cierre FROM n;
 
 
 -- Issue 25: rows the jobs of issue 25 read by code.

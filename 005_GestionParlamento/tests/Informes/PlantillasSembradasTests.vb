@@ -31,4 +31,63 @@ Public Class PlantillasSembradasTests
         End Using
     End Sub
 
+    ''' <summary>A person with a time-balance row (HORASMES) of December 2031, and the notice of code tipo the screen gives its row.</summary>
+    Private Shared Function Saldo(bd As parlamentoEntities, p As PERSONAS, tipo As String) As EnvioCorreoSaldos
+        If p.IDPERSONA = 0 Then
+            p.HORASMES.Add(New HORASMES With {.FECHAINICIO = #12/1/2031#, .FECHAFIN = #12/31/2031#, .MES = 12})
+            bd.PERSONAS.AddObject(p)
+            bd.SaveChanges()
+        End If
+        Return New EnvioCorreoSaldos With {.TipoCorreo = bd.ENUMERACIONES.First(Function(x) x.CODIGO = tipo).IDENUMERACION, .Correo = "saldo@correo.example",
+            .ApellidosNombre = p.APELLIDOS, .Idpersona = p.IDPERSONA, .Idhorasmes = p.HORASMES.First.IDHORAMES, .SaldoMes = New TimeSpan(2, 30, 0),
+            .SaldoSemestre = New TimeSpan(10, 15, 0), .SaldoMesHorasRecuperables = TimeSpan.Zero, .SaldoSemestreHorasRecuperables = New TimeSpan(1, 0, 0),
+            .SaldoSemestreAnterior = New TimeSpan(1, 30, 0), .SaldoSemestreAnteriorHorasRecuperables = TimeSpan.Zero, .SaldoSemestreFinal = New TimeSpan(1, 2, 5, 0)}
+    End Function
+
+    ' J48, months 1-5 and 7-11: a row typed TIPCOR.1 or TIPCOR.2 (previous half-year balance negative) is mailed with
+    ' body "1" or "2", every placeholder filled.
+    <Fact>
+    Public Sub J48_ElAvisoMensualSaleConElCuerpoDeSuTipo()
+        Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+            Dim p As New PERSONAS With {.NOMBRE = "SALDO", .APELLIDOS = "MENSUAL" & Guid.NewGuid.ToString("N").Substring(0, 6)}
+            Dim positivo = Saldo(bd, p, "TIPCOR.1"), negativo = Saldo(bd, p, "TIPCOR.2")
+            negativo.SaldoSemestreAnterior = New TimeSpan(-2, -15, 0)
+            CorreosSaldos.GeneraCorreos(bd, New List(Of EnvioCorreoSaldos) From {positivo, negativo}, 3, 2031, False, Nothing)
+
+            Dim c = bd.CORREOS.Where(Function(x) x.IDPERSONA = p.IDPERSONA).OrderBy(Function(x) x.IDCORREOS).ToList
+            Dim mes = norbeno.Utilidades.MesCastellano(3)
+            Assert.Equal(2, c.Count)
+            Assert.All(c, Sub(x) Assert.DoesNotContain("$0", x.CUERPO))
+            For Each s In {"Estimado/a " & p.APELLIDOS & ":", "del mes de " & mes & ".", "SALDO DEL MES DE " & mes.ToUpper & ": " & positivo.SALDOMESSTRING,
+                           "SALDO ACUMULADO DEL 1º SEMESTRE: " & positivo.SALDOSEMESTRESTRING, "HORAS RECUPERABLES DEL SEMESTRE: 01:00:00", "se cierra el 30 de junio de 2031."}
+                Assert.Contains(s, c(0).CUERPO) : Assert.Contains(s, c(1).CUERPO)
+            Next
+            Assert.Contains("SALDO DEL SEMESTRE ANTERIOR: 01:30:00", c(0).CUERPO)
+            Assert.Contains("Su saldo del semestre anterior es negativo: -02:15:00", c(1).CUERPO)
+            tx.Rollback()
+        End Using
+    End Sub
+
+    ' J48, June and December: each of the closing types TIPCOR.3 to TIPCOR.36 the screen gives is mailed with its body,
+    ' the final balance in hours ($012) filled, and the final balance kept in HORASMES.
+    <Fact>
+    Public Sub J48_CadaTipoDeCierreDeSemestreTieneSuCuerpo()
+        Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+            Dim p As New PERSONAS With {.NOMBRE = "SALDO", .APELLIDOS = "CIERRE" & Guid.NewGuid.ToString("N").Substring(0, 6)}
+            Dim filas = Enumerable.Range(3, 34).Select(Function(n) Saldo(bd, p, "TIPCOR." & n)).ToList
+            CorreosSaldos.GeneraCorreos(bd, filas, 12, 2031, False, Nothing)
+
+            Dim c = bd.CORREOS.Where(Function(x) x.IDPERSONA = p.IDPERSONA).ToList
+            Assert.Equal(34, c.Count)
+            Assert.All(c, Sub(x)
+                              Assert.DoesNotContain("$0", x.CUERPO)
+                              Assert.Contains("Con el mes de " & norbeno.Utilidades.MesCastellano(12) & " se cierra el 2º semestre.", x.CUERPO)
+                              Assert.Contains("SALDO FINAL DEL SEMESTRE: 26:05", x.CUERPO)
+                              Assert.Contains("hasta el 31 de diciembre de 2031.", x.CUERPO)
+                          End Sub)
+            Assert.Equal(New TimeSpan(1, 2, 5, 0), bd.HORASMES.First(Function(x) x.IDPERSONA = p.IDPERSONA).SALDOSEMESTRE.Value)
+            tx.Rollback()
+        End Using
+    End Sub
+
 End Class
