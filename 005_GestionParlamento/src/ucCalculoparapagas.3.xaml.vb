@@ -42,11 +42,7 @@ Partial Public Class ucCalculoparapagas
     ''' as Object.
     ''' </summary>
     Public Shared Function Peralta(fi As Date, ff As Date, bd As parlamentoEntities)
-
-        'Filtramos altas en el rango de fechas
-        Dim personasAlta = (From x In bd.PERSONAS Where x.FECHAALTA >= fi And x.FECHAALTA <= ff).ToList
-
-        Return personasAlta
+        Return DatosPagas.Peralta(fi, ff, bd)
     End Function
 
     ''' <summary>
@@ -54,10 +50,6 @@ Partial Public Class ucCalculoparapagas
     ''' Framework builds, a row whose FECHABAJA is null fails both comparisons and is left out.
     ''' </summary>
     Public Shared Function Perbaja(fi As Date, ff As Date, bd As parlamentoEntities)
-
-        'Filtramos bajas en el rango de fechas
-        Dim personasBaja = (From x In bd.PERSONAS Where x.FECHABAJA >= fi And x.FECHABAJA <= ff).ToList
-
-        Return personasBaja
+        Return DatosPagas.Perbaja(fi, ff, bd)
     End Function
 End Class

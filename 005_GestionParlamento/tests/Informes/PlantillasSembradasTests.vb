@@ -90,4 +90,50 @@ Public Class PlantillasSembradasTests
         End Using
     End Sub
 
+    ' J37: a leaver, an unjustified sickness and two strikes (one of hours) in the range fill sheets 6, 7 and 8 of the
+    ' DATPAGAS workbook: the days to take off after the leaving date, the sickness records, a day or 2/7 per strike.
+    <Fact>
+    Public Sub J37_LaBajaLaEnfermedadYLaHuelgaLlenanSusHojas()
+        Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+            ' the sickness incidences the job reads (kept by the staff in the incidences screen)
+            Dim Incidencia = Function(codigo As String, descripcion As String)
+                                 Dim i = bd.INCIDENCIASCONTROLHORARIO.FirstOrDefault(Function(x) x.CODIGO.Trim = codigo Or x.DESCRIPCION = descripcion)
+                                 If i Is Nothing Then
+                                     i = New INCIDENCIASCONTROLHORARIO With {.CODIGO = codigo, .DESCRIPCION = descripcion}
+                                     bd.INCIDENCIASCONTROLHORARIO.AddObject(i)
+                                 End If
+                                 Return i
+                             End Function
+            Dim medi = Incidencia("MEDI", "MEDI"), med7 = Incidencia("MED7", "MED7"), sinJustificar = Incidencia("ENSJ", "ENFERMEDAD SIN JUSTIFICAR.")
+            Dim funcionario = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO").IDENUMERACION
+            Dim u = Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper
+            Dim baja As New PERSONAS With {.NOMBRE = "BAJA", .APELLIDOS = u, .NIF = "B" & u, .IDTIPO = funcionario, .FECHABAJA = #11/20/2037#}
+            Dim enfermo As New PERSONAS With {.NOMBRE = "ENFERMO", .APELLIDOS = u, .NIF = "E" & u, .IDTIPO = funcionario}
+            Dim huelga As New PERSONAS With {.NOMBRE = "HUELGA", .APELLIDOS = u, .NIF = "H" & u, .IDTIPO = funcionario}
+            For Each f In {#7/1/2037#, #7/2/2037#}
+                enfermo.ASISTENCIAS.Add(New ASISTENCIAS With {.FECHAINICIO = f, .FECHAOCURRENCIA = f, .INCIDENCIASCONTROLHORARIO = medi})
+            Next
+            enfermo.ASISTENCIAS.Add(New ASISTENCIAS With {.FECHAINICIO = #7/3/2037#, .FECHAOCURRENCIA = #7/3/2037#, .INCIDENCIASCONTROLHORARIO = sinJustificar})
+            huelga.HUELGAS.Add(New HUELGAS With {.FECHAINICIO = #9/10/2037#, .FECHAFIN = #9/10/2037#, .HORAS = 0})
+            huelga.HUELGAS.Add(New HUELGAS With {.FECHAINICIO = #10/10/2037#, .FECHAFIN = #10/10/2037#, .HORAS = 2})
+            For Each p In {baja, enfermo, huelga} : bd.PERSONAS.AddObject(p) : Next
+            bd.SaveChanges()
+
+            Dim wb = DatosPagas.GeneraLibro(bd, #6/1/2037#, #11/30/2037#)
+            ' the row of sheet h whose column B holds the NIF
+            Dim Fila = Function(h As Integer, nif As String) Enumerable.Range(5, 300).First(Function(f) wb.Worksheets(h).Cells("B" & f).Value.ToString = nif)
+            Dim Celda = Function(h As Integer, c As String) wb.Worksheets(h).Cells(c).Value
+            Dim f6 = Fila(6, baja.NIF)
+            Assert.Equal({"FECHA BAJA", "DIAS A RESTAR"}, {Celda(6, "F" & f6).ToString, Celda(6, "J" & f6).ToString})
+            Assert.Equal(#11/20/2037#, Celda(6, "F" & f6 + 1).DateTimeValue)
+            Assert.Equal(10.0, Celda(6, "J" & f6 + 1).NumericValue)
+            Dim f7 = Fila(7, enfermo.NIF)
+            Assert.Equal(enfermo.APELLIDOSNOMBRE, Celda(7, "C" & f7).ToString)
+            Assert.Equal(3.0, Celda(7, "J" & f7).NumericValue)
+            Dim f8 = Fila(8, huelga.NIF)
+            Assert.Equal({2 / 7, 1.0}, {Celda(8, "J" & f8 + 1).NumericValue, Celda(8, "J" & f8 + 3).NumericValue}.OrderBy(Function(x) x))
+            tx.Rollback()
+        End Using
+    End Sub
+
 End Class
