@@ -136,4 +136,19 @@ Public Class PlantillasSembradasTests
         End Using
     End Sub
 
+    ' J71: the card screens offer the template of GRUPLA.TARJETAVERTICAL; printed for a person it shows the photo and name.
+    <Fact>
+    Public Sub J71_LaTarjetaVerticalLlevaLaFotoYElNombre()
+        Using bd = NominasTests.Conexion(), foto As New IO.MemoryStream, imagen As New System.Drawing.Bitmap(60, 80)
+            Dim t = Comun.ObtienePlantillas(bd, {"GRUPLA.TARJETAVERTICAL"}, False).Single(Function(x) x.Descripcion = "TARJETA VERTICAL")
+            imagen.Save(foto, System.Drawing.Imaging.ImageFormat.Png)
+            Dim p As New PERSONAS With {.NOMBRE = "TARJETA", .APELLIDOS = "VERTICAL PRUEBA", .FICHEROS = New bdParlamento.FICHEROS With {.FICHERO = foto.ToArray}}
+            Dim pdf = Utilidades.ObtieneImpreso(bd, bd.PLANTILLAS.First(Function(x) x.IDPLANTILLA = t.idPlantilla), New List(Of PERSONAS) From {p}, Nothing)
+            Assert.Equal("TARJETA VERTICAL PRUEBA", CombinacionTests.Texto(pdf).Trim)
+            Using d = UglyToad.PdfPig.PdfDocument.Open(pdf)
+                Assert.Single(d.GetPage(1).GetImages())
+            End Using
+        End Using
+    End Sub
+
 End Class

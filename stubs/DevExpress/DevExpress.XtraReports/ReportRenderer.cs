@@ -18,7 +18,8 @@
 // the data row; inside a DetailReportBand the path may start with its DataMember), and
 // [Parameters.Name] or [?Name] (a parameter's value). A child <XRBinding PropertyName="Text"
 // DataMember="Field" FormatString="{0:N2}"/> (or Parameter="Name") binds the text as the designer's
-// XRBinding does; a child <XRSummary Running="Group" FormatString="{0:N2}"/> makes it the sum of
+// XRBinding does (in an XRPictureBox, <XRBinding PropertyName="ImageSource" DataMember="Field"/> draws the image
+// bytes of the field); a child <XRSummary Running="Group" FormatString="{0:N2}"/> makes it the sum of
 // that field over the rows of the level. Sizes are in report units: hundredths of an inch, or
 // tenths of a millimetre with ReportUnit="TenthsOfAMillimeter"; font sizes in points.
 // Not done by this stand-in: FormattingRule conditions, grouping by GroupField, CanGrow.
@@ -303,9 +304,9 @@ namespace DevExpress.XtraReports.UI
                         top += h;
                     }
                     return;
-                case XRPictureBox pb when pb.Image != null:
+                case XRPictureBox pb when Picture(pb, ctx) is Image image:
                     var ms = new MemoryStream();
-                    pb.Image.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
+                    image.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
                     var img = XImage.FromStream(ms);
                     var ir = rect;
                     if (pb.Sizing == ImageSizeMode.ZoomImage || pb.Sizing == ImageSizeMode.Squeeze)
@@ -325,6 +326,15 @@ namespace DevExpress.XtraReports.UI
             }
             DrawBorders(g, c.Borders, c.BorderWidth, rect);
             foreach (var child in c.Controls) Draw(g, l, r, child, (float)rect.Left, (float)rect.Top, ctx, font);
+        }
+
+        /// <summary>A picture box's image: its Image, or the field its ImageSource binding names (image bytes, as a photo is stored).</summary>
+        static Image Picture(XRPictureBox pb, Ctx ctx)
+        {
+            var b = pb.DataBindings.FirstOrDefault(x => x.PropertyName == "ImageSource");
+            if (b == null) return pb.Image;
+            var v = Field(ctx, b.DataMember);
+            return v is byte[] bytes && bytes.Length > 0 ? Image.FromStream(new MemoryStream(bytes)) : v as Image;
         }
 
         static void DrawText(XGraphics g, XRControl c, XRect rect, string text, DXFont font)
