@@ -1073,6 +1073,7 @@ Partial Public Class GeneraXHTMLPicadasEF
             If ActualizoMes Then bd.SaveChanges()
             ' Any existing file is deleted before the new one is written.
             If IO.File.Exists(FicheroDestino) Then IO.File.Delete(FicheroDestino)
+            If SoloIncumplimientos Then BloquesPlantilla = Incumplimientos(BloquesPlantilla)
             norbeno.xhtml.CrearXHTML(pl.FICHEROS.FICHERO, FicheroDestino, BloquesPlantilla.ToArray)
             If Not Background Then
                 If DevExpress.Xpf.Core.DXSplashScreen.IsActive Then

@@ -8,7 +8,7 @@ Imports Xunit
 
 Public Class ListadosTests
 
-    Private Shared Function Conexion() As parlamentoEntities
+    Friend Shared Function Conexion() As parlamentoEntities
         Return Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal, "", "")
     End Function
 
@@ -30,7 +30,7 @@ Public Class ListadosTests
         "<!--BLOQUE DATOSTOT--><tr><td>TOTAL $001</td><td>$002</td><td>SALDO $005</td></tr><!--FIN DATOSTOT--></body></html>"
 
     ''' <summary>A listable person of a new department with a 07:00 morning schedule (all of 2031) and punches on Monday 3 and Tuesday 4 March 2031.</summary>
-    Private Shared Function PersonaConPicadas(bd As parlamentoEntities) As PERSONAS
+    Friend Shared Function PersonaConPicadas(bd As parlamentoEntities) As PERSONAS
         Dim p = NuevaPersona(bd)
         p.LISTABLEPARAELHORARIO = True
         p.ENUMERACIONES6 = New ENUMERACIONES With {.CODIGO = "DEP." & p.NOMBRE, .DESCRIPCION = "DEPARTAMENTO " & p.NOMBRE}

@@ -546,6 +546,22 @@ INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('TARJETA VERT
   </DetailBand>
 </XtraReport>');
 INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO, IDGRUPOPLANTILLA) VALUES ('TARJETAVERTICAL', 'TARJETA VERTICAL', LAST_INSERT_ID(), (SELECT IDENUMERACION FROM ENUMERACIONES WHERE CODIGO = 'GRUPLA.TARJETAVERTICAL'));
+-- Schedule non-compliance between dates (J79): ucPersonas offers it (group GRUPLA.PERSONAS) and opens
+-- ucPicadasEFincumplimiento, which lays GeneraXHTMLPicadasEF's punches listing (Incumplimiento: only the days with a
+-- breach) out with this XHTML template, written to an .xls: its blocks and the values GeneraXHTMLPicadasEF gives them
+-- (LISTHOR $001 table class, $002 period, $003 date; CABEDEPA department; CABENOMB name, NIF; CABEFECH day; DATOSHOR
+-- date, punch, time counted, incidence, hours due, worked, difference, incidence time, $100 its class; DATOSTOT totals).
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('INCUMPLIMIENTO DE HORARIO ENTRE FECHAS', 'LISINCU.xhtml',
+'<html xmlns="http://www.w3.org/1999/xhtml"><head><meta http-equiv="Content-Type" content="text/html; charset=utf-8" /><title>INCUMPLIMIENTO DE HORARIO</title>
+<style>.rojo{color:#c00000}.verde{color:#008000}.tablaNoPrimera{page-break-before:always}th{text-align:left}</style></head><body>
+<!--BLOQUE LISTHOR--><table class="$001"><tr><th colspan="8">INCUMPLIMIENTO DE HORARIO DEL $002</th></tr><tr><td colspan="8">Emitido el $003</td></tr><!--FIN LISTHOR-->
+<!--BLOQUE CABEDEPA--><tr><th colspan="8">$001</th></tr><!--FIN CABEDEPA-->
+<!--BLOQUE CABENOMB--><tr><th colspan="8">$001 ($002)</th></tr><tr><th>FECHA</th><th>PICADA</th><th>HORA</th><th>INCIDENCIA</th><th>JORNADA</th><th>TRABAJADO</th><th>DIFERENCIA</th><th>INCUMPLIMIENTO</th></tr><!--FIN CABENOMB-->
+<!--BLOQUE CABEFECH--><tr><td colspan="8"><b>$001</b></td></tr><!--FIN CABEFECH-->
+<!--BLOQUE DATOSHOR--><tr class="$100"><td>$001</td><td>$002</td><td>$003</td><td>$004</td><td>$005</td><td>$006</td><td>$009</td><td>$010</td></tr><!--FIN DATOSHOR-->
+<!--BLOQUE DATOSTOT--><tr><th colspan="4">TOTALES</th><th>$001</th><th>$002</th><th class="$100">SALDO $005</th><th>$006</th></tr></table><!--FIN DATOSTOT-->
+</body></html>');
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO, IDGRUPOPLANTILLA) VALUES ('LISINCU', 'INCUMPLIMIENTO DE HORARIO ENTRE FECHAS', LAST_INSERT_ID(), (SELECT IDENUMERACION FROM ENUMERACIONES WHERE CODIGO = 'GRUPLA.PERSONAS'));
 
 
 -- Issue 25: rows the jobs of issue 25 read by code.

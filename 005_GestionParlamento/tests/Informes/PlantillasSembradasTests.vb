@@ -151,4 +151,14 @@ Public Class PlantillasSembradasTests
         End Using
     End Sub
 
+    ' J79: ucPersonas offers the templates of GRUPLA.PERSONAS and opens the non-compliance screen for the one coded
+    ' LISINCU (its listing is tested in 002's IncumplimientoTests).
+    <Fact>
+    Public Sub J79_LasPersonasOfrecenElListadoDeIncumplimiento()
+        Using bd = NominasTests.Conexion()
+            Dim lisincu = bd.PLANTILLAS.First(Function(x) x.CODIGO = "LISINCU").IDPLANTILLA
+            Assert.Contains(lisincu, Comun.ObtienePlantillas(bd, {"GRUPLA.PERSONAS"}, False).Select(Function(x) x.idPlantilla))
+        End Using
+    End Sub
+
 End Class
