@@ -4,8 +4,8 @@ Imports GestionParlamento.Tests.InformesCombinacion
 Imports GestionParlamento.Tests.PantallasNominas
 Imports Xunit
 
-' Issue 24: the jobs that stopped on a template or code the seed lacked, run on the seeded rows, each inside a
-' rolled-back transaction.
+' Issue 24: the jobs that stopped on a template or code the seed lacked, run on the seeded rows (those that write,
+' inside a rolled-back transaction).
 Public Class PlantillasSembradasTests
 
     ' J43: ucLisPerCamPues prints CambiosPuesto's list with template LIPECAPU and the screen's dates as parameters.
