@@ -13,7 +13,8 @@ Namespace Ficheros
             End If
         End Sub
 
-        ' J19: the Firmadoc pack of a payroll: the withholdings document writes one SEPA transfer per union.
+        ' J19: the Firmadoc pack of a payroll: the withholdings document writes one SEPA transfer per union and per party,
+        ' and each party's PDF (template APOFORPOL) with that party's contributors only.
         <Fact>
         Public Sub ElPaqueteFirmadocEscribeLaTransferenciaDeLasCuotasSindicales()
             Dim n = New Random().Next(100000000, 999999999).ToString
@@ -45,6 +46,15 @@ Namespace Ficheros
                     c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.IDCONCEPTOSGENERALES = sindicato.IDCONCEPTOSGENERALES, .TOTALDEDUCCIONES = importe, .IMPORTE = importe})
                     bd.NOMINATRABAJADORCABECERA.AddObject(c)
                 Next
+                Dim cuapfopo = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "CUAPFOPO").IDCONCEPTOSGENERALES
+                For Each p In {({"P", "ES1000000000000000000001", "25.5"}), ({"Z", "ES2000000000000000000002", "10"})}
+                    Dim persona As New PERSONAS With {.NIF = p(0) & "D" & n, .NOMBRE = "LUIS", .APELLIDOS = "APORTANTE " & p(0), .CUENTASCOTIZACIONPATRONAL = ccc}
+                    persona.PERSONASLEGISLATURAS.Add(New PERSONASLEGISLATURAS With {.FECHAINICIO = #1/1/2023#,
+                        .PARTIDOSPOLITICOS = New PARTIDOSPOLITICOS With {.NOMBRE = "PARTIDO " & p(0) & n, .[ALIAS] = p(0) & n, .IBAN = p(1), .DIRECCION = "CALLE MAYOR 1", .POBLACION = "30001 MURCIA"}})
+                    Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2024, .MESNOMINA = 3, .ENUMERACIONES3 = funcionario, .PERSONAS = persona}
+                    c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.IDCONCEPTOSGENERALES = cuapfopo, .TOTALDEDUCCIONES = CDec(p(2)), .IMPORTE = CDec(p(2))})
+                    bd.NOMINATRABAJADORCABECERA.AddObject(c)
+                Next
                 bd.SaveChanges()
 
                 Dim dir = Path.Combine(Path.GetTempPath(), "firmadoc_" & n)
@@ -57,9 +67,16 @@ Namespace Ficheros
                 Assert.Equal("RELACION RETENCIONES NOMINA " & n & ".xml", Path.GetFileName(f))
                 Dim xml = XDocument.Load(f)
                 Dim valor = Function(nombre As String) xml.Descendants().First(Function(e) e.Name.LocalName = nombre).Value
-                Assert.Equal("1", valor("NbOfTxs"))
-                Assert.Equal(22.5D, Decimal.Parse(valor("CtrlSum"), Globalization.CultureInfo.InvariantCulture))
-                Assert.Equal({"ES9121000418450200051332", "ES7921000813610123456789"}, xml.Descendants().Where(Function(e) e.Name.LocalName = "IBAN").Select(Function(e) e.Value))
+                Assert.Equal("3", valor("NbOfTxs"))
+                Assert.Equal(58D, Decimal.Parse(valor("CtrlSum"), Globalization.CultureInfo.InvariantCulture))
+                Assert.Equal({"ES9121000418450200051332", "ES7921000813610123456789", "ES1000000000000000000001", "ES2000000000000000000002"},
+                             xml.Descendants().Where(Function(e) e.Name.LocalName = "IBAN").Select(Function(e) e.Value))
+                Dim primero = InformesCombinacion.CombinacionTests.Texto(File.ReadAllBytes(Path.Combine(dir, "P" & n & "NOMINA " & n & ".pdf")))
+                Assert.Contains("APORTACIONES A FORMACIONES POLÍTICAS", primero)
+                Assert.Contains("PD" & n & " APORTANTE P, LUIS " & (25.5D).ToString("N2"), primero)
+                Dim segundo = InformesCombinacion.CombinacionTests.Texto(File.ReadAllBytes(Path.Combine(dir, "Z" & n & "NOMINA " & n & ".pdf")))
+                Assert.Contains("ZD" & n, segundo)
+                Assert.DoesNotContain("PD" & n, segundo)
             End Using
         End Sub
 

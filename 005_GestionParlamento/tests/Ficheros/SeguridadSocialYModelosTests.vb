@@ -6,7 +6,7 @@ Imports Xunit
 
 Namespace Ficheros
 
-    ''' <summary>Issue 23: the SILTRA files' settlement type (J20, J21), the Model 111 template (J28) and the Firmadoc menu row and party PDF (J19).</summary>
+    ''' <summary>Issue 23: the SILTRA files' settlement type (J20, J21), and the Model 111 template (J28).</summary>
     Public Class SeguridadSocialYModelosTests
 
         Private Shared Function Xml(o As Object) As XDocument
@@ -73,58 +73,6 @@ Namespace Ficheros
                 Assert.Contains("Clave A: perceptores 2, importe " & d.BaseClaveA & ", retenciones " & d.CuotaClaveA, t)
                 Assert.Contains("(claves A y F): perceptores 3, importe " & d.BaseClaveAF & ", retenciones " & d.CuotaClaveAF, t)
                 Assert.Contains("Total a ingresar: " & (270D).ToString("N2"), t)
-            End Using
-        End Sub
-
-        ' J19: the withholdings document of a payroll with party contributions writes each party's PDF from template APOFORPOL
-        ' (the payslips' person, DNI and amount), with that party's contributors only.
-        <Fact>
-        Public Sub FirmadocEscribeElPdfDeAportacionesDeCadaPartido()
-            Dim n = New Random().Next(100000000, 999999999).ToString
-            Dim dir = Path.Combine(Path.GetTempPath(), "firmadoc23_" & n)
-            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
-                For Each c In {({"RTJU", "RETENCION JUDICIAL"}), ({"CUAPFOPO", "CUOTA APORTACION FORMACION POLITICA"}), ({"COTMUTMUF", "COTIZACION MUTUALIDAD MUFACE"}),
-                               ({"COTMUTMUG", "COTIZACION MUGEJU"}), ({"COTPHU", "COTIZACION PHU"}), ({"COTDERPAS", "COTIZACION DERECHOS PASIVOS"}), ({"CUOSIN", "CUOTA SINDICATO"})}
-                    FirmadocTests.Concepto(bd, c(0), c(1))
-                Next
-                bd.SaveChanges()
-                Dim clave = "F" & n
-                Dim grupo = bd.GRUPOSENUMERACIONES.First(Function(g) g.GRUPO = "TIPCUEN")
-                Dim cuenta As New ENUMERACIONES With {.CODIGO = "TIPCUEN." & n, .DESCRIPCION = "CUENTA " & n, .VALORALFABETICO1 = clave, .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}
-                bd.ENUMERACIONES.AddObject(cuenta)
-                For Each d In {({"IBAN", "ES9121000418450200051332"}), ({"BIC", "CAIXESBBXXX"}), ({"CIF", "S3000000A"}), ({"DOMICILIO", "PASEO"}),
-                               ({"CPO", "30203"}), ({"NUMDOMICILIO", "53"}), ({"CIUDAD", "CARTAGENA"}), ({"RAZONSOCIAL", "ASAMBLEA"})}
-                    bd.ENUMERACIONES.AddObject(New ENUMERACIONES With {.CODIGO = clave & "." & d(0), .DESCRIPCION = d(0), .VALORALFABETICO1 = d(1), .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION})
-                Next
-                Dim partido As New PARTIDOSPOLITICOS With {.NOMBRE = "PARTIDO " & n, .[ALIAS] = "P" & n, .IBAN = "ES7921000813610123456789", .DIRECCION = "CALLE MAYOR 1", .POBLACION = "30001 MURCIA"}
-                Dim persona As New PERSONAS With {.NIF = "D" & n, .NOMBRE = "LUIS", .APELLIDOS = "APORTANTE", .CUENTASCOTIZACIONPATRONAL = New CUENTASCOTIZACIONPATRONAL With {.CODIGO = "30" & n}}
-                persona.PERSONASLEGISLATURAS.Add(New PERSONASLEGISLATURAS With {.PARTIDOSPOLITICOS = partido, .FECHAINICIO = #1/1/2095#})
-                Dim nomina As New NOMINAS With {.DESCRIPCION = "NOMINA " & n, .AÑO = 2099, .MES = 3, .FECHAINICIO = #3/1/2099#}
-                Dim cabecera As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2099, .MESNOMINA = 3, .PERSONAS = persona,
-                                                                 .ENUMERACIONES3 = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO")}
-                Dim cuapfopo = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "CUAPFOPO").IDCONCEPTOSGENERALES
-                cabecera.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.IDCONCEPTOSGENERALES = cuapfopo, .TOTALDEDUCCIONES = 25.5D, .IMPORTE = 25.5D})
-                bd.NOMINATRABAJADORCABECERA.AddObject(cabecera)
-                ' A member of a second party, listed after the first
-                Dim otra As New PERSONAS With {.NIF = "E" & n, .NOMBRE = "ANA", .APELLIDOS = "OTRA", .CUENTASCOTIZACIONPATRONAL = persona.CUENTASCOTIZACIONPATRONAL}
-                otra.PERSONASLEGISLATURAS.Add(New PERSONASLEGISLATURAS With {.PARTIDOSPOLITICOS = New PARTIDOSPOLITICOS With {.NOMBRE = "PARTIDO Z" & n, .[ALIAS] = "Z" & n, .IBAN = "ES7921000813610123456789"}, .FECHAINICIO = #1/1/2095#})
-                Dim segunda As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2099, .MESNOMINA = 3, .PERSONAS = otra, .ENUMERACIONES3 = cabecera.ENUMERACIONES3}
-                segunda.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.IDCONCEPTOSGENERALES = cuapfopo, .TOTALDEDUCCIONES = 10D, .IMPORTE = 10D})
-                bd.NOMINATRABAJADORCABECERA.AddObject(segunda)
-                bd.SaveChanges()
-
-                Directory.CreateDirectory(dir)
-                GestionParlamento.FirmadocFicheros.GeneraFicherosFirmadoc(bd, nomina.IDNOMINAS, New List(Of Integer), bd.ENUMERACIONES.Where(Function(x) x.CODIGO = "FIRMADOC.RELRET").ToList,
-                                                                         cuenta.IDENUMERACION, "1", #3/25/2099#, #3/28/2099#, dir)
-                Dim t = InformesCombinacion.CombinacionTests.Texto(File.ReadAllBytes(Path.Combine(dir, "P" & n & "NOMINA " & n & ".pdf")))
-                Assert.Contains("APORTACIONES A FORMACIONES POLÍTICAS", t)
-                Assert.Contains("D" & n & " " & persona.APELLIDOSNOMBRE & " " & (25.5D).ToString("N2"), t)
-                Assert.Contains("ES7921000813610123456789", t)
-                Dim t2 = InformesCombinacion.CombinacionTests.Texto(File.ReadAllBytes(Path.Combine(dir, "Z" & n & "NOMINA " & n & ".pdf")))
-                Assert.Contains("E" & n, t2)
-                Assert.DoesNotContain("D" & n, t2)
-                Directory.Delete(dir, True)
-                tx.Rollback()
             End Using
         End Sub
 
