@@ -623,6 +623,85 @@ INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('INCUMPLIMIEN
 </body></html>');
 INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO, IDGRUPOPLANTILLA) VALUES ('LISINCU', 'INCUMPLIMIENTO DE HORARIO ENTRE FECHAS', LAST_INSERT_ID(), (SELECT IDENUMERACION FROM ENUMERACIONES WHERE CODIGO = 'GRUPLA.PERSONAS'));
 
+-- Model 190 (J27, ucGeneracion190): after writing the file the screen prints template 190 over the DatosModelo190 it
+-- wrote (a one-item list): the declarant's totals, then one line per recipient record (key, subkey, amounts).
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('MODELO 190', '190.xml',
+'<XtraReport PageWidth="827" PageHeight="1169" Margins="40,40,40,40" Font="Arial,9">
+  <TopMarginBand HeightF="40"><XRLabel LocationFloat="0,12" SizeF="747,20" Font="Arial,12,Bold" Text="MODELO 190" /></TopMarginBand>
+  <DetailBand HeightF="84">
+    <XRLabel LocationFloat="0,0" SizeF="747,18" Font="Arial,10,Bold" Text="EJERCICIO [Declarante.Ejercicio] [Declarante.NifDeclarante] [Declarante.ApeNombreRsoDeclarante]" />
+    <XRLabel LocationFloat="0,20" SizeF="747,18" Text="Nº DE REGISTROS [Declarante.NumTotaldePercepciones]" />
+    <XRLabel LocationFloat="0,38" SizeF="120,18" Text="PERCEPCIONES" /><XRLabel LocationFloat="120,38" SizeF="90,18" TextAlignment="TopRight"><XRBinding PropertyName="Text" DataMember="Declarante.ImpTotPercepcionesParEnt" FormatString="{0:0}" /></XRLabel><XRLabel LocationFloat="210,38" SizeF="30,18"><XRBinding PropertyName="Text" DataMember="Declarante.ImpTotPercepcionesParDec" FormatString=",{0:00}" /></XRLabel>
+    <XRLabel LocationFloat="260,38" SizeF="120,18" Text="RETENCIONES" /><XRLabel LocationFloat="380,38" SizeF="90,18" TextAlignment="TopRight"><XRBinding PropertyName="Text" DataMember="Declarante.ImpTotRetencionesParEnt" FormatString="{0:0}" /></XRLabel><XRLabel LocationFloat="470,38" SizeF="30,18"><XRBinding PropertyName="Text" DataMember="Declarante.ImpTotRetencionesParDec" FormatString=",{0:00}" /></XRLabel>
+    <XRLabel LocationFloat="0,64" SizeF="90,18" Font="Arial,9,Bold" Text="NIF" /><XRLabel LocationFloat="90,64" SizeF="367,18" Font="Arial,9,Bold" Text="PERCEPTOR" /><XRLabel LocationFloat="457,64" SizeF="60,18" Font="Arial,9,Bold" Text="CLAVE" />
+    <XRLabel LocationFloat="517,64" SizeF="115,18" Font="Arial,9,Bold" TextAlignment="TopRight" Text="PERCEPCIÓN" /><XRLabel LocationFloat="632,64" SizeF="115,18" Font="Arial,9,Bold" TextAlignment="TopRight" Text="RETENCIÓN" />
+  </DetailBand>
+  <DetailReportBand DataMember="Perceptores">
+    <DetailBand HeightF="18">
+      <XRLabel LocationFloat="0,0" SizeF="90,18" Text="[NifPerceptor]" /><XRLabel LocationFloat="90,0" SizeF="367,18" Text="[ApeNombreRsoPerceptor]" /><XRLabel LocationFloat="457,0" SizeF="60,18" Text="[ClavePercepcion][SubClave]" />
+      <XRLabel LocationFloat="517,0" SizeF="115,18" TextAlignment="TopRight"><XRBinding PropertyName="Text" DataMember="PerDineNoIncaLabPerint" FormatString="{0:N2}" /></XRLabel>
+      <XRLabel LocationFloat="632,0" SizeF="115,18" TextAlignment="TopRight"><XRBinding PropertyName="Text" DataMember="PerDineNoIncaLabRetPra" FormatString="{0:N2}" /></XRLabel>
+    </DetailBand>
+  </DetailReportBand>
+</XtraReport>');
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('190', 'MODELO 190', LAST_INSERT_ID());
+-- Templates of the person list (group GRUPLA.PERSONAS) that ucPersonas routes by code: GEINHO opens ucGenInc, which
+-- prints it over AccionesPersonas.ObtieneIncidenciasHorario (the punches with an incidence, by person and hour) with
+-- the screen's dates FechaInicio/FechaFin; ENVCORSAL opens the time-balance notices (ucEnvioCorreosSaldo) for the
+-- chosen persons and prints nothing, so it has no file.
+INSERT INTO FICHEROS (DESCRIPCION, NOMBREFICHERO, FICHERO) VALUES ('INCIDENCIAS DE HORARIO', 'GEINHO.xml',
+'<XtraReport PageWidth="827" PageHeight="1169" Margins="40,40,40,40" Font="Arial,9">
+  <Parameter Name="FechaInicio" Type="System.DateTime" /><Parameter Name="FechaFin" Type="System.DateTime" />
+  <TopMarginBand HeightF="40"><XRLabel LocationFloat="0,12" SizeF="747,20" Font="Arial,12,Bold" Text="INCIDENCIAS DE HORARIO" /></TopMarginBand>
+  <GroupHeaderBand HeightF="42" RepeatEveryPage="true">
+    <XRLabel LocationFloat="0,0" SizeF="40,18" Text="DEL" /><XRLabel LocationFloat="40,0" SizeF="80,18"><XRBinding PropertyName="Text" Parameter="FechaInicio" FormatString="{0:dd/MM/yyyy}" /></XRLabel>
+    <XRLabel LocationFloat="120,0" SizeF="30,18" Text="AL" /><XRLabel LocationFloat="150,0" SizeF="80,18"><XRBinding PropertyName="Text" Parameter="FechaFin" FormatString="{0:dd/MM/yyyy}" /></XRLabel>
+    <XRLabel LocationFloat="0,22" SizeF="80,18" Font="Arial,9,Bold" Text="NIF" /><XRLabel LocationFloat="80,22" SizeF="260,18" Font="Arial,9,Bold" Text="APELLIDOS Y NOMBRE" />
+    <XRLabel LocationFloat="340,22" SizeF="130,18" Font="Arial,9,Bold" Text="PICADA" /><XRLabel LocationFloat="470,22" SizeF="277,18" Font="Arial,9,Bold" Text="INCIDENCIA" />
+  </GroupHeaderBand>
+  <DetailBand HeightF="18">
+    <XRLabel LocationFloat="0,0" SizeF="80,18" Text="[PERSONAS.NIF]" /><XRLabel LocationFloat="80,0" SizeF="260,18" Text="[PERSONAS.APELLIDOSNOMBRE]" />
+    <XRLabel LocationFloat="340,0" SizeF="130,18"><XRBinding PropertyName="Text" DataMember="HORA" FormatString="{0:dd/MM/yyyy HH:mm}" /></XRLabel>
+    <XRLabel LocationFloat="470,0" SizeF="277,18" Text="[INCIDENCIASCONTROLHORARIO.CODIGO] [INCIDENCIASCONTROLHORARIO.DESCRIPCION]" />
+  </DetailBand>
+</XtraReport>');
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO, IDGRUPOPLANTILLA) VALUES ('GEINHO', 'INCIDENCIAS DE HORARIO', LAST_INSERT_ID(), (SELECT IDENUMERACION FROM ENUMERACIONES WHERE CODIGO = 'GRUPLA.PERSONAS'));
+INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDGRUPOPLANTILLA) VALUES ('ENVCORSAL', 'ENVÍO DE CORREOS DE SALDO HORARIO', (SELECT IDENUMERACION FROM ENUMERACIONES WHERE CODIGO = 'GRUPLA.PERSONAS'));
+-- Payroll concepts the jobs read by a fixed name (NOMBRE) or description: the IT lines of the payroll engine
+-- (RehacerNominaIt, J03) and the regularisation (J06: RESS, the contribution difference), the engine's contribution and
+-- IRPF lines (CSS, TIPO CM the contribution the regularisation compares; IRPF; order 999 as the engine gives those lines;
+-- CSS read by Model 190 J27 too), the Firmadoc pack's deductions (J19), the social-fund aid of the yearly pay sheets
+-- (J34, J35) and the pay items of the transparency files (J40). Retributions are subject to IRPF and Social Security
+-- (EXTRA for the extra-pay ones); budget applications and order are left to the staff (ucConceptosGenerales).
+INSERT INTO CONCEPTOSGENERALES (NOMBRE, DESCRIPCION, RETRIBUCIONES, DEDUCCIONES, COTIZAIRPF, COTIZASEGURIDADSOCIAL, EXTRA, PERTENECELIQUIDACIONES, PERTENECENOMINA, TIPO, ORDEN) VALUES
+('PREECOITACOM', 'PRESTACIONES ECONÓMICAS POR IT A COMPENSAR', 1, 0, 1, 1, 0, 0, 1, NULL, NULL),
+('PREPORDIRREENIT', 'PRESTACIONES POR DIFERENCIAS RETRIBUTIVAS EN IT', 1, 0, 1, 1, 0, 0, 1, NULL, NULL),
+('RESS', 'REGULARIZACION SEGURIDAD SOCIAL', 0, 1, 0, 0, 0, 0, 1, NULL, NULL),
+('CSS', 'COTIZACION SEGURIDAD SOCIAL', 0, 1, 0, 0, 0, 0, 1, 'CM', 999),
+('IRPF', 'IRPF', 0, 1, 0, 0, 0, 0, 1, NULL, 999),
+('RTJU', 'RETENCION JUDICIAL', 0, 1, 0, 0, 0, 0, 1, NULL, NULL),
+('CUAPFOPO', 'CUOTA APORTACION FORMACION POLITICA', 0, 1, 0, 0, 0, 0, 1, NULL, NULL),
+('COTMUTMUF', 'COTIZACION MUTUALIDAD MUFACE', 0, 1, 0, 0, 0, 0, 1, NULL, NULL),
+('COTMUTMUG', 'COTIZACION MUTUALIDAD MUGEJU', 0, 1, 0, 0, 0, 0, 1, NULL, NULL),
+('COTPHU', 'COTPHU', 0, 1, 0, 0, 0, 0, 1, NULL, NULL),
+('DESMUT', 'DESMUT', 0, 1, 0, 0, 0, 0, 1, NULL, NULL),
+('COTIZACION DERECHOS PASIVOS', 'COTIZACION DERECHOS PASIVOS', 0, 1, 0, 0, 0, 0, 1, NULL, NULL),
+('CUOTA SINDICATO', 'CUOTA SINDICATO', 0, 1, 0, 0, 0, 0, 1, NULL, NULL),
+('FONDO ACCION SOCIAL', 'FONDO ACCION SOCIAL', 1, 0, 1, 1, 0, 0, 1, NULL, NULL),
+('SUELDO', 'SUELDO', 1, 0, 1, 1, 0, 0, 1, NULL, NULL),
+('SUELDO EXTRA', 'SUELDO EXTRA', 1, 0, 1, 1, 1, 0, 1, NULL, NULL),
+('OTROS.COMPLEMENTOS', 'OTROS COMPLEMENTOS', 1, 0, 1, 1, 0, 0, 1, NULL, NULL),
+('OTROS.COMPLEMENTOS.EXTRA', 'OTROS COMPLEMENTOS EXTRA', 1, 0, 1, 1, 1, 0, 1, NULL, NULL),
+('TRIA', 'TRIENIOS', 1, 0, 1, 1, 0, 0, 1, NULL, NULL),
+('ATRTRI', 'ATRASOS TRIENIOS', 1, 0, 1, 1, 0, 0, 1, NULL, NULL),
+('TAE', 'TRIENIOS EXTRA', 1, 0, 1, 1, 1, 0, 1, NULL, NULL),
+('SEXENIOS', 'SEXENIOS', 1, 0, 1, 1, 0, 0, 1, NULL, NULL),
+('QUINQUENIOS', 'QUINQUENIOS', 1, 0, 1, 1, 0, 0, 1, NULL, NULL),
+('QUINQUENIOSEXTRA', 'QUINQUENIOS EXTRA', 1, 0, 1, 1, 1, 0, 1, NULL, NULL);
+UPDATE CONCEPTOSGENERALES SET IDCONCEPTOGENERAL = IDCONCEPTOSGENERALES WHERE IDCONCEPTOGENERAL IS NULL AND NOMBRE IN ('PREECOITACOM',
+'PREPORDIRREENIT', 'RESS', 'CSS', 'IRPF', 'RTJU', 'CUAPFOPO', 'COTMUTMUF', 'COTMUTMUG', 'COTPHU', 'DESMUT', 'COTIZACION DERECHOS PASIVOS',
+'CUOTA SINDICATO', 'FONDO ACCION SOCIAL', 'SUELDO', 'SUELDO EXTRA', 'OTROS.COMPLEMENTOS', 'OTROS.COMPLEMENTOS.EXTRA', 'TRIA', 'ATRTRI', 'TAE',
+'SEXENIOS', 'QUINQUENIOS', 'QUINQUENIOSEXTRA');
 
 -- Issue 25: rows the jobs of issue 25 read by code.
 -- The state ucAsistencia logs on every save (J75).

@@ -64,10 +64,8 @@ Namespace InformesCombinacion
         <Fact>
         Public Sub J40_TransparenciaSubeUnFicheroPorDiputadoAlSftp()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction(), sftp = Utilidades.ConectaServidorSftp(bd)
-                Dim conceptos = {"SUELDO", "SUELDO EXTRA", "OTROS.COMPLEMENTOS", "OTROS.COMPLEMENTOS.EXTRA", "TRIA", "ATRTRI", "TAE", "SEXENIOS", "QUINQUENIOS", "QUINQUENIOSEXTRA"}.
-                    Select(Function(x) New CONCEPTOSGENERALES With {.NOMBRE = x, .DESCRIPCION = x}).ToList
-                conceptos.ForEach(Sub(x) bd.CONCEPTOSGENERALES.AddObject(x))
-                bd.SaveChanges()
+                ' The ten concepts the job reads by name are seeded.
+                Dim sueldo = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "SUELDO")
                 Dim l As New LEGISLATURAS With {.NUMERO = 2099}
                 bd.LEGISLATURAS.AddObject(l)
                 bd.ENUMERACIONES.First(Function(x) x.CODIGO = "LEGACT.NUM").VALORNUMERICO1 = 2099
@@ -77,7 +75,7 @@ Namespace InformesCombinacion
                 Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = n, .PERSONAS = cargo, .ESLIQUIDACIONDIPUTADO = True, .TOTALDEVENGADO = 3000, .TOTALSEGURIDADSOCIAL = 100, .TOTALIRPF = 600,
                                                           .MUTUA = New ENUMERACIONES With {.CODIGO = "T40.MUTUA", .DESCRIPCION = "SEGURIDAD SOCIAL"},
                                                           .ENUMERACIONES3 = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.ALTOCARGO")}
-                c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.CONCEPTOSGENERALES = conceptos(0), .IDCONCEPTOGENERAL = conceptos(0).IDCONCEPTOSGENERALES, .TOTALRETRIBUCIONES = 3000})
+                c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.CONCEPTOSGENERALES = sueldo, .IDCONCEPTOGENERAL = sueldo.IDCONCEPTOSGENERALES, .TOTALRETRIBUCIONES = 3000})
                 bd.NOMINATRABAJADORCABECERA.AddObject(c)
                 bd.PERSONAS.AddObject(miembro)
                 bd.SaveChanges()
