@@ -749,7 +749,6 @@ Partial Public Class NOMINAS
     Public Property FECHAINICIOLIQUIDACIONDIETA As Date?
     Public Property FECHAPAGO As Date?
     Public Property GENERANOMINILLA As Boolean
-    Public Property IDNOMINA As Integer?
     Public Property IDPERSONA As Integer?
     Public Property IDSITUACIONNOMINA As Integer?
     Public Property IDTIPO As Integer?

@@ -107,6 +107,9 @@ Public Module AccionesNominas
                 Incidencia.IDNOMINA = IdNominaDestino
                 Incidencia.MESNOMINA = NominaDestino.MES
                 Incidencia.AÑONOMINA = NominaDestino.AÑO
+                ' The destination payroll's dates, by which the engine takes the incidence
+                Incidencia.FECHAINICIO = NominaDestino.FECHAINICIO
+                Incidencia.FECHAFIN = NominaDestino.FECHAFIN
                 ' The key is reset so the inserted row does not reuse the source entry's key.
                 Incidencia.IDINCIDENCIA = 0
             Next
@@ -294,7 +297,7 @@ Public Module AccionesNominas
     Public Sub CopiarIncidenciasAPersonas(bd As bdParlamento.parlamentoEntities, IdNominaActual As Integer, IdNominaDestino As Integer, ListaIncidencias As List(Of bdParlamento.INCIDENCIAS), IDPERSONA As Integer)
         Try
             Dim NominaDestino As bdParlamento.NOMINAS = (From x In bd.NOMINAS
-                               Where x.IDNOMINA = IdNominaDestino).First
+                               Where x.IDNOMINAS = IdNominaDestino).First
             For Each Incidencia As bdParlamento.INCIDENCIAS In ListaIncidencias
                 ' The state must be Added before the key is reset, since the context rejects key
                 ' changes on unchanged tracked entities. The listed objects themselves are
@@ -304,6 +307,9 @@ Public Module AccionesNominas
                 Incidencia.IDNOMINA = IdNominaDestino
                 Incidencia.MESNOMINA = NominaDestino.MES
                 Incidencia.AÑONOMINA = NominaDestino.AÑO
+                ' The destination payroll's dates, by which the engine takes the incidence
+                Incidencia.FECHAINICIO = NominaDestino.FECHAINICIO
+                Incidencia.FECHAFIN = NominaDestino.FECHAFIN
                 Incidencia.IDINCIDENCIA = 0
                 Incidencia.IDPERSONA = IDPERSONA
             Next
@@ -728,6 +734,11 @@ Public Module AccionesNominas
 
         Next
 
+        ' The destination payroll's dates, by which the engine takes the incidences
+        For Each inca In listaincidencias
+            inca.FECHAINICIO = nominaorigen.FECHAINICIO
+            inca.FECHAFIN = nominaorigen.FECHAFIN
+        Next
         ' This is the only SaveChanges in the method. Deletions and new incidences reach
         ' the database together, and an exception before this point leaves the stored
         ' incidences as they were.

@@ -769,7 +769,7 @@ Partial Public Class Informes
                             ' Only the difference records attached to this payroll are used.
                             ' With none, the amount due is 0 unless the breakdown rule below
                             ' replaces it.
-                            Dim TmpAcumTrienios = Linea.PERSONAS.DIFERENCIATRIENIOS.Where(Function(x) x.NOMINAS.IDNOMINA = Linea.NOMINAS.IDNOMINA).ToList
+                            Dim TmpAcumTrienios = Linea.PERSONAS.DIFERENCIATRIENIOS.Where(Function(x) x.NOMINAS.IDNOMINAS = Linea.NOMINAS.IDNOMINAS).ToList
 
                             For Each RegTrienio In TmpAcumTrienios
 
@@ -872,7 +872,7 @@ Partial Public Class Informes
                             Dim ImportePuestoTrabajo As Double = 0.0
                             Dim ReduccionImporte As Double = 0.0
 
-                            Dim TmpTrienil = Linea.PERSONAS.DIFERENCIATRIENIOS.Where(Function(x) x.NOMINAS.IDNOMINA = Linea.NOMINAS.IDNOMINA).ToList
+                            Dim TmpTrienil = Linea.PERSONAS.DIFERENCIATRIENIOS.Where(Function(x) x.NOMINAS.IDNOMINAS = Linea.NOMINAS.IDNOMINAS).ToList
 
                             For Each RegTrienio In TmpTrienil
 

@@ -137,7 +137,7 @@ Public Class ucCopiasIncidenciasAPersonas : Implements zendaVex.IApCabLin
 
         ' First throws if _idNomina matches no payroll, before either grid is filled.
         Dim datosNomina = (From x In bd.NOMINAS
-                           Where x.IDNOMINA = _idNomina).First()
+                           Where x.IDNOMINAS = _idNomina).First()
 
         ' Active staff are those with no FECHABAJA.
         Dim Personas As List(Of bdParlamento.PERSONAS) = (From x In bd.PERSONAS

@@ -53,7 +53,7 @@ Public Class ucGenerarResumenNominaPartidoPolitico
 
     Private Sub apLineas_Cargado() Handles apLineas.Cargado
         ' idNomina must name an existing payroll before loading, or First fails.
-        lgFiltro.Header = "Generación Fichero Nóminas por Partido Político: " & (From x In bd.NOMINAS Where x.IDNOMINA = idNomina Select x.DESCRIPCION).First
+        lgFiltro.Header = "Generación Fichero Nóminas por Partido Político: " & (From x In bd.NOMINAS Where x.IDNOMINAS = idNomina Select x.DESCRIPCION).First
 
         apLineas.ContenedorL.btSeleccionar.IsVisible = False
         apLineas.ContenedorL.btInvertir.IsVisible = False

@@ -123,6 +123,8 @@ Partial Public Class ucPersona
             ninc.IRPFFICHA = True
             ninc.AÑONOMINA = w.Nomina.AÑO
             ninc.MESNOMINA = w.Nomina.MES
+            ninc.FECHAINICIO = w.Nomina.FECHAINICIO
+            ninc.FECHAFIN = w.Nomina.FECHAFIN
             p.INCIDENCIAS.Add(ninc)
 
             bd.SaveChanges()

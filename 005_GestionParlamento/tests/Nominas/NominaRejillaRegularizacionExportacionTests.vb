@@ -69,6 +69,7 @@ Namespace PantallasNominas
                 Assert.All(l, Sub(i)
                                   Assert.Equal(-15.25D, i.IMPORTE)
                                   Assert.Same(ress, i.CONCEPTOSGENERALES)
+                                  Assert.Equal({destino.FECHAINICIO, destino.FECHAFIN}, {i.FECHAINICIO, i.FECHAFIN})   ' the engine takes it by these
                               End Sub)
                 tx.Rollback()
             End Using

@@ -64,7 +64,7 @@ Namespace PantallasNominas
                 Dim p As New PERSONAS With {.NOMBRE = "INCIDENCIAS"}
                 bd.PERSONAS.AddObject(p)
                 bd.SaveChanges()
-                Dim i1 As New INCIDENCIAS With {.IDNOMINA = origen.IDNOMINAS, .AÑONOMINA = 2099, .MESNOMINA = 1, .IDPERSONA = p.IDPERSONA, .CANTIDAD = 2, .IMPORTE = 15.5D, .TEXTO = "COPIA"}
+                Dim i1 As New INCIDENCIAS With {.IDNOMINA = origen.IDNOMINAS, .AÑONOMINA = 2099, .MESNOMINA = 1, .FECHAINICIO = origen.FECHAINICIO, .IDPERSONA = p.IDPERSONA, .CANTIDAD = 2, .IMPORTE = 15.5D, .TEXTO = "COPIA"}
                 bd.INCIDENCIAS.AddObject(i1)
                 bd.SaveChanges()
                 Dim idOrigen = i1.IDINCIDENCIA
@@ -76,6 +76,7 @@ Namespace PantallasNominas
                 Dim copia = bd.INCIDENCIAS.Where(Function(x) x.IDNOMINA = idDes).ToList.Single
                 Assert.NotEqual(idOrigen, copia.IDINCIDENCIA)
                 Assert.Equal(2, copia.MESNOMINA) : Assert.Equal(2099, copia.AÑONOMINA)
+                Assert.Equal({destino.FECHAINICIO, destino.FECHAFIN}, {copia.FECHAINICIO, copia.FECHAFIN})   ' the engine takes it by these
                 Assert.Equal(31D, CDec(copia.CANTIDAD * copia.IMPORTE))
                 tx.Rollback()
             End Using
@@ -88,8 +89,7 @@ Namespace PantallasNominas
                 Dim p1 As New PERSONAS With {.NOMBRE = "ORIGEN"}, p2 As New PERSONAS With {.NOMBRE = "DESTINO"}
                 bd.PERSONAS.AddObject(p1) : bd.PERSONAS.AddObject(p2)
                 bd.SaveChanges()
-                destino.IDNOMINA = destino.IDNOMINAS                      ' the screen finds the destination by NOMINAS.IDNOMINA
-                Dim i1 As New INCIDENCIAS With {.IDNOMINA = origen.IDNOMINAS, .AÑONOMINA = 2099, .MESNOMINA = 4, .IDPERSONA = p1.IDPERSONA, .CANTIDAD = 1, .IMPORTE = 40D}
+                Dim i1 As New INCIDENCIAS With {.IDNOMINA = origen.IDNOMINAS, .AÑONOMINA = 2099, .MESNOMINA = 4, .FECHAINICIO = origen.FECHAINICIO, .IDPERSONA = p1.IDPERSONA, .CANTIDAD = 1, .IMPORTE = 40D}
                 bd.INCIDENCIAS.AddObject(i1)
                 bd.SaveChanges()
 
@@ -98,6 +98,7 @@ Namespace PantallasNominas
                 Dim idDes = destino.IDNOMINAS, idP1 = p1.IDPERSONA
                 Dim copia = bd.INCIDENCIAS.Where(Function(x) x.IDNOMINA = idDes).ToList.Single
                 Assert.Equal(p2.IDPERSONA, copia.IDPERSONA) : Assert.Equal(5, copia.MESNOMINA)
+                Assert.Equal({destino.FECHAINICIO, destino.FECHAFIN}, {copia.FECHAINICIO, copia.FECHAFIN})
                 Assert.Equal(1, bd.INCIDENCIAS.Count(Function(x) x.IDPERSONA = idP1))  ' the origin row stays
                 tx.Rollback()
             End Using
