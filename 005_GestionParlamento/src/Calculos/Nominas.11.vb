@@ -188,8 +188,8 @@ Partial Public Class Nominas
                 Next
 
                 ' Worker's contribution and IRPF withholding.
-                Dim cotizacion As Double = AñadeLineaCotizacion(nc, per, conceptos, basemes, Tmiss, Tmxss, cotizacionSolidaria, If(puestosMes.puestos.Count > 0, diasPuestos, 30))
-                Dim retencion As Double = AñadeLineasIRPF(nc, conceptos)
+                Dim cotizacion As Double = AñadeLineaCotizacion(nc, per, grupo, conceptos, basemes, Tmiss, Tmxss, cotizacionSolidaria, If(puestosMes.puestos.Count > 0, diasPuestos, 30))
+                Dim retencion As Double = AñadeLineasIRPF(nc, grupo, conceptos)
 
                 ' Header totals.
                 ' Lines from incidences and groupings carry person type 0: the header keeps the person's.
@@ -430,7 +430,7 @@ Partial Public Class Nominas
     ''' base (the month's base within the minimum and maximum bases for the Dias of the month the
     ''' person is at work, as the SILTRA periods prorate them), CANTIDAD the contract's
     ''' common-contingencies worker rate; plus the solidarity share. Returns the total deducted.</summary>
-    Private Shared Function AñadeLineaCotizacion(nc As NOMINATRABAJADORCABECERA, per As PERSONAS, conceptos As List(Of CONCEPTOSGENERALES), basemes As Double,
+    Private Shared Function AñadeLineaCotizacion(nc As NOMINATRABAJADORCABECERA, per As PERSONAS, grupo As String, conceptos As List(Of CONCEPTOSGENERALES), basemes As Double,
                                                  Tmiss As Double, Tmxss As Double, solidaria As Double, Dias As Double) As Double
         Dim baseCot As Double = basemes
         If Tmxss > 0 Then baseCot = Math.Min(baseCot, Math.Round(Tmxss / 30 * Dias, 2, MidpointRounding.AwayFromZero))
@@ -438,14 +438,14 @@ Partial Public Class Nominas
         Dim porcentaje As Double = If(per.CONTRATOS Is Nothing, 0, CDbl(If(per.CONTRATOS.CONTINGENCIASCOMUNESPORCENTAJETRABAJADOR, 0)))
         Dim cuota As Double = Math.Round(baseCot * porcentaje / 100, 2, MidpointRounding.AwayFromZero)
         Dim cg = conceptos.FirstOrDefault(Function(x) x.NOMBRE = "CSS")
-        If cuota > 0 Then AñadeLineaDeduccion(nc, cg, "COTIZACION SEGURIDAD SOCIAL", baseCot, porcentaje, cuota)
-        If solidaria > 0 Then AñadeLineaDeduccion(nc, cg, "COTIZACION ADICIONAL SOLIDARIDAD", solidaria, 1, Math.Round(solidaria, 2, MidpointRounding.AwayFromZero))
+        If cuota > 0 Then AñadeLineaDeduccion(nc, grupo, cg, "COTIZACION SEGURIDAD SOCIAL", baseCot, porcentaje, cuota)
+        If solidaria > 0 Then AñadeLineaDeduccion(nc, grupo, cg, "COTIZACION ADICIONAL SOLIDARIDAD", solidaria, 1, Math.Round(solidaria, 2, MidpointRounding.AwayFromZero))
         Return Math.Round(cuota + solidaria, 2, MidpointRounding.AwayFromZero)
     End Function
 
     ''' <summary>One IRPF line per withholding rate ("IRPF 15%", concept IRPF): IMPORTE the earnings
     ''' subject to IRPF at that rate, CANTIDAD the rate. Returns the total withheld.</summary>
-    Private Shared Function AñadeLineasIRPF(nc As NOMINATRABAJADORCABECERA, conceptos As List(Of CONCEPTOSGENERALES)) As Double
+    Private Shared Function AñadeLineasIRPF(nc As NOMINATRABAJADORCABECERA, grupo As String, conceptos As List(Of CONCEPTOSGENERALES)) As Double
         Dim cg = conceptos.FirstOrDefault(Function(x) x.NOMBRE = "IRPF")
         Dim grupos = nc.NOMINATRABAJADORLINEA.Where(Function(x) x.CONCEPTOSGENERALES IsNot Nothing AndAlso x.CONCEPTOSGENERALES.COTIZAIRPF AndAlso If(x.PORCENTAJEIRPF, 0) > 0) _
                                              .GroupBy(Function(x) CDbl(x.PORCENTAJEIRPF)).ToList
@@ -454,13 +454,13 @@ Partial Public Class Nominas
             Dim base As Double = Math.Round(g.Sum(Function(x) CDbl(x.TOTALRETRIBUCIONES - x.TOTALDEDUCCIONES)), 2, MidpointRounding.AwayFromZero)
             If base <= 0 Then Continue For
             Dim cuota As Double = Math.Round(base * g.Key / 100, 2, MidpointRounding.AwayFromZero)
-            AñadeLineaDeduccion(nc, cg, "IRPF " & g.Key.ToString("0.##") & "%", base, g.Key, cuota).PORCENTAJEIRPF = g.Key
+            AñadeLineaDeduccion(nc, grupo, cg, "IRPF " & g.Key.ToString("0.##") & "%", base, g.Key, cuota).PORCENTAJEIRPF = g.Key
             total += cuota
         Next
         Return total
     End Function
 
-    Private Shared Function AñadeLineaDeduccion(nc As NOMINATRABAJADORCABECERA, cg As CONCEPTOSGENERALES, descripcion As String, base As Double, porcentaje As Double, cuota As Double) As NOMINATRABAJADORLINEA
+    Private Shared Function AñadeLineaDeduccion(nc As NOMINATRABAJADORCABECERA, grupo As String, cg As CONCEPTOSGENERALES, descripcion As String, base As Double, porcentaje As Double, cuota As Double) As NOMINATRABAJADORLINEA
         Dim nl As New NOMINATRABAJADORLINEA With {.DESCRIPCIONCONCEPTO = descripcion, .IMPORTE = base, .CANTIDAD = porcentaje, .TOTALDEDUCCIONES = cuota, .TOTALRETRIBUCIONES = 0,
                                                   .IMPORTEMODIFICADO = base, .CANTIDADMODIFICADA = porcentaje, .TOTALDEDUCCIONESMODIFICADA = cuota, .TOTALRETRIBUCIONESMODIFICADA = 0,
                                                   .REDUCCIONJORNADA = 1, .TRABAJOATIEMPOPARCIAL = 1, .IDTIPOPERSONA = nc.IDTIPOPERSONA, .ORDEN = 999, .IDPUESTOTRABAJO = 0,
@@ -470,6 +470,7 @@ Partial Public Class Nominas
             nl.IDCONCEPTOGENERAL = cg.IDCONCEPTOSGENERALES
             nl.IDCONCEPTOSGENERALES = cg.IDCONCEPTOSGENERALES
             nl.ORDEN = cg.ORDEN
+            nl.APLICACIONPRESUPUESTARIA = AplicacionPresupuestaria(cg, nc.PERSONAS, grupo, Nothing, Nothing)
         End If
         nc.NOMINATRABAJADORLINEA.Add(nl)
         Return nl

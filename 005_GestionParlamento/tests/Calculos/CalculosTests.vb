@@ -132,6 +132,39 @@ Public Class CalculosTests
         End Using
     End Sub
 
+    ' J15/J26: the economic-management file of a payroll the engine computed: the contribution and IRPF lines carry the
+    ' budget applications of the seeded CSS and IRPF concepts (kept by the staff) into their deduction records.
+    <Fact>
+    Public Sub J15_ElFicheroDeGestionEconomicaDeUnaNominaCalculadaLlevaSusDeducciones()
+        Dim idPersona, idNomina As Integer
+        Using bd = Conexion()
+            Enumeracion(bd, "TIPPERTRAM.ACTI")
+            TiposTramoBase(bd)
+            Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
+            For Each c In {Concepto(bd, "SUELDO " & Sufijo), Concepto(bd, "CSS"), Concepto(bd, "IRPF")}
+                c.CONCEPTOAPLICACIONPRESUPUESTARIA = "01.01" : c.APLICACIONPRESUPUESTARIAFUNCIONARIOA1 = If(c.NOMBRE = "CSS", "160.00", If(c.NOMBRE = "IRPF", "190.00", "121.00.12000"))
+            Next
+            Dim nomina As New bdParlamento.NOMINAS With {.AÑO = 2027, .MES = 3, .FECHAINICIO = #3/1/2027#, .FECHAFIN = #3/31/2027#, .DESCRIPCION = "MARZO " & Sufijo,
+                                                         .IDTIPO = Enumeracion(bd, "TIPONOM.N").IDENUMERACION}
+            bd.NOMINAS.AddObject(nomina)
+            Dim p = Persona(bd, "GESTION ECONOMICA", 1500D, 0D)
+            bd.SaveChanges()
+            idPersona = p.IDPERSONA : idNomina = nomina.IDNOMINAS
+        End Using
+        GestionParlamento.Calculos.Nominas.GenerarNominas(Nothing, idNomina, New List(Of Integer) From {idPersona}, bdParlamento.Utilidades.ObtieneCBD(), True, True, False)
+
+        Dim f = Path.GetTempFileName()
+        Using bd = Conexion()
+            GestionParlamento.FicheroGestionEconomica.ExportaFichero(bd, bd.NOMINAS.First(Function(x) x.IDNOMINAS = idNomina), 0, Nothing, f)
+        End Using
+        Dim l = File.ReadAllLines(f, Text.Encoding.GetEncoding("ISO-8859-1"))
+        File.Delete(f)
+        ' 4.70% and 15% of 1500: 70.50 and 225.00, in cents after the application without dots
+        Dim deduccion = Function(Aplicacion As String, Centimos As String) "HAB1        R" & "".PadLeft(18) & "3     " & Aplicacion.PadRight(15) & Centimos
+        Assert.Contains(l, Function(x) x.StartsWith(deduccion("010116000", "00007050")))
+        Assert.Contains(l, Function(x) x.StartsWith(deduccion("010119000", "00022500")))
+    End Sub
+
     <Fact>
     Public Sub TipoDeRetencionConYSinHijos()
         Dim sinHijos, conHijos As Integer
