@@ -738,3 +738,8 @@ INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('PICADAS', 'LIST
 -- Issue 26: rows the jobs of issue 26 read by code.
 
 
+-- Issue 29: the time-control incidence types (group TICH, ucIncidenciaControlHorario's type combo) that the punches
+-- listing (GeneraXHTMLPicadasEF.LeeAsistencias) and ucAsistencia's checks read by description.
+INSERT INTO ENUMERACIONES (CODIGO, DESCRIPCION, IDGRUPOENUMERACION, OCULTO, ACTIVO)
+SELECT CONCAT('TICH.', v.D), v.D, g.IDGRUPOENUMERACION, 0, 1 FROM (SELECT 'NORMAL' AS D UNION ALL SELECT 'IGNORAR' UNION ALL SELECT 'INASISTENCIA') v
+JOIN GRUPOSENUMERACIONES g ON g.GRUPO = 'TICH';

@@ -14,10 +14,11 @@ Namespace ControlHorarioAsistencias
             Return TimeSpan.Parse(h)
         End Function
 
-        ''' <summary>An incidence of the type "NORMAL" (the listing reads its type) that counts the schedule's hours as worked.</summary>
-        Private Shared Function Incidencia(codigo As String, descripcion As String) As INCIDENCIASCONTROLHORARIO
+        ''' <summary>An incidence of the seeded type "NORMAL" (group TICH, as ucIncidenciaControlHorario's combo offers it; the
+        ''' listing reads its type) that counts the schedule's hours as worked.</summary>
+        Private Shared Function Incidencia(bd As parlamentoEntities, codigo As String, descripcion As String) As INCIDENCIASCONTROLHORARIO
             Return New INCIDENCIASCONTROLHORARIO With {.CODIGO = codigo, .DESCRIPCION = descripcion, .COMPENSAHORASHORARIO = True,
-                .ENUMERACIONES = New ENUMERACIONES With {.CODIGO = "TIPINC." & codigo, .DESCRIPCION = "NORMAL"}}
+                .ENUMERACIONES = bd.ENUMERACIONES.First(Function(x) x.GRUPOSENUMERACIONES.GRUPO = "TICH" AndAlso x.DESCRIPCION = "NORMAL")}
         End Function
 
         ''' <summary>
@@ -101,8 +102,8 @@ Namespace ControlHorarioAsistencias
             Dim fichero = Path.GetTempFileName()
             Using bd = PantallasNominas.NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim dep As New ENUMERACIONES With {.CODIGO = "DEP.ABRIL", .DESCRIPCION = "ZZ DEPARTAMENTO ABRIL"}
-                Dim p = PersonaDeAbril(bd, dep, Incidencia("PRUEBA.VA41", "VACACIONES PRUEBA"))
-                p.ASISTENCIAS.Add(New ASISTENCIAS With {.INCIDENCIASCONTROLHORARIO = Incidencia("PRUEBA.CURSO", "CURSO PRUEBA"),
+                Dim p = PersonaDeAbril(bd, dep, Incidencia(bd, "PRUEBA.VA41", "VACACIONES PRUEBA"))
+                p.ASISTENCIAS.Add(New ASISTENCIAS With {.INCIDENCIASCONTROLHORARIO = Incidencia(bd, "PRUEBA.CURSO", "CURSO PRUEBA"),
                                   .FECHAOCURRENCIA = #4/2/2041#, .FECHAOCURRENCIAFIN = #4/2/2041#})
                 ' Another of the department, with no punches, and four the listing leaves out
                 Dim otras = {"ANTES", "BAJA", "NOLISTABLE", "SINHORARIO", "SINDEPARTAMENTO"}.Select(Function(n) New PERSONAS With {.NOMBRE = n, .APELLIDOS = "AAA",
@@ -146,7 +147,7 @@ Namespace ControlHorarioAsistencias
         Public Sub J74_CopiarElHorarioEntreFechasLoAsignaALasFechasUnaVez()
             Using bd = PantallasNominas.NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim p = PersonaDeAbril(bd, New ENUMERACIONES With {.CODIGO = "DEP.ABRIL", .DESCRIPCION = "DEPARTAMENTO ABRIL"},
-                                       Incidencia("PRUEBA.VA41", "VACACIONES PRUEBA"))
+                                       Incidencia(bd, "PRUEBA.VA41", "VACACIONES PRUEBA"))
                 Dim origen = p.HORARIOSPERSONAS.Single
                 origen.FACTORVIESABDOM = 1.5D
                 bd.SaveChanges()
