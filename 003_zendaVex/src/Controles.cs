@@ -59,6 +59,8 @@ namespace zendaVex
 
         public tsGridControl()
         {
+            // A view that declares no columns gets them from its rows; one that sets AutoGenerateColumns keeps its own.
+            AutoGenerateColumns = AutoGenerateColumnsMode.KeepOld;
             var elimina = new MenuItem { Header = "Eliminar", Tag = "MI_ELIMINA" };
             elimina.Click += (s, e) => EliminaFilaActual();
             ContextMenu = new ContextMenu();
