@@ -23,13 +23,6 @@ Partial Public Class ucDocumentosFirmadoc
     Private _Tipo As String
 #End Region
 
-    ''' <summary>The payroll whose documents are generated and its kind (LIQUIDACIONES or NOMINAS), as ucNomina opens it.</summary>
-    Public Sub New(idNomina As Integer, Tipo As String)
-        _idNomina = idNomina
-        _Tipo = Tipo
-        InitializeComponent()
-    End Sub
-
 #Region "Implementación de interface IAPLineas"
     Public ReadOnly Property NombreTablaBase As String Implements zendaVex.IApLineas.NombreTablaBase
         Get

@@ -88,11 +88,6 @@ Partial Public Class ucNomina
                 lstAcciones.Add(New zendaVex.Accion With {.idAccion = 13, .Descripcion = "GENERA DEVENGOS RETRIBUCIONES DE LIQUIDACIONES DIPUTADOS"})
                 lstAcciones.Add(New zendaVex.Accion With {.idAccion = 14, .Descripcion = "GENERA DEVENGOS PAGO ESPECIE DE LA NOMINA (DEBE SER SEGURIDAD SOCIAL)"})
             End If
-            ' The screens that take a payroll and its kind (their constructors' idNomina and Tipo), in both modes.
-            lstAcciones.Add(New zendaVex.Accion With {.idAccion = 15, .Descripcion = "COPIAR INCIDENCIAS A OTRAS NÓMINAS"})
-            lstAcciones.Add(New zendaVex.Accion With {.idAccion = 16, .Descripcion = "COPIAR INCIDENCIAS A PERSONAS"})
-            lstAcciones.Add(New zendaVex.Accion With {.idAccion = 17, .Descripcion = "COMPARAR NÓMINAS"})
-            lstAcciones.Add(New zendaVex.Accion With {.idAccion = 18, .Descripcion = "GENERAR DOCUMENTOS FIRMADOC"})
             ' Action 8 is added in both modes and always ends up last in the list.
             lstAcciones.Add(New zendaVex.Accion With {.idAccion = 8, .Descripcion = "GENERAR CORREOS ELECTRÓNICOS"})
 

@@ -75,15 +75,6 @@ Partial Public Class ucNomina
                 Case 10
                     Dim uc As New ucGenerarResumenNominaPartidoPolitico With {.idNomina = n.IDNOMINAS}
                     Comun.AbrirUcL(uc, grupo, apCL.dcfg, apCL.dcn, apCL.dsc, apCL.OtrosParametros)
-                Case 15, 16, 17
-                    ' The payroll's kind, as these screens' Tipo reads it
-                    Dim tipo = If(_EsLiquidacion, "liquidaciones", If(n.TIPONOMINA?.DESCRIPCION = "SEGURIDAD SOCIAL", "segsoc", "nominas"))
-                    Dim uc As IApCabLin = If(idAccion = 15, New ucCopiasIncidencias(n.IDNOMINAS, tipo),
-                        If(idAccion = 16, CType(New ucCopiasIncidenciasAPersonas(n.IDNOMINAS, tipo), IApCabLin), New ucComparaNominas(n.IDNOMINAS, tipo)))
-                    Comun.AbrirUcCL(uc, grupo, Nothing, apCL.dcfg, apCL.dcn, 0, apCL.dsc, apCL.OtrosParametros, Nothing)
-                Case 18
-                    ' Firmadoc reads the kind in capitals (a social security payroll is told apart by the screen itself)
-                    Comun.AbrirUcL(New ucDocumentosFirmadoc(n.IDNOMINAS, If(_EsLiquidacion, "LIQUIDACIONES", "NOMINAS")), grupo, apCL.dcfg, apCL.dcn, apCL.dsc, apCL.OtrosParametros)
                 Case 12, 13, 14
                     DevExpress.Xpf.Core.DXMessageBox.Show(AccionesNominas.GeneraDevengos(bd, n.IDNOMINAS, idAccion) & " devengos generados", "Atención")
             End Select
