@@ -48,7 +48,8 @@ Public Class ucTramo
 
     Public Sub EstableceOrigenDatosAuxiliares(Optional BackGround As Boolean = False) Implements IApCabLin.EstableceOrigenDatosAuxiliares
 
-        ' The XML file type and regime combos store the CODIGO of these enumeration entries.
+        ' The XML file type combo stores the entry's id, through which the SILTRA bases file reads it; the regime combo
+        ' stores the CODIGO.
         Dim tipoficheroxml = (From enumeracion In bd.ENUMERACIONES
                               Where enumeracion.GRUPOSENUMERACIONES.GRUPO = "TIPTRAXML").ToList
 

@@ -22,14 +22,18 @@ Namespace Ficheros
         End Function
 
         ' J20, J21: with the screen's default type, the seeded TIPLIQ.L00, the bases file and the draft request carry Tipo
-        ' L00, and the bases file has no control period (only other types carry one).
+        ' L00, and the bases file has no control period (only other types carry one). The seeded band 500, asked of the user
+        ' and given the seeded XML type "I" as ucTramo's combo writes it (its value member into its bound column), is sent.
         <Fact>
         Public Sub LasBasesYElBorradorLlevanElTipoL00DeLaSemilla()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim l00 = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPLIQ.L00")
                 Dim cuenta As New CUENTASCOTIZACIONPATRONAL With {.CODIGO = "30123456789", .AUTORIZADO = "AUT23", .REGIMEN = "0111", .LETRAIDENTIFICACIONFICHERO = "P"}
-                Dim tipo As New TIPOSTRAMOS With {.CODIGO = "I23", .DESCRIPCION = "BASE I23", .SOLICITADOALUSUARIO = True,
-                                                  .TIPOFICHEROXML = New ENUMERACIONES With {.CODIGO = "I23.I", .DESCRIPCION = "I"}}
+                Dim tipo = bd.TIPOSTRAMOS.First(Function(x) x.CODIGO = "500")
+                tipo.SOLICITADOALUSUARIO = True
+                Dim combo = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "ucTramo.xaml")).Descendants().First(Function(e) CStr(e.Attribute("Name")) = "cbTipoFicheroXML")
+                Dim i = bd.ENUMERACIONES.First(Function(x) x.GRUPOSENUMERACIONES.GRUPO = "TIPTRAXML" AndAlso x.DESCRIPCION = "I")
+                GetType(TIPOSTRAMOS).GetProperty(CStr(combo.Attribute("EditValue")).Substring(9).TrimEnd("}"c)).SetValue(tipo, GetType(ENUMERACIONES).GetProperty(CStr(combo.Attribute("ValueMember"))).GetValue(i))
                 Dim nomina = NominasTests.Nomina(bd, "TIPONOM.S", 3)
                 Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2099, .MESNOMINA = 3,
                                                           .PERSONAS = New PERSONAS With {.NOMBRE = "ANA", .NUMEROAFILIACIONMUTUA = "301234567890"}}
@@ -44,7 +48,7 @@ Namespace Ficheros
                 Assert.Equal({"L00"}, Elementos(bases, "Tipo"))
                 Assert.Empty(Elementos(bases, "FechaControl"))
                 Assert.Equal({"301234567890"}, Elementos(bases, "Naf"))
-                Assert.Equal({"I23", "150025"}, {Elementos(bases, "Codigo").Single, Elementos(bases, "Valor").Single})
+                Assert.Equal({"500", "150025", "I"}, {Elementos(bases, "Codigo").Single, Elementos(bases, "Valor").Single, Elementos(bases, "TipoDato").Single})
 
                 Dim borrador = Xml(GestionParlamento.SolicitudesSiltra.ConstruyeSolicitudBorrador(bd, lista, nomina, cuenta, "P", "990315"))
                 Assert.Equal({"L00"}, Elementos(borrador, "Tipo"))

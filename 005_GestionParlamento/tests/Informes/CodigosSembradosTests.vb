@@ -33,6 +33,25 @@ Public Class CodigosSembradosTests
         End Using
     End Sub
 
+    ' Issue 30: the rows the code reads by a fixed description are seeded in the groups that their combos list (the SILTRA
+    ' bases file's band types, sexes, leaving causes, time-control incidence types, shifts, official groups, mutual
+    ' societies, session types).
+    <Fact>
+    Public Sub LasEnumeracionesLeidasPorDescripcionEstanSembradasEnSusGrupos()
+        Dim leidas As New Dictionary(Of String, String()) From {
+            {"TIPTRAXML", {"C", "H", "I"}}, {"SEXO", {"HOMBRE", "MUJER"}}, {"CAUBAJ", {"JUBILACIÓN", "ULTIMO MES LEGISLATURA"}},
+            {"TICH", {"NORMAL", "IGNORAR", "INASISTENCIA", "HORA INICIO MAÑANA", "HORA FIN MAÑANA"}}, {"DIALAB", {"MAÑANA", "TARDE"}},
+            {"TURHOR", {"MAÑANA", "TARDE"}}, {"GRUPOFUNCIONARIO", {"A1", "A2", "B", "C1", "C2", "E", "I", "II", "III", "IV", "V"}},
+            {"MUT", {"SEGURIDAD SOCIAL", "MUFACE", "MUGEJU", "ISFAS"}}, {"TIPSES", {"DIPUTACIÓN PERMANENTE"}}}
+        Using bd = NominasTests.Conexion()
+            For Each g In leidas
+                Dim grupo = g.Key
+                Dim descripciones = bd.ENUMERACIONES.Where(Function(x) x.GRUPOSENUMERACIONES.GRUPO = grupo).Select(Function(x) x.DESCRIPCION).ToList
+                Assert.All(g.Value, Sub(d) Assert.Contains(d, descripciones))
+            Next
+        End Using
+    End Sub
+
     ' J52: ucPersonas offers GEINHO and ENVCORSAL; GEINHO (ucGenInc) prints the punches with an incidence of the chosen
     ' persons between the two dates.
     <Fact>
