@@ -1096,7 +1096,7 @@ Partial Public Class PERSONAS
     Public Property FECHANACIMIENTO As Date?
     Public Overridable Property FICHEROS As FICHEROS
     Public Overridable Property FORMACION As Coleccion(Of FORMACION) = New Coleccion(Of FORMACION)
-    Public Property GRUPOFUNCIONARIODESCRIPCION As Integer?
+    Public Property GRUPOFUNCIONARIODESCRIPCION As String
     Public Overridable Property HIJOS As Coleccion(Of HIJOS) = New Coleccion(Of HIJOS)
     Public Overridable Property HISTORICOIRPF As Coleccion(Of HISTORICOIRPF) = New Coleccion(Of HISTORICOIRPF)
     Public Overridable Property HORARIOSPERSONAS As Coleccion(Of HORARIOSPERSONAS) = New Coleccion(Of HORARIOSPERSONAS)

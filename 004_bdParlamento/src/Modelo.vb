@@ -63,6 +63,8 @@ Partial Friend Class Modelo
         Next
         Relaciones(mb)
         mb.Entity(Of PERSONAS)().Property(Function(p) p.APELLIDOSNOMBRE).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
+        mb.Entity(Of PERSONAS)().Property(Function(p) p.TIPOPERSONALDESCRIPCION).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
+        mb.Entity(Of PERSONAS)().Property(Function(p) p.GRUPOFUNCIONARIODESCRIPCION).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
         mb.Entity(Of HORASEXTRAS)().Property(Function(p) p.HORASASUMAR_D).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
         mb.Entity(Of HORASMES)().Property(Function(p) p.SALDOJORNADAHABITUAL_D).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)
         mb.Entity(Of HORASMES)().Property(Function(p) p.SALDOSEMESTRE_D).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Computed)

@@ -57,4 +57,14 @@ Public Class ucConceptoGeneral
         Return (From c In bd.CONCEPTOSGENERALES Where c.IDCONCEPTOSGENERALES = id).First
     End Function
 
+    Private Sub apCL_DespuesGuardar(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, Cancelar As Boolean) Handles apCL.DespuesGuardar
+        ' A new concept's IDCONCEPTOGENERAL is its own key, as the seed writes it: the payroll engine finds a merged
+        ' line's concept by it.
+        Dim c As CONCEPTOSGENERALES = apCL.DataContext
+        If c.IDCONCEPTOGENERAL Is Nothing Then
+            c.IDCONCEPTOGENERAL = c.IDCONCEPTOSGENERALES
+            bd.SaveChanges()
+        End If
+    End Sub
+
 End Class

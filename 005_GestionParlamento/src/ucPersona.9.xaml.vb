@@ -133,6 +133,9 @@ Partial Public Class ucPersona
                     Dim NOM As bdParlamento.NOMINAS = (From x In bd.NOMINAS Where x.IDNOMINAS = IDNOMINA).First
                     INCID.MESNOMINA = NOM.MES
                     INCID.AÑONOMINA = NOM.AÑO
+                    ' The payroll's dates, by which the engine takes the incidence
+                    INCID.FECHAINICIO = NOM.FECHAINICIO
+                    INCID.FECHAFIN = NOM.FECHAFIN
             End Select
         Catch ex As Exception
             Debug.Write(ex.Message)

@@ -105,7 +105,6 @@ Partial Public Class Nominas
                                                       cg, If(cg.ORDEN, 0), True, irpf, tramo.PorRedJor, tramo.PorRedTra, False, False, tramo.FechaInicio, tramo.FechaFin)
                     Next
                 Next
-                AsignaConceptos(nc, conceptos)
 
                 ' Pay in kind (loan interest) and the loan instalment of the month.
                 For Each amortizacion In per.PRESTAMOS.SelectMany(Function(x) x.AMORTIZACIONESPRESTAMOS).Where(Function(x) If(x.AÑO = nomina.AÑO AndAlso x.MES = nomina.MES, False)).ToList
@@ -122,10 +121,8 @@ Partial Public Class Nominas
                 ' Incidences: earnings, then deductions.
                 Dim periodosAntes = nc.PERIODOSSILTRA.ToList
                 LeeAplicaIncidencia(conceptos, nc, per, nomina, grupo, "R", Tmiss, Tmxss, puestosMes.puestos.Count, bdp, GrupoTarifa)
-                AsignaConceptos(nc, conceptos)
                 LeeAplicaIncidencia(conceptos, nc, per, nomina, grupo, "D", Tmiss, Tmxss, puestosMes.puestos.Count, bdp, GrupoTarifa)
                 QuitaDesligados(bdp, nc.PERIODOSSILTRA, periodosAntes)
-                AsignaConceptos(nc, conceptos)
 
                 ' Monthly contribution base: what the month pays subject to Social Security, plus the
                 ' extra-pay proration and the pay in kind.
@@ -160,17 +157,16 @@ Partial Public Class Nominas
 
                 ' Sick pay: complement and direct-payment lines.
                 If enfermedades.enfermedad.Count > 0 OrElse pagosDirectos.PagoDirecto.Count > 0 Then
-                    Dim lineasAntes = PreparaLineas(bdp, nc, conceptos)
+                    Dim lineasAntes = PreparaLineas(bdp, nc)
                     RehacerNominaIt(bdp, nc, conceptos, diasNaturales, per, nomina, enfermedades, puestosMes.puestos.Count,
                                     pagosDirectos.PagoDirecto.Sum(Function(x) x.BasePagoDirecto), CInt(pagosDirectos.PagoDirecto.Sum(Function(x) x.DiasPeriodoPagosDirectosnormalizada30)))
                     QuitaDesligados(bdp, nc.NOMINATRABAJADORLINEA, lineasAntes)
                 End If
 
                 ' Lines of one concept, rate and budget item are merged.
-                Dim lineasAgrupar = PreparaLineas(bdp, nc, conceptos)
+                Dim lineasAgrupar = PreparaLineas(bdp, nc)
                 AgrupaNominaTrabajadorLinea(nc, per, conceptos, bdp, FechaIniPuesto, FechaFinPuesto, CInt(nc.DIASPERMISOSSINRETRIBUIR), diasHuelga)
                 QuitaDesligados(bdp, nc.NOMINATRABAJADORLINEA, lineasAgrupar)
-                AsignaConceptos(nc, conceptos)
 
                 ' Activity periods for the days of each stretch no other period covers. AñadePeriodoTramoSiltra
                 ' prorates a month's base (30 days) to a period's days: the month pays basemes for diasPuestos days.
@@ -331,17 +327,8 @@ Partial Public Class Nominas
         bdp.DeleteObject(nc)
     End Sub
 
-    ''' <summary>Gives every line its general concept (the helpers set only IDCONCEPTOGENERAL).</summary>
-    Private Shared Sub AsignaConceptos(nc As NOMINATRABAJADORCABECERA, conceptos As List(Of CONCEPTOSGENERALES))
-        For Each linea In nc.NOMINATRABAJADORLINEA.Where(Function(x) x.CONCEPTOSGENERALES Is Nothing AndAlso x.IDCONCEPTOGENERAL.HasValue).ToList
-            linea.CONCEPTOSGENERALES = conceptos.FirstOrDefault(Function(x) If(x.IDCONCEPTOSGENERALES = linea.IDCONCEPTOGENERAL, False))
-            linea.IDCONCEPTOSGENERALES = linea.IDCONCEPTOGENERAL
-        Next
-    End Sub
-
     ''' <summary>Attaches every line to the context before a helper detaches some; returns them.</summary>
-    Private Shared Function PreparaLineas(bdp As parlamentoEntities, nc As NOMINATRABAJADORCABECERA, conceptos As List(Of CONCEPTOSGENERALES)) As List(Of NOMINATRABAJADORLINEA)
-        AsignaConceptos(nc, conceptos)
+    Private Shared Function PreparaLineas(bdp As parlamentoEntities, nc As NOMINATRABAJADORCABECERA) As List(Of NOMINATRABAJADORLINEA)
         bdp.DetectChanges()
         Return nc.NOMINATRABAJADORLINEA.ToList
     End Function

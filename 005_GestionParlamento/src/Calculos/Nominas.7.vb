@@ -150,6 +150,8 @@ Partial Public Class Nominas
             Dim nl As New NOMINATRABAJADORLINEA
             nl.IDPUESTOTRABAJO = idPuesto
             nl.IDCONCEPTOGENERAL = conceptogeneral.IDCONCEPTOSGENERALES
+            nl.CONCEPTOSGENERALES = conceptogeneral
+            nl.IDCONCEPTOSGENERALES = conceptogeneral.IDCONCEPTOSGENERALES
             nl.IDCONCEPTOSPUESTODETRABAJO = idConceptoPuestoTrabajo
             nl.ORDEN = orden
             nl.IDTIPOPERSONA = idTipoPersona

@@ -65,15 +65,13 @@ Partial Public Class liquidaciones
     End Function
 
     ''' <summary>A settlement line: the payroll's line builder, with no job post, person type or
-    ''' concept dates, and the general concept attached (the totals read it).</summary>
+    ''' concept dates.</summary>
     Private Shared Function AñadeLineaNominaTrabajadorNew(ByVal nc As NOMINATRABAJADORCABECERA, ByVal per As PERSONAS, ByVal Descripcion As String, ByVal Aplicacion As String, ByVal Cantidad As Double, ByVal Importe As Double, ByVal Debe As Boolean, ByVal Cirpf As Boolean, ByVal CotSS As Boolean,
                                           ByVal idPuesto As Integer, ByVal idConceptoPuestoTrabajo As Integer, ByVal idTipoPersona As Integer, ByVal conceptogeneral As CONCEPTOSGENERALES, ByVal orden As Integer, ByVal AplicaReduccion As Boolean, ByVal PorIrpf As Double, ByVal PorRedJor As Double, ByVal PorRedTra As Double, ByVal TieneDesglose As Boolean, ByVal VieneDeIncidencia As Boolean) As NOMINATRABAJADORLINEA
         Dim nl = Nominas.AñadeLineaNominaTrabajadorNew(nc, per, Descripcion, Aplicacion, Cantidad, Importe, Debe, Cirpf, CotSS, idPuesto, idConceptoPuestoTrabajo, idTipoPersona,
                                                        conceptogeneral, orden, AplicaReduccion, PorIrpf, PorRedJor, PorRedTra, TieneDesglose, VieneDeIncidencia, Nothing, Nothing)
         nl.FECHAINICIOCONCEPTO = Nothing
         nl.FECHAFINCONCEPTO = Nothing
-        nl.CONCEPTOSGENERALES = conceptogeneral
-        nl.IDCONCEPTOSGENERALES = conceptogeneral.IDCONCEPTOSGENERALES
         Return nl
     End Function
 
@@ -87,11 +85,9 @@ Partial Public Class liquidaciones
         For Each nl In antes
             If Not bd.ObjectStateManager.TryGetObjectStateEntry(nl, entrada) Then nc.NOMINATRABAJADORLINEA.Remove(nl)
         Next
-        For Each nl In nc.NOMINATRABAJADORLINEA.Where(Function(x) x.CONCEPTOSGENERALES Is Nothing).ToList
+        For Each nl In nc.NOMINATRABAJADORLINEA.Except(antes).ToList
             nl.FECHAINICIOCONCEPTO = Nothing
             nl.FECHAFINCONCEPTO = Nothing
-            nl.CONCEPTOSGENERALES = Conceptos.First(Function(x) If(x.IDCONCEPTOSGENERALES = nl.IDCONCEPTOGENERAL, False))
-            nl.IDCONCEPTOSGENERALES = nl.IDCONCEPTOGENERAL
         Next
     End Sub
 

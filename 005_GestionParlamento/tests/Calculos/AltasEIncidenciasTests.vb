@@ -92,4 +92,37 @@ Public Class AltasEIncidenciasTests
         Assert.Equal(300D, linea(dos, "PRODUCTIVIDAD"))
     End Sub
 
+    ' J03 on the incidences J07, J09 and J06 leave in one payroll: a gratification of 150 and one imported as 2;40 (the
+    ' amount is the total for its quantity), both of one concept, and the regularisation's RESS of -9.85 on the seeded
+    ' concept. The two lines merge into one of 190; the RESS line gives back 9.85.
+    <Fact>
+    Public Sub J03_DosIncidenciasDeUnConceptoSeFundenYLaDeRessSeAplica()
+        Dim idPersona, idNomina As Integer
+        Using bd = CalculosTests.Conexion()
+            CalculosTests.Concepto(bd, "PREECOITACOM") : CalculosTests.Concepto(bd, "PREPORDIRREENIT")
+            Dim nomina As New NOMINAS With {.AÑO = 2026, .MES = 7, .FECHAINICIO = #7/1/2026#, .FECHAFIN = #7/31/2026#, .DESCRIPCION = "JULIO " & Guid.NewGuid.ToString("N"),
+                                            .IDTIPO = CalculosTests.Enumeracion(bd, "TIPONOM.N").IDENUMERACION}
+            bd.NOMINAS.AddObject(nomina)
+            Dim gratificacion = CalculosTests.Concepto(bd, "GRATIFICACION " & Guid.NewGuid.ToString("N"))
+            Dim ress = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "RESS")
+            Dim p = CalculosTests.Persona(bd, "DOS INCIDENCIAS", 1500D, 0D)
+            p.NIF = "D" & Guid.NewGuid.ToString("N").Substring(0, 8)
+            For Each i In {({gratificacion, 150D}), ({ress, -9.85D})}
+                p.INCIDENCIAS.Add(New INCIDENCIAS With {.NOMINAS = nomina, .MESNOMINA = 7, .AÑONOMINA = 2026, .FECHAINICIO = nomina.FECHAINICIO, .FECHAFIN = nomina.FECHAFIN,
+                                                        .CONCEPTOSGENERALES = i(0), .CANTIDAD = 1D, .IMPORTE = i(1), .IRPF = 0, .IRPFFICHA = True, .TEXTO = ""})
+            Next
+            bd.SaveChanges()
+            AccionesNominas.IncorporaIncidencias(bd, New IO.StringReader(p.NIF & ";2;40"), nomina.IDNOMINAS, nomina, gratificacion, gratificacion.IDCONCEPTOSGENERALES,
+                                                 Nothing, True, True, True, False, True, Sub(x) Assert.Fail(x))
+            bd.SaveChanges()
+            idPersona = p.IDPERSONA : idNomina = nomina.IDNOMINAS
+        End Using
+
+        Dim lineas = Genera(idNomina, idPersona).Single.NOMINATRABAJADORLINEA
+
+        Dim gratificaciones = lineas.Where(Function(x) x.CONCEPTOSGENERALES.NOMBRE.StartsWith("GRATIFICACION ")).ToList
+        Assert.Equal(190D, gratificaciones.Single.TOTALRETRIBUCIONES)
+        Assert.Equal(-9.85D, lineas.Single(Function(x) x.CONCEPTOSGENERALES.NOMBRE = "RESS").TOTALDEDUCCIONES)
+    End Sub
+
 End Class

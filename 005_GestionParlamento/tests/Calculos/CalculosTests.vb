@@ -70,7 +70,7 @@ Public Class CalculosTests
     Friend Shared Function Persona(bd As parlamentoEntities, nombre As String, mensual As Decimal, extra As Decimal) As PERSONAS
         Dim sueldo = Concepto(bd, "SUELDO " & Sufijo)
         Dim p As New PERSONAS With {.NOMBRE = nombre, .APELLIDOS = "PRUEBA " & Sufijo, .NIF = "T" & Sufijo, .FECHAALTA = #1/1/2020#, .FECHANACIMIENTO = #5/1/1980#,
-                                    .IDTIPO = Enumeracion(bd, "TIPPER.FUNCIONARIO").IDENUMERACION, .TIPOPERSONALDESCRIPCION = "FUNCIONARIO"}
+                                    .IDTIPO = Enumeracion(bd, "TIPPER.FUNCIONARIO").IDENUMERACION}
         p.CONTRATOS = New CONTRATOS With {.DESCRIPCION = "C " & Sufijo, .CONTINGENCIASCOMUNESPORCENTAJETRABAJADOR = 4.7D}
         p.SITUACIONACTUALIRPF = New SITUACIONACTUALIRPF With {.TIPODERETENCIONAAPLICAR = 15D, .TIPODERETENCIONCALCULADO = 15D}
         Dim puesto As New PUESTOSTRABAJO With {.FECHAINICIO = #1/1/2020#, .GRUPOTARIFA = 1, .EPIGRAFE = "A", .IDTIPO = p.IDTIPO,

@@ -20,6 +20,8 @@ Public Class LiquidacionesTests
     Private Shared Function Concepto(bd As parlamentoEntities, nombre As String) As CONCEPTOSGENERALES
         Dim c As New CONCEPTOSGENERALES With {.NOMBRE = nombre, .DESCRIPCION = nombre, .RETRIBUCIONES = True, .COTIZAIRPF = True, .ORDEN = 5, .PERTENECELIQUIDACIONES = True}
         bd.CONCEPTOSGENERALES.AddObject(c)
+        bd.SaveChanges()
+        c.IDCONCEPTOGENERAL = c.IDCONCEPTOSGENERALES   ' as the concepts screen saves a new one
         Return c
     End Function
 

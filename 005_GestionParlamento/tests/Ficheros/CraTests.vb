@@ -34,6 +34,8 @@ Namespace Ficheros
                 c.PERIODOSSILTRA.Add(New PERIODOSSILTRA With {.FECHAINICIO = New Date(2024, 5, 1), .FECHAFIN = New Date(2024, 5, 31), .DIAS = 31D, .CUENTASCOTIZACIONPATRONAL = cc, .TIPOPERIODOSTRAMOS = bd.ENUMERACIONES.First(Function(e) e.CODIGO = "TIPPERTRAM.ACTI")})
                 bd.NOMINATRABAJADORCABECERA.AddObject(c)
                 bd.SaveChanges()
+                sueldo.IDCONCEPTOGENERAL = sueldo.IDCONCEPTOSGENERALES : cotiza.IDCONCEPTOGENERAL = cotiza.IDCONCEPTOSGENERALES   ' as the concepts screen saves them
+                bd.SaveChanges()
 
                 Dim f = Path.GetTempFileName()
                 Dim res As New List(Of GestionParlamento.Calculos.NominaPersonaTramosCra)

@@ -9,7 +9,10 @@ Namespace Ficheros
 
         Friend Shared Sub Concepto(bd As parlamentoEntities, nombre As String, descripcion As String)
             If Not bd.CONCEPTOSGENERALES.Any(Function(x) x.NOMBRE = nombre) Then
-                bd.CONCEPTOSGENERALES.AddObject(New CONCEPTOSGENERALES With {.NOMBRE = nombre, .DESCRIPCION = descripcion})
+                Dim c As New CONCEPTOSGENERALES With {.NOMBRE = nombre, .DESCRIPCION = descripcion}
+                bd.CONCEPTOSGENERALES.AddObject(c)
+                bd.SaveChanges()
+                c.IDCONCEPTOGENERAL = c.IDCONCEPTOSGENERALES   ' as the concepts screen saves a new one
             End If
         End Sub
 

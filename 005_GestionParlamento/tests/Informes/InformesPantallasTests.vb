@@ -178,13 +178,16 @@ Namespace InformesPantallas
 
         ' J41: one row per chosen person from row 3 (template CUARET): salary x12 and its extra x2, destination and specific
         ' complements x14, "PAGA" incidences, accident insurance, the total formula, and a note when not in the Social Security.
+        ' The person's official group, written by id, prints as its description (A1) and prorates the triennium completed on
+        ' 1 July: round(40 x 12 x 184 / 365, 2) + one A1 extra-pay rate of 10.
         <Fact>
         Public Sub J41_ElCuadroAnualizaLosConceptosDelUltimoPuesto()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
-                bd.VALORESNOMINA.AddObject(New VALORESNOMINA With {.FECHAINCIO = #1/1/2099#})
+                bd.VALORESNOMINA.AddObject(New VALORESNOMINA With {.FECHAINCIO = #1/1/2099#, .TRIPARA1 = 40, .TRIADMA1X = 10})
                 Dim tp As New TIPOSPUESTOSTRABAJO With {.DESCRIPCION = "TECNICO I16A"}
                 bd.TIPOSPUESTOSTRABAJO.AddObject(tp)
-                Dim p As New PERSONAS With {.NOMBRE = "CUADRO", .APELLIDOS = "I16A", .NIF = "16000002B", .TIPOPERSONALDESCRIPCION = "FUNCIONARIO", .NIVEL = 22,
+                Dim p As New PERSONAS With {.NOMBRE = "CUADRO", .APELLIDOS = "I16A", .NIF = "16000002B", .NIVEL = 22, .FECHACUMPLIMIENTOTRIENIO = #7/1/2099#,
+                    .IDGRUPOFUNCIONARIO = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "GRUPOFUNCIONARIO.A1").IDENUMERACION,
                     .SEGUROACCIDENTE = 12.5D, .ENUMERACIONES6 = Enumeracion(bd, "INFORMATICA")}
                 bd.PERSONAS.AddObject(p)
                 bd.SaveChanges()
@@ -207,6 +210,8 @@ Namespace InformesPantallas
                 Dim h = libro.Worksheets(0)
                 Assert.Equal("INFORMATICA", h.Cells("A3").Value.ToString)
                 Assert.Equal("TECNICO I16A", h.Cells("D3").Value.ToString)
+                Assert.Equal("A1", h.Cells("E3").Value.ToString)
+                Assert.Equal(251.97, h.Cells("L3").Value.NumericValue)
                 Assert.Equal(12000.0, h.Cells("G3").Value.NumericValue)
                 Assert.Equal(1200.0, h.Cells("H3").Value.NumericValue)
                 Assert.Equal(4200.0, h.Cells("I3").Value.NumericValue)

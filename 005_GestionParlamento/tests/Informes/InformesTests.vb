@@ -360,6 +360,8 @@ Public Class InformesTests
             c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.CONCEPTOSGENERALES = sueldo, .TOTALRETRIBUCIONES = 1000})
             bd.NOMINATRABAJADORCABECERA.AddObject(c)
             bd.SaveChanges()
+            sueldo.IDCONCEPTOGENERAL = sueldo.IDCONCEPTOSGENERALES : irpf.IDCONCEPTOGENERAL = irpf.IDCONCEPTOSGENERALES   ' as the concepts screen saves them
+            bd.SaveChanges()
             Dim ruta = GestionParlamento.ExcelNomPerConc.GeneraExcel(bd, New List(Of Integer) From {n.IDNOMINAS}, carpeta, New List(Of Integer) From {tipo})
             Assert.StartsWith(carpeta & "resumenpersonaapersona_conceptoaconcepto_ ", ruta)
             Dim libro As New DevExpress.Spreadsheet.Workbook
@@ -472,7 +474,7 @@ Public Class InformesTests
             Dim e = Function(d As String) New ENUMERACIONES With {.CODIGO = "T13.RC", .DESCRIPCION = d}
             Dim tipoNom = e("NOMINA"), tipoPer = e("PERSONAL RC")
             Dim n As New NOMINAS With {.AÑO = 1994, .MES = 5, .DESCRIPCION = "RC", .ENUMERACIONES = e("ACUMULADA"), .ENUMERACIONES1 = tipoNom}
-            Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = n, .ENUMERACIONES3 = tipoPer, .PERSONAS = New PERSONAS With {.NOMBRE = "RC", .TIPOPERSONALDESCRIPCION = "PERSONAL RC"}}
+            Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = n, .ENUMERACIONES3 = tipoPer, .PERSONAS = New PERSONAS With {.NOMBRE = "RC", .ENUMERACIONES3 = tipoPer}}
             For Each l In {Tuple.Create("123456789012", 1000D), Tuple.Create("123456789012", 500D), Tuple.Create("235.00", 20D), Tuple.Create("999.99", 0D)}
                 c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.APLICACIONPRESUPUESTARIA = l.Item1, .TOTALRETRIBUCIONES = l.Item2})
             Next

@@ -35,7 +35,8 @@ Namespace PantallasNominas
 
         ' J06: the CM quota of a worker of the monthly payroll differs from the closing payroll's. A: the band-500 bases differ
         ' (no sick leave); B: a sick-leave period (the seeded TIPPERTRAM.ENF) in the closing payroll; C: not in the closing
-        ' payroll. A and B get the RESS incidence of closing - monthly; C none.
+        ' payroll; D: as A, a deputy in temporary allowance. A and B get the RESS incidence of closing - monthly; C and D none.
+        ' The persons' type and group are written by id, as the person file writes them, and their descriptions read back.
         <Fact>
         Public Sub J06_RegularizacionPorBase500ConBajaYSinNominaDeCierre()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
@@ -54,13 +55,16 @@ Namespace PantallasNominas
                                    Return cab
                                End Function
                 Dim a = NominasTrabajosTests.Persona(bd, "A"), b = NominasTrabajosTests.Persona(bd, "B"), c = NominasTrabajosTests.Persona(bd, "C")
-                For Each p In {a, b, c}
+                Dim d = NominasTrabajosTests.Persona(bd, "D", "TIPPER.DIPASIG")
+                For Each p In {a, b, c, d}
                     p.IDMUTUA = tipo("MUT.SS").IDENUMERACION
                     cabecera(origen, p, 95.25D, "TIPPERTRAM.ACTI", 1000D)
                 Next
                 cabecera(cierre, a, 80D, "TIPPERTRAM.ACTI", 900D)
                 cabecera(cierre, b, 80D, "TIPPERTRAM.ENF", 1000D)
+                cabecera(cierre, d, 80D, "TIPPERTRAM.ACTI", 900D)
                 bd.DetectChanges() : bd.SaveChanges()
+                Assert.Equal({"FUNCIONARIOS", "A1", "ASIGNACION TEMPORAL"}, {a.TIPOPERSONALDESCRIPCION, a.GRUPOFUNCIONARIODESCRIPCION, d.TIPOPERSONALDESCRIPCION})
                 Dim cadena = ""
 
                 Dim l = AccionesNominas.RegularizaNomina(bd, origen.IDNOMINAS, destino.IDNOMINAS, cadena)

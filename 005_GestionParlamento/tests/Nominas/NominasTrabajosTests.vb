@@ -9,8 +9,11 @@ Namespace PantallasNominas
     ' (connection and payrolls made as in NominasTests).
     Public Class NominasTrabajosTests
 
-        Friend Shared Function Persona(bd As parlamentoEntities, Nombre As String) As PERSONAS
-            Dim p As New PERSONAS With {.NOMBRE = Nombre, .APELLIDOS = "PRUEBA", .NIF = "T" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper, .TIPOPERSONALDESCRIPCION = "FUNCIONARIO"}
+        ''' <summary>A person of the given type (group A1), by ids as the person file writes them.</summary>
+        Friend Shared Function Persona(bd As parlamentoEntities, Nombre As String, Optional Tipo As String = "TIPPER.FUNCIONARIO") As PERSONAS
+            Dim id = Function(Codigo As String) bd.ENUMERACIONES.First(Function(x) x.CODIGO = Codigo).IDENUMERACION
+            Dim p As New PERSONAS With {.NOMBRE = Nombre, .APELLIDOS = "PRUEBA", .NIF = "T" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper,
+                                        .IDTIPO = id(Tipo), .IDGRUPOFUNCIONARIO = id("GRUPOFUNCIONARIO.A1")}
             bd.PERSONAS.AddObject(p)
             Return p
         End Function
