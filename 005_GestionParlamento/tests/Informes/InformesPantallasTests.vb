@@ -183,6 +183,8 @@ Namespace InformesPantallas
         <Fact>
         Public Sub J41_ElCuadroAnualizaLosConceptosDelUltimoPuesto()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
+                ' the routine reads the values with no end: other tests' committed ones end here (rolled back)
+                For Each v In bd.VALORESNOMINA.Where(Function(x) x.FECHAFIN Is Nothing) : v.FECHAFIN = #12/31/2098# : Next
                 bd.VALORESNOMINA.AddObject(New VALORESNOMINA With {.FECHAINCIO = #1/1/2099#, .TRIPARA1 = 40, .TRIADMA1X = 10})
                 Dim tp As New TIPOSPUESTOSTRABAJO With {.DESCRIPCION = "TECNICO I16A"}
                 bd.TIPOSPUESTOSTRABAJO.AddObject(tp)
