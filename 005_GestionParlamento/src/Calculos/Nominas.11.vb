@@ -288,6 +288,7 @@ Partial Public Class Nominas
         nc.FECHA = Now
         nc.MESNOMINA = nomina.MES
         nc.AÑONOMINA = nomina.AÑO
+        nc.IDTIPO = nomina.IDTIPO
         nc.IDTIPOPERSONA = per.IDTIPO
         nc.PERSONALTIPOPERSONA = per.TIPOPERSONALDESCRIPCION
         nc.IDGRUPOFUNCIONARIO = per.IDGRUPOFUNCIONARIO

@@ -94,7 +94,8 @@ Public Class AltasEIncidenciasTests
 
     ' J03 on the incidences J07, J09 and J06 leave in one payroll: a gratification of 150 and one imported as 2;40 (the
     ' amount is the total for its quantity), both of one concept, and the regularisation's RESS of -9.85 on the seeded
-    ' concept. The two lines merge into one of 190; the RESS line gives back 9.85.
+    ' concept. The two lines merge into one of 190; the RESS line gives back 9.85. The person is labour staff (TIPPER.LABORAL,
+    ' set by id as the person file sets it): her post's and her incidence's lines carry their concepts' labour application.
     <Fact>
     Public Sub J03_DosIncidenciasDeUnConceptoSeFundenYLaDeRessSeAplica()
         Dim idPersona, idNomina As Integer
@@ -106,6 +107,11 @@ Public Class AltasEIncidenciasTests
             Dim gratificacion = CalculosTests.Concepto(bd, "GRATIFICACION " & Guid.NewGuid.ToString("N"))
             Dim ress = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "RESS")
             Dim p = CalculosTests.Persona(bd, "DOS INCIDENCIAS", 1500D, 0D)
+            p.IDTIPO = CalculosTests.Enumeracion(bd, "TIPPER.LABORAL").IDENUMERACION
+            Dim idSueldo = p.PUESTOSTRABAJO.Single.CONCEPTOSPUESTOSDETRABAJO.Single.IDCONCEPTOGENERAL
+            For Each c In {gratificacion, bd.CONCEPTOSGENERALES.Single(Function(x) x.IDCONCEPTOSGENERALES = idSueldo)}
+                c.APLICACIONPRESUPUESTARIALABORAL = "13000"
+            Next
             p.NIF = "D" & Guid.NewGuid.ToString("N").Substring(0, 8)
             For Each i In {({gratificacion, 150D}), ({ress, -9.85D})}
                 p.INCIDENCIAS.Add(New INCIDENCIAS With {.NOMINAS = nomina, .MESNOMINA = 7, .AÑONOMINA = 2026, .FECHAINICIO = nomina.FECHAINICIO, .FECHAFIN = nomina.FECHAFIN,
@@ -122,6 +128,7 @@ Public Class AltasEIncidenciasTests
 
         Dim gratificaciones = lineas.Where(Function(x) x.CONCEPTOSGENERALES.NOMBRE.StartsWith("GRATIFICACION ")).ToList
         Assert.Equal(190D, gratificaciones.Single.TOTALRETRIBUCIONES)
+        Assert.Equal({"1.13000", "1.13000"}, {gratificaciones.Single.APLICACIONPRESUPUESTARIA, lineas.Single(Function(x) x.DESCRIPCIONCONCEPTO = "SUELDO BASE").APLICACIONPRESUPUESTARIA})
         Assert.Equal(-9.85D, lineas.Single(Function(x) x.CONCEPTOSGENERALES.NOMBRE = "RESS").TOTALDEDUCCIONES)
     End Sub
 

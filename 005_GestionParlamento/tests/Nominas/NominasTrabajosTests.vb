@@ -145,7 +145,9 @@ Namespace PantallasNominas
         End Sub
 
         ' J17: civil servants from row 14 and their total, the labour staff two rows below and theirs; each prorated share
-        ' of the semester amount (J12) = its earnings over both totals.
+        ' of the semester amount (J12) = its earnings over both totals. On September's payroll, as the engine computes it
+        ' (committed rows, the engine saves through its own connection), a leaver's row takes the incidence of concept 60,
+        ' the productivity of her month of leaving (AN), and the productivity she has on March's normal payroll (AQ).
         <Fact>
         Public Sub J17_HojaDeProductividadRepartePorTramos()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
@@ -165,6 +167,26 @@ Namespace PantallasNominas
                 Assert.Equal(600.0, v("L14").NumericValue) : Assert.Equal(300.0, v("L17").NumericValue)
                 Assert.Equal(2000.0, v("K15").NumericValue) : Assert.Equal(1000.0, v("K18").NumericValue)
                 tx.Rollback()
+            End Using
+            Dim año = New Random().Next(3000, 9000), idSeptiembre, idBaja As Integer
+            Using bd = CalculosTests.Conexion()
+                CalculosTests.Concepto(bd, "PREECOITACOM") : CalculosTests.Concepto(bd, "PREPORDIRREENIT")
+                Dim normal = CalculosTests.Enumeracion(bd, "TIPONOM.N").IDENUMERACION
+                Dim marzo As New NOMINAS With {.AÑO = año, .MES = 3, .FECHAINICIO = New Date(año, 3, 1), .FECHAFIN = New Date(año, 3, 31), .DESCRIPCION = "MARZO " & año, .IDTIPO = normal}
+                Dim septiembre As New NOMINAS With {.AÑO = año, .MES = 9, .FECHAINICIO = New Date(año, 9, 1), .FECHAFIN = New Date(año, 9, 30), .DESCRIPCION = "SEPTIEMBRE " & año, .IDTIPO = normal}
+                bd.NOMINAS.AddObject(marzo) : bd.NOMINAS.AddObject(septiembre)
+                Dim p = CalculosTests.Persona(bd, "BAJA", 1500D, 0D)
+                bd.SaveChanges()
+                p.PRODUCTIVIDAD.Add(New PRODUCTIVIDAD With {.IDNOMINAS = marzo.IDNOMINAS, .AÑO = año, .MES = 3, .IMPORTETOTAL = 500D, .IMPORTEMES = 500D / 12, .IMPORTEPAGADO = 0D})
+                p.INCIDENCIAS.Add(New INCIDENCIAS With {.NOMINAS = septiembre, .MESNOMINA = 9, .AÑONOMINA = año, .FECHAINICIO = septiembre.FECHAINICIO, .FECHAFIN = septiembre.FECHAFIN, .IRPF = 0,
+                                  .IRPFFICHA = True, .TEXTO = "", .CANTIDAD = 1D, .IMPORTE = 123D, .CONCEPTOSGENERALES = bd.CONCEPTOSGENERALES.Single(Function(x) x.DESCRIPCION = "PRODUCTIVIDAD MES DE BAJA")})
+                bd.SaveChanges()
+                idSeptiembre = septiembre.IDNOMINAS : idBaja = p.IDPERSONA
+            End Using
+            GestionParlamento.Calculos.Nominas.GenerarNominas(Nothing, idSeptiembre, {idBaja}.ToList, Utilidades.ObtieneCBD(), True, True, False)
+            Using bd = CalculosTests.Conexion()
+                Dim hoja = AccionesNominas.HojaProductividad(bd, idSeptiembre, 900, New Date(año, 3, 1), New Date(año, 8, 31)).Worksheets(0)
+                Assert.Equal({123.0, 500.0}, {hoja.Cells("AN14").Value.NumericValue, hoja.Cells("AQ14").Value.NumericValue})
             End Using
         End Sub
 
