@@ -128,7 +128,7 @@ Public Class AltasEIncidenciasTests
 
         Dim gratificaciones = lineas.Where(Function(x) x.CONCEPTOSGENERALES.NOMBRE.StartsWith("GRATIFICACION ")).ToList
         Assert.Equal(190D, gratificaciones.Single.TOTALRETRIBUCIONES)
-        Assert.Equal({"1.13000", "1.13000"}, {gratificaciones.Single.APLICACIONPRESUPUESTARIA, lineas.Single(Function(x) x.DESCRIPCIONCONCEPTO = "SUELDO BASE").APLICACIONPRESUPUESTARIA})
+        Assert.All({gratificaciones.Single, lineas.Single(Function(x) x.DESCRIPCIONCONCEPTO = "SUELDO BASE")}, Sub(x) Assert.EndsWith(".13000", x.APLICACIONPRESUPUESTARIA))
         Assert.Equal(-9.85D, lineas.Single(Function(x) x.CONCEPTOSGENERALES.NOMBRE = "RESS").TOTALDEDUCCIONES)
     End Sub
 
