@@ -8,7 +8,7 @@ Imports Xunit
 ' on rows made here with CalculosTests' builders (the engine saves through its own connection).
 Public Class AltasEIncidenciasTests
 
-    Private Shared Function Genera(idNomina As Integer, ParamArray Personas() As Integer) As List(Of NOMINATRABAJADORCABECERA)
+    Friend Shared Function Genera(idNomina As Integer, ParamArray Personas() As Integer) As List(Of NOMINATRABAJADORCABECERA)
         Return GestionParlamento.Calculos.Nominas.GenerarNominas(Nothing, idNomina, Personas.ToList, Utilidades.ObtieneCBD(), True, True, False)
     End Function
 

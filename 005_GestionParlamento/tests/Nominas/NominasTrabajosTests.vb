@@ -183,7 +183,7 @@ Namespace PantallasNominas
                 bd.SaveChanges()
                 idSeptiembre = septiembre.IDNOMINAS : idBaja = p.IDPERSONA
             End Using
-            GestionParlamento.Calculos.Nominas.GenerarNominas(Nothing, idSeptiembre, {idBaja}.ToList, Utilidades.ObtieneCBD(), True, True, False)
+            AltasEIncidenciasTests.Genera(idSeptiembre, idBaja)
             Using bd = CalculosTests.Conexion()
                 Dim hoja = AccionesNominas.HojaProductividad(bd, idSeptiembre, 900, New Date(año, 3, 1), New Date(año, 8, 31)).Worksheets(0)
                 Assert.Equal({123.0, 500.0}, {hoja.Cells("AN14").Value.NumericValue, hoja.Cells("AQ14").Value.NumericValue})
