@@ -137,12 +137,18 @@ namespace zendaVex
                                     // fields marked NoModificable or ModificableEnExistentes
                                     // become read-only.
                                     NewLateBinding.LateSet(controles, null, "isreadonly", new object[] { x.PropiedadesTS.Modificable == TiposModificacion.NoModificable | x.PropiedadesTS.Modificable == TiposModificacion.ModificableEnExistentes }, null, null);
-                                    // Unlike the modify branch, only ComboBoxEdit buttons are
-                                    // adjusted here; plain ButtonEdit buttons keep their current
-                                    // state.
+                                    // As in the modify branch, ComboBoxEdit and plain ButtonEdit
+                                    // buttons follow the field's read-only state.
                                     if (controles.GetType() == typeof(ComboBoxEdit)) // Poner los botones de los combos que no hay
                                     {
                                         foreach (ButtonInfoBase bib in ((ButtonEdit)(ComboBoxEdit)controles).Buttons)
+                                        {
+                                            bib.IsEnabled = Conversions.ToBoolean(Operators.NotObject(NewLateBinding.LateGet(controles, null, "IsReadOnly", new object[] { }, null, null, null)));
+                                        }
+                                    }
+                                    if (controles.GetType() == typeof(ButtonEdit)) // Poner los botones de los combos que no hay
+                                    {
+                                        foreach (ButtonInfoBase bib in ((ButtonEdit)controles).Buttons)
                                         {
                                             bib.IsEnabled = Conversions.ToBoolean(Operators.NotObject(NewLateBinding.LateGet(controles, null, "IsReadOnly", new object[] { }, null, null, null)));
                                         }
