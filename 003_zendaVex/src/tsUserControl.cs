@@ -80,7 +80,14 @@ namespace zendaVex
                     {
                         // F8 removes this screen's panel from the dock manager; in a window opened
                         // through AbreVentanaGenerica, docpanel is never assigned.
-                        ApCabLin.dm.DockController.RemovePanel(docpanel);
+                        if (docpanel != null)
+                            ApCabLin.dm.DockController.RemovePanel(docpanel);
+                        else
+                        {
+                            var ventana = Window.GetWindow(this);
+                            if (ventana != null)
+                                ventana.Close();
+                        }
                         break;
                     }
 
@@ -148,13 +155,13 @@ namespace zendaVex
                                     if (blPasarFoco & blCapturarEnter)
                                     {
                                         // First selectable whose NumeroObjeto exceeds the current
-                                        // index; First throws when none exists, e.g. Enter on the
-                                        // highest-numbered control. That exception is not caught
-                                        // here.
-                                        object arogbtBoton = ObjetosSeleccionables.Where((os) => os.PropiedadesTS.NumeroObjeto > inIndice).First();
-                                        int inSiguiente = ObjetosSeleccionables.IndexOf((ObjetoSeleccionable)arogbtBoton);
-                                        // Advances at least once past the chosen entry and wraps
-                                        // from the last index to 0, skipping entries without
+                                        // index; when none exists, e.g. Enter on the
+                                        // highest-numbered control, the search wraps to the
+                                        // first entry.
+                                        object arogbtBoton = ObjetosSeleccionables.Where((os) => os.PropiedadesTS.NumeroObjeto > inIndice).FirstOrDefault();
+                                        int inSiguiente = arogbtBoton != null ? ObjetosSeleccionables.IndexOf((ObjetoSeleccionable)arogbtBoton) - 1 : ObjetosSeleccionables.Count - 1;
+                                        // Starts one before the chosen entry so it is tried first,
+                                        // wraps from the last index to 0, skipping entries without
                                         // UsualCorreccion. If no entry has UsualCorreccion the
                                         // loop never ends.
                                         do
