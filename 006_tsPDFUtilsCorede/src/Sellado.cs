@@ -494,7 +494,7 @@ namespace tsPDFUtilsCore_de
             {
 
                 case "DIA":
-                    datoSeleccionado = fecha.ToString("dd/MM/yyyy").Split('/')[0];
+                    datoSeleccionado = fecha.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture).Split('/')[0];
                     break;
                 case "MES":
                     // The month name comes from the current culture, upper-cased; under a Spanish
@@ -503,7 +503,7 @@ namespace tsPDFUtilsCore_de
                     break;
                 case "AÑO":
                     // The year is always four digits, for example "2024".
-                    datoSeleccionado = fecha.ToString("dd/MM/yyyy").Split('/')[2];
+                    datoSeleccionado = fecha.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture).Split('/')[2];
                     break;
             }
 

@@ -107,6 +107,14 @@ public class SelladoTests
     {
         Assert.Equal("2024", devolverDatosFecha(new DateTime(2024, 1, 5), "año"));
         Assert.Equal("05", devolverDatosFecha(new DateTime(2024, 1, 5), "DIA"));
+        var cultura = System.Threading.Thread.CurrentThread.CurrentCulture;
+        System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+        try
+        {
+            Assert.Equal("2024", devolverDatosFecha(new DateTime(2024, 1, 5), "AÑO"));
+            Assert.Equal("05", devolverDatosFecha(new DateTime(2024, 1, 5), "DIA"));
+        }
+        finally { System.Threading.Thread.CurrentThread.CurrentCulture = cultura; }
         Assert.Equal("dos", devolverDatos("uno dos tres", 2));
         Assert.Equal("", devolverDatos("uno dos tres", 4));
     }
