@@ -2,7 +2,7 @@ Imports bdParlamento
 Imports Listados = ListadosParlamento.ListadosParlamento
 Imports Xunit
 
-' Issue 25: the absentees listing (J80) and the vacation, personal days and hours listing (J82), inside a transaction
+' The absentees listing and the vacation, personal days and hours listing, inside a transaction
 ' that is rolled back.
 Public Class AusenciasVacacionesTests
 
@@ -18,11 +18,11 @@ Public Class AusenciasVacacionesTests
         Return i
     End Function
 
-    ' J80: April 2041 with the punches of each working day (08:00 and 15:00, only 08:00 on Wednesday 3), Thursday 4 a
+    ' April 2041 with the punches of each working day (08:00 and 15:00, only 08:00 on Wednesday 3), Thursday 4 a
     ' holiday, the week of the 8th on vacation (one record as ucAsistencia leaves it: FECHAOCURRENCIA to
     ' FECHAOCURRENCIAFIN, FECHAFIN empty) and the week of the 15th absent: only that week is listed.
     <Fact>
-    Public Sub J80_QuienFaltaLaSemanaSiguienteASusVacacionesSaleAusente()
+    Public Sub QuienFaltaLaSemanaSiguienteASusVacacionesSaleAusente()
         Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
             Dim p As New PERSONAS With {.NOMBRE = "AUSENTE", .APELLIDOS = "ABRIL", .NIF = "41000000A",
                 .ENUMERACIONES6 = New ENUMERACIONES With {.CODIGO = "DEP.AUSENCIAS", .DESCRIPCION = "DEPARTAMENTO AUSENCIAS"}}
@@ -43,9 +43,9 @@ Public Class AusenciasVacacionesTests
         End Using
     End Sub
 
-    ' J82: conciliation hours over a day print as total hours: 26:00 used of 60:00, 34:00 left.
+    ' Conciliation hours over a day print as total hours: 26:00 used of 60:00, 34:00 left.
     <Fact>
-    Public Sub J82_LasHorasDeConciliacionDeMasDeUnDiaSeImprimenEnHorasTotales()
+    Public Sub LasHorasDeConciliacionDeMasDeUnDiaSeImprimenEnHorasTotales()
         Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
             Incidencia(bd, "VA41", 22, Nothing) : Incidencia(bd, "AP41", 6, Nothing) : Incidencia(bd, "41CFAU", Nothing, Nothing)
             Dim conc = Incidencia(bd, "41CONC", Nothing, TimeSpan.FromHours(60))

@@ -3,7 +3,7 @@ Imports bdParlamento
 Imports ListadosParlamento
 Imports Xunit
 
-' Issue 24 (J79): the non-compliance listing of ucPicadasEFincumplimiento, laid out with the seeded LISINCU template.
+' The non-compliance listing of ucPicadasEFincumplimiento, laid out with the seeded LISINCU template.
 Public Class IncumplimientoTests
 
     ' Monday and Tuesday kept the schedule (entry before the 09:00 obliged start, exit after 14:00); on Wednesday the

@@ -56,7 +56,7 @@ Public Class ListadosTests
         Return New PLANTILLAS With {.CODIGO = "PICADAS", .FICHEROS = New FICHEROS With {.FICHERO = Encoding.UTF8.GetBytes(PlantillaPicadas)}}
     End Function
 
-    ' J78
+    ' The punches listing (ucPicadasEF)
     <Fact>
     Public Sub PicadasDeDosDiasDanLasHorasDelDiaYElSaldoYCierranElMes()
         Dim id As Integer
@@ -96,7 +96,7 @@ Public Class ListadosTests
         Assert.Contains("<tr><td>TOTAL 14:00</td><td>6:00</td><td>SALDO -8:00</td></tr>", html)
     End Sub
 
-    ' J51 (through the error path of J78)
+    ' Error mails to support (through the error path of the punches listing)
     <Fact>
     Public Sub CerrarDosVecesElMismoMesFallaYDejaUnCorreoDeAviso()
         Using bd = Conexion()
@@ -113,7 +113,7 @@ Public Class ListadosTests
         End Using
     End Sub
 
-    ' J51
+    ' Error mails to support
     <Fact>
     Public Sub UnaExcepcionQuedaEnCORREOSConSuPilaParaSoporte()
         Dim marca = Guid.NewGuid().ToString("N")
@@ -135,7 +135,7 @@ Public Class ListadosTests
         End Using
     End Sub
 
-    ' J81
+    ' The overtime listing (ucSalHor)
     <Fact>
     Public Sub HorasExtrasDelPeriodoYSaldoNegativo()
         Using bd = Conexion()
@@ -180,7 +180,7 @@ Public Class ListadosTests
                           .HORASTRABAJADASMAÑANA = horas, .HORASTRABAJADASMAÑANA_D = If(horas, TimeSpan.Zero).Ticks, .HORASTRABAJADASTARDE_D = 0})
     End Sub
 
-    ' J82
+    ' The vacation, personal days and hours listing (ucVaApCo)
     <Fact>
     Public Sub VacacionesAsuntosPropiosYHorasDeConciliacionDelAño()
         Using bd = Conexion()
@@ -211,7 +211,7 @@ Public Class ListadosTests
         End Using
     End Sub
 
-    ' J80
+    ' The absentees listing (ucLisAusen)
     <Fact>
     Public Sub ListadoDeAusenciasEnPdfConLaPlantillaLISAUSEN()
         Dim nombre As String

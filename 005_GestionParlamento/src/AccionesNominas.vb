@@ -3,14 +3,14 @@ Imports DevExpress.Spreadsheet
 Imports System.Drawing
 
 ''' <summary>
-''' Job logic of the payroll screens, moved unchanged out of them so it runs without WPF (issue 11):
-''' J05 accumulation (ucAcumulaNomina.Acumula), J07/J08 copy of incidences (ucCopiasIncidencias, ucCopiasIncidenciasAPersonas), J09/J10 file imports
-''' (ucIncidenciaDesdeFichero, ucIncorporaHuelga: their message boxes come in as Aviso). Later (tests): J06 ucRegularizacionNomina, J11 ucVuelcaProductividad,
-''' J12 ucComparaNominas' comparison, J17 ucCalculoProductividad's sheet.
+''' Job logic of the payroll screens, moved unchanged out of them so it runs without WPF:
+''' accumulation (ucAcumulaNomina.Acumula), copy of incidences (ucCopiasIncidencias, ucCopiasIncidenciasAPersonas), file imports
+''' (ucIncidenciaDesdeFichero, ucIncorporaHuelga: their message boxes come in as Aviso). Later (tests): ucRegularizacionNomina, ucVuelcaProductividad,
+''' ucComparaNominas' comparison, ucCalculoProductividad's sheet.
 ''' </summary>
 Public Module AccionesNominas
 
-    ''' <summary>J05: marks the chosen payslips of payroll hon accumulated (seniority counters, loan instalments) and closes the payroll when none is left.</summary>
+    ''' <summary>Marks the chosen payslips of payroll hon accumulated (seniority counters, loan instalments) and closes the payroll when none is left.</summary>
     Public Sub AcumulaNominas(bd As parlamentoEntities, hon As NOMINAS, Lista As List(Of NOMINATRABAJADORCABECERA))
         For Each pp In Lista
             ' Payslips already accumulated are skipped, so neither their counts nor their
@@ -121,7 +121,7 @@ Public Module AccionesNominas
         End Try
     End Sub
 
-    ''' <summary>J09: incidences of payroll ion (concept ceg) from a ";" file: NIF;quantity;amount[;text;SI/NO normal;SI/NO social security]; the form values as arguments; unknown NIFs go to Aviso. Not saved.</summary>
+    ''' <summary>Incidences of payroll ion (concept ceg) from a ";" file: NIF;quantity;amount[;text;SI/NO normal;SI/NO social security]; the form values as arguments; unknown NIFs go to Aviso. Not saved.</summary>
     Public Function IncorporaIncidencias(bd As parlamentoEntities, reader As IO.TextReader, ion As Integer, nom As NOMINAS, ceg As CONCEPTOSGENERALES, IdConcepto As Object, Texto As Object, NominaNormal As Object,
                                          NominaSeguridadSocial As Object, CotizaSeguridadSocial As Object, SustituyeConcepto As Object, IRPFFicha As Object, Aviso As Action(Of String)) As List(Of INCIDENCIAS)
         Dim incidenciasI As New List(Of INCIDENCIAS)
@@ -218,7 +218,7 @@ Public Module AccionesNominas
         Return incidenciasI
     End Function
 
-    ''' <summary>J10: strike hours of payroll idNomina from a ";" file (NIF in field 2, date in 3, hours in 4); unknown NIFs go to Aviso. Not saved.</summary>
+    ''' <summary>Strike hours of payroll idNomina from a ";" file (NIF in field 2, date in 3, hours in 4); unknown NIFs go to Aviso. Not saved.</summary>
     Public Sub IncorporaHuelgas(bd1 As parlamentoEntities, idNomina As Integer, fichero As IO.TextReader, Aviso As Action(Of String))
         Dim str As String = ""
 
@@ -320,7 +320,7 @@ Public Module AccionesNominas
         End Try
     End Sub
 
-    ''' <summary>J06 (ucRegularizacionNomina.Regularizar_ItemClick): the incidences regularising payroll IDNominaOrigen against its closing payroll, in IDNominaDestino; saved. Cadena: the worker being processed.</summary>
+    ''' <summary>ucRegularizacionNomina.Regularizar_ItemClick: the incidences regularising payroll IDNominaOrigen against its closing payroll, in IDNominaDestino; saved. Cadena: the worker being processed.</summary>
     Public Function RegularizaNomina(bd As parlamentoEntities, IDNominaOrigen As Integer, IDNominaDestino As Integer, ByRef Cadena As String) As List(Of INCIDENCIAS)
         Dim listaincidencias As New List(Of INCIDENCIAS)
         ' First raises an exception when the code is missing. The Catch below then shows
@@ -746,7 +746,7 @@ Public Module AccionesNominas
         Return listaincidencias
     End Function
 
-    ' J12: moved unchanged from ucComparaNominas (its Comparar button and Informes.4 call them).
+    ' Moved unchanged from ucComparaNominas (its Comparar button and Informes.4 call them).
     ''' <summary>
     ''' Obtiene un objeto ComparadorNomina, con todas las diferencias existentes entre las dos nominas pasadas como parámetro
     ''' </summary>
@@ -1287,7 +1287,7 @@ Public Module AccionesNominas
         End Try
     End Sub
 
-    ''' <summary>J11 (ucVuelcaProductividad.Calcular_ItemClick): the productivity of the spreadsheet Fichero (.xls, rows 14-300, NIF in J) into PRODUCTIVIDAD and incidences of the month's ordinary payroll; saved.</summary>
+    ''' <summary>ucVuelcaProductividad.Calcular_ItemClick: the productivity of the spreadsheet Fichero (.xls, rows 14-300, NIF in J) into PRODUCTIVIDAD and incidences of the month's ordinary payroll; saved.</summary>
     Public Sub VuelcaProductividad(bd As parlamentoEntities, IdNomina As Integer, Fichero As String)
         Dim tipoNomina As Integer = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPONOM.N").First.IDENUMERACION
         Dim eventual As Integer = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPER.EVENTUAL").First.IDENUMERACION
@@ -1358,7 +1358,7 @@ Public Module AccionesNominas
         bd.SaveChanges()
     End Sub
 
-    ''' <summary>J17 (ucCalculoProductividad.Calcular_ItemClick): the productivity sheet of payroll idNomina for the days fi-ff (RellenaTramo moved from ucCalculoProductividad.3).</summary>
+    ''' <summary>ucCalculoProductividad.Calcular_ItemClick: the productivity sheet of payroll idNomina for the days fi-ff (RellenaTramo moved from ucCalculoProductividad.3).</summary>
     Public Function HojaProductividad(bd As parlamentoEntities, idNomina As Integer, ImporteSemestre As Double, fi As Date, ff As Date) As Workbook
         Dim DiasProd As Integer = CInt((ff - fi).TotalDays) + 1
         Dim cabeceras = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina And x.ESLIQUIDACIONDIPUTADO = False).ToList
@@ -1594,7 +1594,7 @@ Public Module AccionesNominas
 
     End Sub
 
-    ''' <summary>J13 (ucGenerarPdfNominillas.GenerarPdfs): the PDF payslip of each chosen payslip of payroll Nomina to the SFTP store (a person's second one is appended); saved. Estado: the progress text.</summary>
+    ''' <summary>ucGenerarPdfNominillas.GenerarPdfs: the PDF payslip of each chosen payslip of payroll Nomina to the SFTP store (a person's second one is appended); saved. Estado: the progress text.</summary>
     Public Sub GeneraNominillas(bd As parlamentoEntities, Seleccionados As List(Of NOMINATRABAJADORCABECERA), Nomina As NOMINAS, EsLiquidacionDiputado As Boolean, Estado As Action(Of String))
         Dim additionalElements = (From n In bd.ENUMERACIONES
                      Select n).ToList
@@ -1633,7 +1633,7 @@ Public Module AccionesNominas
         bd.SaveChanges()
     End Sub
 
-    ''' <summary>J16, ucAmpliacionJubilaciones' grid (moved from its ObtieneDataContext): the payrolls of officials on extended service.</summary>
+    ''' <summary>ucAmpliacionJubilaciones' grid (moved from its ObtieneDataContext): the payrolls of officials on extended service.</summary>
     Public Function NominasAmpliacionICO(bd As parlamentoEntities) As IQueryable(Of NOMINAS)
         ' This is used only as a set inside Contains below, so its ordering does not change the
         ' result.
@@ -1650,7 +1650,7 @@ Public Module AccionesNominas
     End Function
 
     ''' <summary>
-    ''' J14, ucNomina Acts 12-14: one accrual (DEVENGOS, key A, not yet audited) per payslip of payroll idNomina for its payee
+    ''' ucNomina Acts 12-14: one accrual (DEVENGOS, key A, not yet audited) per payslip of payroll idNomina for its payee
     ''' (GestionDevengos.ObtienePerceptor): 12 the staff payslips and 13 the deputies' liquidations
     ''' (IRPF earnings and withholding), 14 the pay in kind (valuation and payment on account). Inferred from their readers:
     ''' Model 190 (key A, FECHA's year, VALORACION/INGRESOSACUENTAEFECTUADOS), the pay-in-kind summary (Informes.4: IDNOMINA,
@@ -1686,7 +1686,7 @@ Public Module AccionesNominas
     End Function
 
     ''' <summary>
-    ''' ucNomina.ObtieneDataContext (J02): the payroll NOMINAS by IDNOMINAS (a new open one of this month, added to bd, when
+    ''' ucNomina.ObtieneDataContext: the payroll NOMINAS by IDNOMINAS (a new open one of this month, added to bd, when
     ''' Nothing) and the rows of its grids: the payslips of the kind EsLiquidacion by name, its incidences of that kind, the
     ''' other retributions of its month and the sick leaves that overlap its month.
     ''' </summary>
@@ -1710,14 +1710,14 @@ Public Module AccionesNominas
         Return n
     End Function
 
-    ''' <summary>ucNomina's new incidence row (J02): of payroll n, its year and month, of the kind EsLiquidacion, quantity 1.</summary>
+    ''' <summary>ucNomina's new incidence row: of payroll n, its year and month, of the kind EsLiquidacion, quantity 1.</summary>
     Public Function NuevaIncidencia(n As NOMINAS, _EsLiquidacion As Boolean) As INCIDENCIAS
         Dim i As New INCIDENCIAS With {.IDNOMINA = n.IDNOMINAS, .AÑONOMINA = n.AÑO, .MESNOMINA = n.MES, .FECHAINICIO = n.FECHAINICIO, .FECHAFIN = n.FECHAFIN, .ESDELIQUIDACION = _EsLiquidacion, .CANTIDAD = 1}
         n.INCIDENCIAS.Add(i)
         Return i
     End Function
 
-    ''' <summary>ucNomina's new other-retribution row (J02): of payroll n's year and month, added to bd.</summary>
+    ''' <summary>ucNomina's new other-retribution row: of payroll n's year and month, added to bd.</summary>
     Public Function NuevaOtraRetribucion(bd As parlamentoEntities, n As NOMINAS) As OTRASRETRIBUCIONES
         Dim o As New OTRASRETRIBUCIONES With {.AÑO = n.AÑO, .MES = n.MES}
         bd.OTRASRETRIBUCIONES.AddObject(o)

@@ -1,7 +1,7 @@
 Imports System.Data.Entity
 
 ''' <summary>
-''' The persons who changed job post within a date range (J43) of ucLisPerCamPues.CambioPuesto (also read by
+''' The persons who changed job post within a date range of ucLisPerCamPues.CambioPuesto (also read by
 ''' ucCalculoparapagas), moved here unchanged so that it runs where WPF is absent; the screen's function calls it.
 ''' </summary>
 Public Module CambiosPuesto

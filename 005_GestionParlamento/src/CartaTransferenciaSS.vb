@@ -2,7 +2,7 @@ Imports zendaVex
 Imports norbeno.Extensiones
 
 ''' <summary>
-''' The letter to the Social Security (J25) of ucCartaTransferenciaSS (GenerarFicheros and ObtieneNominasCartaSS),
+''' The letter to the Social Security of ucCartaTransferenciaSS (GenerarFicheros and ObtieneNominasCartaSS),
 ''' moved here unchanged so that it runs where WPF is absent: the screen's controls come in as arguments (idsTipos:
 ''' the ticked staff types; IdCuenta: the account combo's value).
 ''' </summary>

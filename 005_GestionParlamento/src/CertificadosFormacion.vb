@@ -14,7 +14,7 @@ Public Module CertificadosFormacion
 
     ''' <summary>
     ''' Splits the PDF into one certificate per page, then stamps, signs, records and uploads each page not already on
-    ''' file (J85). Moved unchanged from ucFirmaCertificadoFormacion.ExtraeYSeparaPDF, whose splash screen and messages
+    ''' file. Moved unchanged from ucFirmaCertificadoFormacion.ExtraeYSeparaPDF, whose splash screen and messages
     ''' stay there, so that it runs without WPF. Returns how many certificates were recorded; nombreCurso is the course
     ''' of the last page that had a DNI.
     ''' </summary>

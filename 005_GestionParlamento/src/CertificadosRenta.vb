@@ -1,6 +1,6 @@
 Imports bdParlamento
 
-''' <summary>The tax-certificate e-mails (J47) of ucGenerarCorreosCertificadoRenta, moved there unchanged, WPF-free.</summary>
+''' <summary>The tax-certificate e-mails of ucGenerarCorreosCertificadoRenta, moved there unchanged, WPF-free.</summary>
 Public Module CertificadosRenta
 
     ''' <summary>One PERSONAS per certificate PDF in the SFTP folder of the year (LibreAlfabetico1 = its path); incidences by NIF.</summary>

@@ -2,7 +2,7 @@ Imports bdParlamento
 Imports DevExpress.Spreadsheet
 Imports GestionParlamento.FuncionesGlobales
 
-''' <summary>The severance sheet (J45) of ucCesantia.Calcular_ItemClick and its Calculatiempo, moved there unchanged, WPF-free.</summary>
+''' <summary>The severance sheet of ucCesantia.Calcular_ItemClick and its Calculatiempo, moved there unchanged, WPF-free.</summary>
 Public Module Cesantia
 
     ''' <summary>The LISCESAN workbook of the deputies still in the legislature legislatura (IDLEGISLATURA); saves the closed posts when FINLEG.ALM is SI.</summary>

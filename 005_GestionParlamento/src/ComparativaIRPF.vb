@@ -1,7 +1,7 @@
 Imports bdParlamento
 
 ''' <summary>
-''' J29: the comparison of the persons' IRPF rates with the AEAT withholding program's output (ucPersonas, Act 5),
+''' The comparison of the persons' IRPF rates with the AEAT withholding program's output (ucPersonas, Act 5),
 ''' moved unchanged out of the screen so that it runs without WPF; the screen keeps its dialog, listing and message box.
 ''' </summary>
 Public Module ComparativaIRPF

@@ -11,7 +11,7 @@ Partial Public Class Comun
     End Sub
 
     ''' <summary>
-    ''' RESET of a clock (ucReloj Act 1, J72): wipes the clock's persons, cards and incidences and reloads them from
+    ''' RESET of a clock (ucReloj Act 1): wipes the clock's persons, cards and incidences and reloads them from
     ''' the database. Moved here unchanged from ucReloj.apCL_EjecutarAccion so that it runs without WPF.
     ''' </summary>
     Public Shared Sub ReseteaReloj(bd As parlamentoEntities, bdr As bdReloj.controlhorarioEntities)
@@ -39,7 +39,7 @@ Partial Public Class Comun
     End Sub
 
     ''' <summary>
-    ''' "COPIAR INCIDENCIA ENTRE FECHAS" (ucAsistencia Act 1, J75): one copy of the attendance record Origen (every
+    ''' "COPIAR INCIDENCIA ENTRE FECHAS" (ucAsistencia Act 1): one copy of the attendance record Origen (every
     ''' column but the key) for each working day from FechaInicio to FechaFin (not Saturday, Sunday or a FIESTAS
     ''' day) on which the person has no record of that incidence yet, each covering that one day. Saves and returns
     ''' the number of copies.
@@ -66,7 +66,7 @@ Partial Public Class Comun
     End Function
 
     ''' <summary>
-    ''' "COPIAR HORARIO ENTRE FECHAS" (uchorariopersona Act 1, J74): one copy of the person's schedule assignment Origen
+    ''' "COPIAR HORARIO ENTRE FECHAS" (uchorariopersona Act 1): one copy of the person's schedule assignment Origen
     ''' (every column but the key) from FechaInicio to FechaFin, unless the person already has that schedule for those
     ''' dates, as CopiaAsistenciaEntreFechas copies an attendance record. Saves and returns the number of copies.
     ''' </summary>

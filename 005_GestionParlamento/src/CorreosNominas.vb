@@ -1,6 +1,6 @@
 Imports bdParlamento
 
-''' <summary>The e-mails of payslips (J46) that ucGenerarCorreosNominas.GenerarCorreos queues; moved there unchanged, WPF-free.</summary>
+''' <summary>The e-mails of payslips that ucGenerarCorreosNominas.GenerarCorreos queues; moved there unchanged, WPF-free.</summary>
 Public Module CorreosNominas
 
     ''' <summary>

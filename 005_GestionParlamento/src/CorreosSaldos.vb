@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Text
 
-''' <summary>The time-balance notices (J48) of ucEnvioCorreosSaldo's action 1, moved there unchanged (the screen's cbMes, teAño and cbGrabafichero values as parameters), WPF-free.</summary>
+''' <summary>The time-balance notices of ucEnvioCorreosSaldo's action 1, moved there unchanged (the screen's cbMes, teAño and cbGrabafichero values as parameters), WPF-free.</summary>
 Public Module CorreosSaldos
 
     ''' <summary>One CORREOS row per balance (or its text written to origen in file mode), June/December balances kept in HORASMES; one SaveChanges.</summary>

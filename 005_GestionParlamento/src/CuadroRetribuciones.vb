@@ -1,5 +1,5 @@
 ''' <summary>
-''' The retribution table (100x100) for selected persons (J41) of ucPersonas.CuadroRetribuciones100x100, moved here
+''' The retribution table (100x100) for selected persons of ucPersonas.CuadroRetribuciones100x100, moved here
 ''' unchanged up to the xlsx file written, so that it runs where WPF is absent; the screen opens the file.
 ''' </summary>
 Public Module CuadroRetribuciones

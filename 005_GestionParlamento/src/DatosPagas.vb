@@ -4,7 +4,7 @@ Imports DevExpress.Xpf.Editors
 Imports Color = System.Drawing.Color
 
 ''' <summary>
-''' The extra-pay data workbook (J37) of ucCalculoparapagas.Calcular_ItemClick and its Peralta/Perbaja, moved here unchanged
+''' The extra-pay data workbook of ucCalculoparapagas.Calcular_ItemClick and its Peralta/Perbaja, moved here unchanged
 ''' (the screen's dates as finicio/ffin; the post changes read from CambiosPuesto.CambioPuesto, the code the screen's
 ''' ucLisPerCamPues.CambioPuesto calls), so that it runs where WPF is absent; the screen saves and opens the workbook.
 ''' </summary>

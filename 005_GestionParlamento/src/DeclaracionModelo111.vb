@@ -1,7 +1,7 @@
 Imports bdParlamento
 
 ''' <summary>
-''' J28 steps of ucDeclaracionDevengos (Model 111), moved here unchanged so that they run without WPF.
+''' The steps of ucDeclaracionDevengos (Model 111), moved here unchanged so that they run without WPF.
 ''' </summary>
 Public Module DeclaracionModelo111
 

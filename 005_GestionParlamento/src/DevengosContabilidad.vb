@@ -1,6 +1,6 @@
 Imports bdParlamento
 
-''' <summary>J62, the accounting accruals of a person (ucPersona action 3 and ucDevengosContabilidad), moved unchanged out
+''' <summary>The accounting accruals of a person (ucPersona action 3 and ucDevengosContabilidad), moved unchanged out
 ''' of the screens so that they run without WPF.</summary>
 Public Module DevengosContabilidad
 

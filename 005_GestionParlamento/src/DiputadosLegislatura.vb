@@ -2,7 +2,7 @@ Imports DevExpress.Spreadsheet
 Imports System.IO
 
 ''' <summary>
-''' The deputies per legislature sheet (J44) of ucDiputadoLegislatura.DiputadoLegislatura_ItemClick, moved here unchanged
+''' The deputies per legislature sheet of ucDiputadoLegislatura.DiputadoLegislatura_ItemClick, moved here unchanged
 ''' up to the file written to c:\tmp, so that it runs where WPF is absent; the screen opens the file.
 ''' </summary>
 Public Module DiputadosLegislatura

@@ -2,7 +2,7 @@ Imports bdParlamento
 Imports GestionParlamento.CombinacionCorrespondencia
 
 ''' <summary>
-''' J49, ucEnvioFondoProvisional's provisional or definitive send (moved unchanged out of its click handler so that it runs
+''' ucEnvioFondoProvisional's provisional or definitive send (moved unchanged out of its click handler so that it runs
 ''' without WPF): a PDF letter (template CARFONDO, or CARFONDODE when definitive) stored in FICHEROS and a CORREOS row
 ''' from account COMISION for each row of the aids workbook; the form's days and check boxes come in as arguments.
 ''' </summary>

@@ -1,6 +1,6 @@
 Imports bdParlamento
 
-''' <summary>The persons x concepts workbook (J32) of ucExcelNomPerConc.generaexcelnom, moved there unchanged, WPF-free.</summary>
+''' <summary>The persons x concepts workbook of ucExcelNomPerConc.generaexcelnom, moved there unchanged, WPF-free.</summary>
 Public Module ExcelNomPerConc
 
     ''' <summary>Writes the workbook of the payrolls ns and staff types tp into sDirectorio (ending in a separator); returns its path.</summary>

@@ -1,7 +1,7 @@
 Imports bdParlamento
 
 ''' <summary>
-''' The SILTRA bases file (J20) of ucGenerarFicheroSILTRA.GenerarFicheroDeBasesSILTRA, moved here unchanged so that it
+''' The SILTRA bases file of ucGenerarFicheroSILTRA.GenerarFicheroDeBasesSILTRA, moved here unchanged so that it
 ''' runs without WPF: the screen's controls come in as arguments (EsRectificacion: cbEsrectificacion; idTipo: cbTipo, a
 ''' TIPLIQ enumeration whose VALORALFABETICO1 is the settlement type; FechaControl: deFecha; NumeroLiquidacion:
 ''' txtNumeroLiquidacion).

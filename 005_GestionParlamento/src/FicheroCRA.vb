@@ -6,7 +6,7 @@ Imports DevExpress.XtraReports.UI
 Imports bdParlamento
 
 ''' <summary>
-''' J22 logic of ucGenerarFicheroSILTRA.GenerarFicheroCRA, moved here unchanged so that it runs without WPF:
+''' The logic of ucGenerarFicheroSILTRA.GenerarFicheroCRA, moved here unchanged so that it runs without WPF:
 ''' the CRA file (pay concepts paid) of the payslips lis into Fichero, and one NominaPersonaTramosCra per payslip in RES.
 ''' </summary>
 Public Module FicheroCRA

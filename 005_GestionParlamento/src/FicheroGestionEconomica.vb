@@ -20,7 +20,7 @@ Imports System.Data.Entity
 Imports bdParlamento.Enumeraciones.Auditoria
 
 ''' <summary>
-''' J26 logic of ucGenerarFicheroGestionEconomica.GenerarFichero, moved here unchanged so that it runs
+''' The logic of ucGenerarFicheroGestionEconomica.GenerarFichero, moved here unchanged so that it runs
 ''' without WPF: the economic-management interchange records of the payslips ns, written to Fichero.
 ''' </summary>
 Public Module FicheroGestionEconomica
@@ -217,7 +217,7 @@ Public Module FicheroGestionEconomica
     End Sub
 
     ''' <summary>
-    ''' J15 logic of ucExportarFichero.ExportarFichero_ItemClick after its save dialog, moved here so that it runs without
+    ''' The logic of ucExportarFichero.ExportarFichero_ItemClick after its save dialog, moved here so that it runs without
     ''' WPF: the file of type TipoFichero (the value of cbTipoFichero) of the payroll NOMINA, for the staff TipoPersona (the
     ''' value of cbTipoPersona, all when none), written to Fichero. GESTION_ECONOMICA is the economic-management interchange
     ''' file (GESTIONECONOMICA&lt;yyyymm&gt;.txt); nothing in the code says what DFERIA_PERSONAL holds, so it writes nothing.

@@ -23,7 +23,7 @@ Imports DevExpress.XtraPrinting
 Imports DevExpress.XtraReports.UI
 
 ''' <summary>
-''' J18 logic of ucGenerarFicheroSEPA.GeneraFicherosBanco, moved here unchanged so that it runs without WPF:
+''' The logic of ucGenerarFicheroSEPA.GeneraFicherosBanco, moved here unchanged so that it runs without WPF:
 ''' the payer (Ordenante) from the ENUMERACIONES of the chosen account, one transfer per payslip with a
 ''' positive net amount, and the SEPA 34.14 XML file.
 ''' </summary>
@@ -88,7 +88,7 @@ Public Module FicheroSEPA
         norbeno.SEPA3414.Utilidades.GeneraXML(Ordenante, TransferenciasSEPA, NombreFicheroXML, FechaEmision, FechaEjecucion)
     End Sub
 
-    ''' <summary>J18's letter to the bank (template CARBAN), moved here from ucGenerarFicheroSEPA: printed, or merged to PDF in FicheroCartaBanco.</summary>
+    ''' <summary>The letter to the bank (template CARBAN), moved here from ucGenerarFicheroSEPA: printed, or merged to PDF in FicheroCartaBanco.</summary>
     Public Sub CartaAlBanco(bd As parlamentoEntities, ns As List(Of NOMINATRABAJADORCABECERA), EsLiquidacion As Boolean, ImporteTotal As Double,
                             Ordenante As Ordenante, FechaEmision As Date, FechaEjecucion As Date, FicheroCartaBanco As String)
         Dim lstNomina As New List(Of bdParlamento.NOMINAS)

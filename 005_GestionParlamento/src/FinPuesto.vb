@@ -1,7 +1,7 @@
 Imports System.IO
 
 ''' <summary>
-''' The list of persons whose post ends on a day (J42) of ucLisConFinDePues' action 1, moved here unchanged up to the
+''' The list of persons whose post ends on a day of ucLisConFinDePues' action 1, moved here unchanged up to the
 ''' file written to c:\tmp, so that it runs where WPF is absent. The posts' end dates are cleared in bd, not saved:
 ''' the screen opens the file and then saves.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports bdParlamento
 
 ''' <summary>
-''' Attendance of deputies at a session (J64): ucSesion's action 1 and the list of its dialog dxwAgregarDiputados,
+''' Attendance of deputies at a session: ucSesion's action 1 and the list of its dialog dxwAgregarDiputados,
 ''' moved here unchanged so that they run without WPF (the screens call them from the same place).
 ''' </summary>
 Public Module GestionSesiones

@@ -1,7 +1,7 @@
 Imports bdParlamento
 Imports DevExpress.Spreadsheet
 
-''' <summary>The seniority sheet (J38) of ucAntiguedad.Calcular_ItemClick, moved there unchanged, WPF-free.</summary>
+''' <summary>The seniority sheet of ucAntiguedad.Calcular_ItemClick, moved there unchanged, WPF-free.</summary>
 Public Module HojaAntiguedad
 
     ''' <summary>The ANTIGUEDAD workbook: from row 11, active civil servants and interims with a trienio date, seniority at fechaBase.</summary>

@@ -2,7 +2,7 @@ Imports bdParlamento
 
 Partial Public Class Informes
 
-    ''' <summary>The rows of ListadoPersonalConHijosMenores25 (J36), moved there unchanged, WPF-free: active staff (not deputies or senior officials) with children under anos.</summary>
+    ''' <summary>The rows of ListadoPersonalConHijosMenores25, moved there unchanged, WPF-free: active staff (not deputies or senior officials) with children under anos.</summary>
     Public Shared Function ObtienePersonalConHijosMenores(bd As parlamentoEntities, anos As Integer) As List(Of PersonasConHijosMenores25)
         ' First throws if either enumeration code is missing, so both must exist.
         Dim IDTipoDiputado = (From e In bd.ENUMERACIONES Where e.CODIGO = "TIPPER.DIPASIG").First.IDENUMERACION

@@ -1,7 +1,7 @@
 Imports bdParlamento
 
 ''' <summary>
-''' J24 logic of ucLecturaFicherosSiltra.ObtieneCalculos, moved here unchanged so that it runs without WPF:
+''' The logic of ucLecturaFicherosSiltra.ObtieneCalculos, moved here unchanged so that it runs without WPF:
 ''' one row per worker of the SILTRA calculation response (file Ruta) and of the payroll's stored bands,
 ''' with each mismatch in INCIDENCIAS; cambios tells whether any difference was flagged.
 ''' </summary>

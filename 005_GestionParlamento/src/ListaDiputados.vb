@@ -1,7 +1,7 @@
 Imports System.Data.Entity
 Imports bdParlamento
 
-''' <summary>J63, the deputies list (ucDiputados): its rows and its permissions by menu parameter, moved unchanged out of
+''' <summary>The deputies list (ucDiputados): its rows and its permissions by menu parameter, moved unchanged out of
 ''' the screen so that they run without WPF.</summary>
 Public Module ListaDiputados
 

@@ -7,7 +7,7 @@ Imports DevExpress.Xpf.Core
 Imports norbeno.tsFechas
 
 ''' <summary>
-''' J27 logic of ucGeneracion190.Genera190, moved here unchanged so that it runs without WPF: the Model 190 records of the
+''' The logic of ucGeneracion190.Genera190, moved here unchanged so that it runs without WPF: the Model 190 records of the
 ''' audited accruals (DEVENGOS) of the year, written to ruta; Situacion names the recipient being processed (for the error
 ''' message); ConOut/PercOut/RetenOut give the number of records and the totals for the screen's message.
 ''' </summary>

@@ -1,8 +1,8 @@
 Imports bdParlamento
 
 ''' <summary>
-''' The records of the time-control screens, moved unchanged out of them so that they run without WPF: J76 punches
-''' (ucPicadas' browse, ucPicada's record) and J77 monthly hours and overtime (ucHoraMensual's record, uchorasextras'
+''' The records of the time-control screens, moved unchanged out of them so that they run without WPF: punches
+''' (ucPicadas' browse, ucPicada's record) and monthly hours and overtime (ucHoraMensual's record, uchorasextras'
 ''' browse, ucHoraExtra's record). The screens keep their editors, splash and photo.
 ''' </summary>
 Public Module RegistrosControlHorario
@@ -97,7 +97,7 @@ Public Module RegistrosControlHorario
     End Function
 
     ''' <summary>
-    ''' ucPicadasEF opened from the menu (J78), where no caller hands it persons: every person listable for the schedule
+    ''' ucPicadasEF opened from the menu, where no caller hands it persons: every person listable for the schedule
     ''' who had not left before FechaInicio (as GeneraXHTMLPicadasEF heads a person) and has what the listing reads of
     ''' each, a department (CABEDEPA) and a schedule (DATOSTOT), by department and name.
     ''' </summary>
@@ -108,7 +108,7 @@ Public Module RegistrosControlHorario
     End Function
 
     ''' <summary>
-    ''' ucAsistencia after a save (J75): the record is logged as "ACEPTADA" by the session's user. Moved here from
+    ''' ucAsistencia after a save: the record is logged as "ACEPTADA" by the session's user. Moved here from
     ''' ucAsistencia.apCL_DespuesGuardar so that it runs without WPF; the state goes to IDTIPOESTADOASISTENCIA, the
     ''' column the screen's states grid shows.
     ''' </summary>

@@ -2,7 +2,7 @@ Imports System.Data.Entity
 Imports bdParlamento
 
 ''' <summary>
-''' The payslips that the summary of payrolls per political group (J31) reports: ucGenerarResumenNominaPartidoPolitico's
+''' The payslips that the summary of payrolls per political group reports: ucGenerarResumenNominaPartidoPolitico's
 ''' query (ObtieneNominaTrabajadorCabecera), moved here unchanged so that it runs where WPF is absent; the screen
 ''' shows the list and hands it to Informes.ResumenNominasPartidoPolitico (template RESNOMPAPO).
 ''' </summary>

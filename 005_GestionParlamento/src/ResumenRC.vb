@@ -1,6 +1,6 @@
 Imports bdParlamento
 
-''' <summary>The annual RC summary (J33) of ucResumenNominaAnual's actions, moved there unchanged, WPF-free.</summary>
+''' <summary>The annual RC summary of ucResumenNominaAnual's actions, moved there unchanged, WPF-free.</summary>
 Public Module ResumenRC
 
     ''' <summary>One sheet per staff type: retributions of the payrolls of the months by budget line (accumulated payrolls read, others recalculated unsaved).</summary>

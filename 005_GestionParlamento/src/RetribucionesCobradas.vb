@@ -1,7 +1,7 @@
 Imports DevExpress.Spreadsheet
 
 ''' <summary>
-''' The retributions received in a year (J35) of ucRetribucionesCobradasEnUnAño.RetribucionesTotales2017, moved here
+''' The retributions received in a year of ucRetribucionesCobradasEnUnAño.RetribucionesTotales2017, moved here
 ''' unchanged up to the file written to c:\tmp, so that it runs where WPF is absent; the screen opens the file.
 ''' </summary>
 Public Module RetribucionesCobradas

@@ -1,7 +1,7 @@
 Imports DevExpress.Spreadsheet
 
 ''' <summary>
-''' The social fund's yearly pay sheet (J34) of ucRetribuciones100x100fondo.RetribucionesTotales2017, moved here
+''' The social fund's yearly pay sheet of ucRetribuciones100x100fondo.RetribucionesTotales2017, moved here
 ''' unchanged up to the file written to c:\tmp, so that it runs where WPF is absent; the screen opens the file.
 ''' </summary>
 Public Module RetribucionesFondo

@@ -4,7 +4,7 @@ Imports DevExpress.Spreadsheet
 Imports System.Drawing
 
 ''' <summary>
-''' The loan balances sheet (J39) of ucSaldoDePrestamos.SaldoDePrestamos_ItemClick, moved here unchanged up to the
+''' The loan balances sheet of ucSaldoDePrestamos.SaldoDePrestamos_ItemClick, moved here unchanged up to the
 ''' file written to c:\tmp, so that it runs where WPF is absent; the screen opens the file whose path this returns.
 ''' </summary>
 Public Module SaldoPrestamos

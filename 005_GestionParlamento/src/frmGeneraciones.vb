@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 11 (J16): the types ucAmpliacionJubilaciones names and no part holds, with what its code asks of them.
+''' The types ucAmpliacionJubilaciones names and no part holds, with what its code asks of them.
 ''' frmGeneraciones is the type of its ucDatosGeneracion property, which nothing sets or reads.
 ''' </summary>
 Public Class frmGeneraciones

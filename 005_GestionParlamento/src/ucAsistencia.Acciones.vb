@@ -1,7 +1,7 @@
 Imports DevExpress.Xpf.Core
 
 ''' <summary>
-''' The two events of ucAsistencia no code handled (jobs.md J75): the check before saving and Act 1
+''' The two events of ucAsistencia no code handled: the check before saving and Act 1
 ''' "COPIAR INCIDENCIA ENTRE FECHAS". Both use CompruebaAsistenciaEntreFechas (ucAsistencia.2).
 ''' </summary>
 Partial Public Class ucAsistencia

@@ -1,7 +1,7 @@
 Imports bdParlamento
 Imports DevExpress.Spreadsheet
 
-' Issue 11 (J17): the handler apCL_Cargado wires to the "Calcular" button; no file of the first commit has it.
+' The handler apCL_Cargado wires to the "Calcular" button; no other file has it.
 Partial Public Class ucCalculoProductividad
 
     ''' <summary>

@@ -2,7 +2,7 @@
 Imports bdParlamento
 Imports zendaVex
 
-' ucNomina's pieces no file of the first commit provides (issue 11): the record, the Acts and the links.
+' ucNomina's pieces no other file provides: the record, the Acts and the links.
 Partial Public Class ucNomina
 
     ''' <summary>The menu entry's PARAMETROS "liquidacion" opens the screen for the deputies' liquidations.</summary>
@@ -46,7 +46,7 @@ Partial Public Class ucNomina
         e.NewObject = AccionesNominas.NuevaOtraRetribucion(bd, n)
     End Sub
 
-    ''' <summary>Acts 2-14 (jobs.md J02): open the payroll's job screen with this payroll's id.</summary>
+    ''' <summary>Acts 2-14: open the payroll's job screen with this payroll's id.</summary>
     Private Sub apCL_EjecutarAccion(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, idAccion As Integer) Handles apCL.EjecutarAccion
         Try
             Dim n As NOMINAS = apCL.DataContext

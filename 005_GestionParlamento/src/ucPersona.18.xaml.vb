@@ -1,7 +1,7 @@
 Imports bdParlamento
 Imports zendaVex
 
-''' <summary>The record of the person file (J53), in the style of ucPersonaDatosTarjeta.</summary>
+''' <summary>The record of the person file, in the style of ucPersonaDatosTarjeta.</summary>
 Partial Public Class ucPersona
 
     ''' <summary>A new PERSONAS for Nothing, else the person of that IDPERSONA; the photo editor always gets a FICHEROS to write into.</summary>

@@ -2,7 +2,7 @@ Imports System.Windows
 Imports bdParlamento
 Imports zendaVex
 
-''' <summary>Main piece of the person list (J52): context, permissions, rows and action list.</summary>
+''' <summary>Main piece of the person list: context, permissions, rows and action list.</summary>
 Partial Public Class ucPersonas
 
     Public ReadOnly Property Titulo As String Implements IApLineas.Titulo

@@ -4,7 +4,7 @@ Imports DevExpress.Spreadsheet
 Imports GestionParlamento
 Imports Xunit
 
-' Payroll engine (J03) on a person who starts mid-month and on incidences imported from a file (J09) and a sheet (J11),
+' Payroll engine on a person who starts mid-month and on incidences imported from a file and a sheet,
 ' on rows made here with CalculosTests' builders (the engine saves through its own connection).
 Public Class AltasEIncidenciasTests
 
@@ -15,7 +15,7 @@ Public Class AltasEIncidenciasTests
     ' 1500 a month from the 16th of July (15 days of 30): 750, above the minimum base for 15 days (1323 / 30 x 15 = 661.50):
     ' the contribution and the SILTRA activity bands take 750; the whole month takes 1500.
     <Fact>
-    Public Sub J03_QuienEntraAMitadDeMesCotizaPorSusDiasYSuPeriodoSiltraNoSeProrrateaDosVeces()
+    Public Sub QuienEntraAMitadDeMesCotizaPorSusDiasYSuPeriodoSiltraNoSeProrrateaDosVeces()
         Dim completo, medio, idNomina As Integer
         Dim minimo As ENUMERACIONES, minimoAnterior As Decimal?
         Using bd = CalculosTests.Conexion()
@@ -55,10 +55,10 @@ Public Class AltasEIncidenciasTests
         End Using
     End Sub
 
-    ' J09 (NIF;quantity;amount from a file) and J11 (the productivity sheet) write incidences the payroll then applies: their
+    ' The imports from a file (NIF;quantity;amount) and from the productivity sheet write incidences the payroll then applies: their
     ' concept and the payroll's dates, where the engine reads them.
     <Fact>
-    Public Sub J09_J11_LasIncidenciasImportadasEntranEnElCalculoDeLaNomina()
+    Public Sub LasIncidenciasImportadasEntranEnElCalculoDeLaNomina()
         Dim uno, dos, idNomina As Integer
         Dim año = New Random().Next(3000, 9000)
         Using bd = CalculosTests.Conexion()
@@ -92,12 +92,12 @@ Public Class AltasEIncidenciasTests
         Assert.Equal(300D, linea(dos, "PRODUCTIVIDAD"))
     End Sub
 
-    ' J03 on the incidences J07, J09 and J06 leave in one payroll: a gratification of 150 and one imported as 2;40 (the
+    ' The payroll engine on the incidences that the copy, the file import and the regularisation leave in one payroll: a gratification of 150 and one imported as 2;40 (the
     ' amount is the total for its quantity), both of one concept, and the regularisation's RESS of -9.85 on the seeded
     ' concept. The two lines merge into one of 190; the RESS line gives back 9.85. The person is labour staff (TIPPER.LABORAL,
     ' set by id as the person file sets it): her post's and her incidence's lines carry their concepts' labour application.
     <Fact>
-    Public Sub J03_DosIncidenciasDeUnConceptoSeFundenYLaDeRessSeAplica()
+    Public Sub DosIncidenciasDeUnConceptoSeFundenYLaDeRessSeAplica()
         Dim idPersona, idNomina As Integer
         Using bd = CalculosTests.Conexion()
             CalculosTests.Concepto(bd, "PREECOITACOM") : CalculosTests.Concepto(bd, "PREPORDIRREENIT")

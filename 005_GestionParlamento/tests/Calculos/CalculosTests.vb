@@ -4,7 +4,7 @@ Imports bdParlamento
 Imports GestionParlamento.Calculos
 Imports Xunit
 
-' Payroll (J03) and IRPF (J57) engines on MariaDB rows made here (names unique per run).
+' Payroll and IRPF engines on MariaDB rows made here (names unique per run).
 Public Class CalculosTests
 
     Private Shared ReadOnly Sufijo As String = Guid.NewGuid.ToString("N").Substring(0, 8)
@@ -132,10 +132,10 @@ Public Class CalculosTests
         End Using
     End Sub
 
-    ' J15/J26: the economic-management file of a payroll the engine computed: the contribution and IRPF lines carry the
+    ' The economic-management file of a payroll the engine computed: the contribution and IRPF lines carry the
     ' budget applications of the seeded CSS and IRPF concepts (kept by the staff) into their deduction records.
     <Fact>
-    Public Sub J15_ElFicheroDeGestionEconomicaDeUnaNominaCalculadaLlevaSusDeducciones()
+    Public Sub ElFicheroDeGestionEconomicaDeUnaNominaCalculadaLlevaSusDeducciones()
         Dim idPersona, idNomina As Integer
         Using bd = Conexion()
             Enumeracion(bd, "TIPPERTRAM.ACTI")

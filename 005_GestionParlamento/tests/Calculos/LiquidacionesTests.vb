@@ -3,7 +3,7 @@ Imports bdParlamento
 Imports GestionParlamento.Calculos
 Imports Xunit
 
-' Deputies' settlements (J04) and the payroll export's import of other retributions (J15), on rows made here.
+' Deputies' settlements and the payroll export's import of other retributions, on rows made here.
 Public Class LiquidacionesTests
 
     Private Shared ReadOnly Sufijo As String = Guid.NewGuid.ToString("N").Substring(0, 8)

@@ -6,7 +6,7 @@ Imports Xunit
 
 Namespace ControlHorarioAsistencias
 
-    ' Issue 25: attendance records (J75), the punches listing from the menu (J78) and the schedule copy (J74), on a
+    ' Attendance records, the punches listing from the menu and the schedule copy, on a
     ' person with a 08:00-15:00 schedule and the punches of April 2041, inside a transaction that is rolled back.
     Public Class AsistenciasHorariosTests
 
@@ -55,10 +55,10 @@ Namespace ControlHorarioAsistencias
             Return p
         End Function
 
-        ' J75: a new attendance record saved as ApCabLin saves it, then ucAsistencia's after-save step logs it as
+        ' A new attendance record saved as ApCabLin saves it, then ucAsistencia's after-save step logs it as
         ' "ACEPTADA" (the seeded state) by the session's user, in the column the screen's states grid shows.
         <Fact>
-        Public Sub J75_UnaAsistenciaGuardadaQuedaAceptadaPorElUsuario()
+        Public Sub UnaAsistenciaGuardadaQuedaAceptadaPorElUsuario()
             Using bd = PantallasNominas.NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim p As New PERSONAS With {.NOMBRE = "ASISTENCIA", .APELLIDOS = "ACEPTADA"}
                 Dim i As New INCIDENCIASCONTROLHORARIO With {.CODIGO = "PRUEBA.VA41", .DESCRIPCION = "VACACIONES PRUEBA"}
@@ -78,10 +78,10 @@ Namespace ControlHorarioAsistencias
             End Using
         End Sub
 
-        ' J75: the view binds the record's own property names, and the fields ucAsistencia.3 reacts to (incidence, start and
+        ' The view binds the record's own property names, and the fields ucAsistencia.3 reacts to (incidence, start and
         ' end dates) are editors in a tsLayoutItem whose binding reports its updates (ApCabLin's CampoActualizado).
         <Fact>
-        Public Sub J75_LaVistaDeLaAsistenciaEditaLosCamposQueElCodigoLee()
+        Public Sub LaVistaDeLaAsistenciaEditaLosCamposQueElCodigoLee()
             Dim xaml = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "ucAsistencia.xaml"))
             Dim editores = xaml.Descendants().Where(Function(e) CStr(e.Attribute("EditValue")) Like "{Binding *").ToList
             Dim campos = editores.Select(Function(e) CStr(e.Attribute("EditValue")).Substring(9).Split(","c, "}"c)(0).Trim).ToList
@@ -95,10 +95,10 @@ Namespace ControlHorarioAsistencias
             Assert.NotNull(GetType(INCIDENCIASCONTROLHORARIO).GetProperty(CStr(incidencia.Attribute("ValueMember"))))
         End Sub
 
-        ' J78 from the menu: the seeded PICADAS template and the listable persons with a department, by department and name;
+        ' The punches listing from the menu: the seeded PICADAS template and the listable persons with a department, by department and name;
         ' a course record on a punched day (HORASDURACION read as a flag) no longer stops the listing.
         <Fact>
-        Public Sub J78_ElListadoDePicadasDesdeElMenuTomaLaPlantillaYLasPersonas()
+        Public Sub ElListadoDePicadasDesdeElMenuTomaLaPlantillaYLasPersonas()
             Dim fichero = Path.GetTempFileName()
             Using bd = PantallasNominas.NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim dep As New ENUMERACIONES With {.CODIGO = "DEP.ABRIL", .DESCRIPCION = "ZZ DEPARTAMENTO ABRIL"}
@@ -142,9 +142,9 @@ Namespace ControlHorarioAsistencias
             Assert.Contains("<td>147:00</td><td>105:00</td><td>0:00</td><td>SALDO -42:00</td>", html)
         End Sub
 
-        ' J74: "COPIAR HORARIO ENTRE FECHAS" copies the person's schedule assignment to the dates given, once.
+        ' "COPIAR HORARIO ENTRE FECHAS" copies the person's schedule assignment to the dates given, once.
         <Fact>
-        Public Sub J74_CopiarElHorarioEntreFechasLoAsignaALasFechasUnaVez()
+        Public Sub CopiarElHorarioEntreFechasLoAsignaALasFechasUnaVez()
             Using bd = PantallasNominas.NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim p = PersonaDeAbril(bd, New ENUMERACIONES With {.CODIGO = "DEP.ABRIL", .DESCRIPCION = "DEPARTAMENTO ABRIL"},
                                        Incidencia(bd, "PRUEBA.VA41", "VACACIONES PRUEBA"))

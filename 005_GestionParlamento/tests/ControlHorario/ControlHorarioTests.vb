@@ -35,7 +35,7 @@ Namespace ControlHorario
             Return p
         End Function
 
-        ' J70/J71
+        ' The clocks' persons and cards
         <Fact>
         Public Sub GuardarLaPersonaLlevaSusTarjetasALosRelojesYEliminarlaLaQuita()
             Using bd = Conexion()
@@ -56,7 +56,7 @@ Namespace ControlHorario
             End Using
         End Sub
 
-        ' J70 branches: a senior official never reaches the clocks; a card taken away from someone who has punched is
+        ' The other branches: a senior official never reaches the clocks; a card taken away from someone who has punched is
         ' only given a leaving date, and so is the person when deleted.
         <Fact>
         Public Sub AltoCargoNoVaAlRelojYQuienHaPicadoSoloSeDaDeBaja()
@@ -85,7 +85,7 @@ Namespace ControlHorario
             End Using
         End Sub
 
-        ' J72
+        ' RESET of a clock (ucReloj Act 1)
         <Fact>
         Public Sub ResetearUnRelojLoVaciaYLoRecargaDesdeLaBaseDeDatos()
             Using bd = Conexion()
@@ -111,7 +111,7 @@ Namespace ControlHorario
             End Using
         End Sub
 
-        ' J72: the clock mail password is stored as norbeno.crypt.FEncS gives it (ucReloj, key 829372712): letters and
+        ' The clock mail password is stored as norbeno.crypt.FEncS gives it (ucReloj, key 829372712): letters and
         ' digits stay letters and digits, other characters are kept, the same text always gives the same result.
         <Fact>
         Public Sub LaContraseñaDelCorreoDelRelojSeGuardaCifradaConSuClave()
@@ -122,7 +122,7 @@ Namespace ControlHorario
             Assert.NotEqual(c, norbeno.crypt.FEncS("Reloj.2024@sede", "[AN]", "[AN]", 829372713L))
         End Sub
 
-        ' J75
+        ' "COPIAR INCIDENCIA ENTRE FECHAS" (ucAsistencia Act 1)
         <Fact>
         Public Sub CopiarUnaIncidenciaEntreFechasLaPoneEnCadaDiaLaborableSinRepetir()
             Using bd = Conexion()
@@ -150,7 +150,7 @@ Namespace ControlHorario
             End Using
         End Sub
 
-        ' J78: ucPicadasEF's call (8 arguments) with ActualizoMes closes the month.
+        ' ucPicadasEF's call (8 arguments) with ActualizoMes closes the month.
         <Fact>
         Public Sub ListadoDePicadasConActualizarMesEscribeLasHorasDelMes()
             Dim fichero = Path.GetTempFileName()
@@ -185,7 +185,7 @@ Namespace ControlHorario
             File.Delete(fichero)
         End Sub
 
-        ' J81: ucSalHor's listing with the seeded template SALHOR2 (the data of ObtieneHorasExtras, rendered as MuestraImpresos does).
+        ' ucSalHor's listing with the seeded template SALHOR2 (the data of ObtieneHorasExtras, rendered as MuestraImpresos does).
         <Fact>
         Public Sub BolsaDeHorasExtrasConLaPlantillaSALHOR2()
             Using bd = Conexion()
@@ -231,7 +231,7 @@ Namespace ControlHorario
             Return Encoding.GetEncoding(1252).GetBytes(sb.ToString)
         End Function
 
-        ' J85: the certificate page is stamped and signed, and recorded in FORMACION; the page without a DNI is skipped.
+        ' The certificate page is stamped and signed, and recorded in FORMACION; the page without a DNI is skipped.
         ' The PDF goes to the SFTP file store (.ci/sftp) and VALIDACIONDOCUMENTOS links its hash and path.
         <Fact>
         Public Sub UnCertificadoDeFormacionSeSellaSeFirmaYSeRegistra()

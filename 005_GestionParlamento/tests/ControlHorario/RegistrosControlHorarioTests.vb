@@ -4,7 +4,7 @@ Imports Xunit
 
 Namespace ControlHorarioPantallas
 
-    ' J76/J77: the punches and overtime screens' records and browse filters, saved as ApCabLin saves (zendaVex.ProcesoEdicion).
+    ' The punches and overtime screens' records and browse filters, saved as ApCabLin saves (zendaVex.ProcesoEdicion).
     Public Class RegistrosControlHorarioTests
 
         Private Shared Function Persona(bd As parlamentoEntities, departamento As ENUMERACIONES) As PERSONAS
@@ -20,7 +20,7 @@ Namespace ControlHorarioPantallas
         End Sub
 
         <Fact>
-        Public Sub J76_UnaPicadaManualSeGuardaParaLaPersonaYElListadoFiltraFechasYDepartamento()
+        Public Sub UnaPicadaManualSeGuardaParaLaPersonaYElListadoFiltraFechasYDepartamento()
             Using bd = PantallasNominas.NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim dep As New ENUMERACIONES With {.CODIGO = "DEP.PICADAS", .DESCRIPCION = "DEPARTAMENTO PICADAS"}
                 Dim p = Persona(bd, dep), otra = Persona(bd, New ENUMERACIONES With {.CODIGO = "DEP.OTRO", .DESCRIPCION = "OTRO"})
@@ -46,7 +46,7 @@ Namespace ControlHorarioPantallas
         End Sub
 
         <Fact>
-        Public Sub J77_HorasExtrasDentroDelPeriodoYDepartamentoYSaldosSemestralesEnJunioYDiciembre()
+        Public Sub HorasExtrasDentroDelPeriodoYDepartamentoYSaldosSemestralesEnJunioYDiciembre()
             Using bd = PantallasNominas.NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim dep As New ENUMERACIONES With {.CODIGO = "DEP.HORAS", .DESCRIPCION = "DEPARTAMENTO HORAS"}
                 Dim p = Persona(bd, dep), otra = Persona(bd, New ENUMERACIONES With {.CODIGO = "DEP.OTRO", .DESCRIPCION = "OTRO"})

@@ -4,7 +4,7 @@ Imports Xunit
 
 Namespace Diputados
 
-    ''' <summary>Issue 14: Sicalwin import (J68), review marks (J69), deputies of a session (J64).</summary>
+    ''' <summary>Sicalwin import, review marks, deputies of a session.</summary>
     Public Class DiputadosTests
 
         ' The MariaDB database that plays Sicalwin: the view named in CONF.SICALWIN-NV over a table the tests fill.

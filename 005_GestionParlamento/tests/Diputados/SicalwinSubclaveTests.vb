@@ -3,7 +3,7 @@ Imports Xunit
 
 Namespace Diputados
 
-    ''' <summary>Issue 23: the Sicalwin import (J68) of rows without a subkey.</summary>
+    ''' <summary>The Sicalwin import of rows without a subkey.</summary>
     Public Class SicalwinSubclaveTests
 
         ' A row with an empty subkey is imported once: both imports (ucDevengos and ucPerceptores) find the accrual without

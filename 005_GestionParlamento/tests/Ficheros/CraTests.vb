@@ -7,7 +7,7 @@ Namespace Ficheros
 
     Public Class CraTests
 
-        ' J22: the CRA file (pay concepts paid) of a payslip of a worker active the whole month; a worker with 60 % of
+        ' The CRA file (pay concepts paid) of a payslip of a worker active the whole month; a worker with 60 % of
         ' several employments (PLURIEMPLEO) has the contribution base scaled back to 100 %.
         <Fact>
         Public Sub ElFicheroCraLlevaCabeceraTrabajadorYRetribucionesDelMes()

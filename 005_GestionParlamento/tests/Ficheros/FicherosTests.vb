@@ -11,7 +11,7 @@ Namespace Ficheros
             Return Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)
         End Function
 
-        ' J30: the Chapter 1 files of the seeded CAPITULO1 items for a year of this run only.
+        ' The Chapter 1 files of the seeded CAPITULO1 items for a year of this run only.
         <Fact>
         Public Sub Capitulo1GeneraJubilacionesYCuotaPatronalDelAño()
             Dim año = New Random().Next(3000, 9000)
@@ -46,7 +46,7 @@ Namespace Ficheros
             End Using
         End Sub
 
-        ' J27: the AEAT 190 file as ucGeneracion190 hands it over: one declarant and its recipients, 500 characters each.
+        ' The AEAT 190 file as ucGeneracion190 hands it over: one declarant and its recipients, 500 characters each.
         <Fact>
         Public Sub Modelo190EscribeDeclaranteYPerceptoresEnPosicionesFijas()
             Dim d As New norbeno.Modelo190.DatosModelo190
@@ -78,7 +78,7 @@ Namespace Ficheros
             File.Delete(f)
         End Sub
 
-        ' J20: the SILTRA bases file sums only the periods that start in the payslip's own month.
+        ' The SILTRA bases file sums only the periods that start in the payslip's own month.
         <Fact>
         Public Sub SiltraSoloSumaLosPeriodosQueEmpiezanEnElMesDeLaNomina()
             Dim c As New NOMINATRABAJADORCABECERA With {.AÑONOMINA = 2024, .MESNOMINA = 5}

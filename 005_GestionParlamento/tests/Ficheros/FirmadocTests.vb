@@ -16,7 +16,7 @@ Namespace Ficheros
             End If
         End Sub
 
-        ' J19: the Firmadoc pack of a payroll: the withholdings document writes one SEPA transfer per union and per party,
+        ' The Firmadoc pack of a payroll: the withholdings document writes one SEPA transfer per union and per party,
         ' and each party's PDF (template APOFORPOL) with that party's contributors only.
         <Fact>
         Public Sub ElPaqueteFirmadocEscribeLaTransferenciaDeLasCuotasSindicales()

@@ -7,7 +7,7 @@ Namespace Ficheros
 
     Public Class GestionEconomicaTests
 
-        ' J26: the economic-management interchange file: an earnings record, a deduction record and the
+        ' The economic-management interchange file: an earnings record, a deduction record and the
         ' balancing record of a payslip, fixed width, ISO-8859-1.
         <Fact>
         Public Sub ElFicheroDeGestionEconomicaTieneUnRegistroPorLineaYElDeHaberes()

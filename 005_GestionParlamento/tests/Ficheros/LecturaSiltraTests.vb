@@ -10,7 +10,7 @@ Namespace Ficheros
             Return New siltra.Fecha1 With {.Dia = d.ToString("00"), .Mes = siltra.Mes1.Item05, .Anho = "2024"}
         End Function
 
-        ' J24: a SILTRA calculation response read from its XML and compared with the payroll's stored bands.
+        ' A SILTRA calculation response read from its XML and compared with the payroll's stored bands.
         <Fact>
         Public Sub LaRespuestaDeCalculosSeComparaConLosTramosDeLaNomina()
             Dim n = New Random().Next(100000000, 999999999)

@@ -5,7 +5,7 @@ Namespace Ficheros
 
     Public Class Modelo111Tests
 
-        ' J28: after printing Model 111 the accruals are marked declared; action 4 takes one back out.
+        ' After printing Model 111 the accruals are marked declared; action 4 takes one back out.
         <Fact>
         Public Sub LosDevengosImpresosQuedanDeclaradosYSePuedenSacarDeLaDeclaracion()
             Using bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)

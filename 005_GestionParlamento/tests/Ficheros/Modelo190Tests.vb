@@ -7,7 +7,7 @@ Namespace Ficheros
 
     Public Class Modelo190Tests
 
-        ' J27: Model 190 of a year: one key-A record per recipient from the audited accruals, declarant totals.
+        ' Model 190 of a year: one key-A record per recipient from the audited accruals, declarant totals.
         <Fact>
         Public Sub ElModelo190SumaLosDevengosFiscalizadosDelAñoPorPerceptor()
             Dim año = New Random().Next(3000, 9000)

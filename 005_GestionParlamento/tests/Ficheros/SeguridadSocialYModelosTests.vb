@@ -6,7 +6,7 @@ Imports Xunit
 
 Namespace Ficheros
 
-    ''' <summary>Issue 23: the SILTRA files' settlement type (J20, J21), and the Model 111 template (J28).</summary>
+    ''' <summary>The SILTRA files' settlement type and the Model 111 template.</summary>
     Public Class SeguridadSocialYModelosTests
 
         Private Shared Function Xml(o As Object) As XDocument
@@ -21,7 +21,7 @@ Namespace Ficheros
             Return x.Descendants().Where(Function(e) e.Name.LocalName = nombre).Select(Function(e) e.Value).ToList
         End Function
 
-        ' J20, J21: with the screen's default type, the seeded TIPLIQ.L00, the bases file and the draft request carry Tipo
+        ' With the screen's default type, the seeded TIPLIQ.L00, the bases file and the draft request carry Tipo
         ' L00, and the bases file has no control period (only other types carry one). The seeded band 500, asked of the user
         ' and given the seeded XML type "I" as ucTramo's combo writes it (its value member into its bound column), is sent.
         <Fact>
@@ -56,7 +56,7 @@ Namespace Ficheros
             End Using
         End Sub
 
-        ' J28: the screen's template combo (group GRUPLA.MOD111) offers the seeded template MOD111, whose document merges the
+        ' The screen's template combo (group GRUPLA.MOD111) offers the seeded template MOD111, whose document merges the
         ' month's accruals as CombinacionCorrespondencia.ObtieneCCCModelo111 sums them.
         <Fact>
         Public Sub ElModelo111SeOfreceYSeFusionaConLosDevengosDelMes()

@@ -7,7 +7,7 @@ Namespace Ficheros
 
     Public Class SepaTests
 
-        ' J18: the payroll's SEPA 34.14 file: payer data from the ENUMERACIONES of the account, one transfer per positive net pay.
+        ' The payroll's SEPA 34.14 file: payer data from the ENUMERACIONES of the account, one transfer per positive net pay.
         <Fact>
         Public Sub ElFicheroSepaDeLaNominaLlevaElOrdenanteDeLaCuentaYUnaTransferenciaPorLiquidoPositivo()
             Dim n = New Random().Next(100000000, 999999999).ToString

@@ -7,7 +7,7 @@ Namespace Ficheros
 
     Public Class SolicitudSiltraTests
 
-        ' J21: the SILTRA draft request of a payroll month, written as the screen writes it (no xsi/xsd declarations).
+        ' The SILTRA draft request of a payroll month, written as the screen writes it (no xsi/xsd declarations).
         <Fact>
         Public Sub LaSolicitudDeBorradorLlevaLaCuentaElMesYElTipoDeLiquidacion()
             Dim n = New Random().Next(100000000, 999999999).ToString

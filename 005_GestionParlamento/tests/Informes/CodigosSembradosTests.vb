@@ -5,13 +5,13 @@ Imports GestionParlamento.Tests.InformesCombinacion
 Imports GestionParlamento.Tests.PantallasNominas
 Imports Xunit
 
-' Issue 24, scan of the rows read by a fixed code: the jobs that stopped on a template the seed lacked, run on the
+' Scan of the rows read by a fixed code: the jobs that stopped on a template the seed lacked, run on the
 ' seeded rows inside a rolled-back transaction.
 Public Class CodigosSembradosTests
 
-    ' J27: after writing the Model 190 file, ucGeneracion190 prints template 190 over the data it wrote.
+    ' After writing the Model 190 file, ucGeneracion190 prints template 190 over the data it wrote.
     <Fact>
-    Public Sub J27_ElModelo190SeImprimeConSusTotalesYPerceptores()
+    Public Sub ElModelo190SeImprimeConSusTotalesYPerceptores()
         Dim año = New Random().Next(3000, 9000)
         Dim n = New Random().Next(10000000, 99999999).ToString
         Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
@@ -33,7 +33,7 @@ Public Class CodigosSembradosTests
         End Using
     End Sub
 
-    ' Issue 30: the rows the code reads by a fixed description are seeded in the groups that their combos list (the SILTRA
+    ' The rows the code reads by a fixed description are seeded in the groups that their combos list (the SILTRA
     ' bases file's band types, sexes, leaving causes, time-control incidence types, shifts, official groups, mutual
     ' societies, session types).
     <Fact>
@@ -52,10 +52,10 @@ Public Class CodigosSembradosTests
         End Using
     End Sub
 
-    ' J52: ucPersonas offers GEINHO and ENVCORSAL; GEINHO (ucGenInc) prints the punches with an incidence of the chosen
+    ' ucPersonas offers GEINHO and ENVCORSAL; GEINHO (ucGenInc) prints the punches with an incidence of the chosen
     ' persons between the two dates.
     <Fact>
-    Public Sub J52_LasIncidenciasDeHorarioSeImprimenEntreFechas()
+    Public Sub LasIncidenciasDeHorarioSeImprimenEntreFechas()
         Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
             Dim ofrecidas = Comun.ObtienePlantillas(bd, {"GRUPLA.PERSONAS"}, False).Select(Function(x) x.idPlantilla).ToList
             Dim geinho = bd.PLANTILLAS.First(Function(x) x.CODIGO = "GEINHO")

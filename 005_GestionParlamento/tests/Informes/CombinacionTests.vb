@@ -6,7 +6,7 @@ Imports Xunit
 
 Namespace InformesCombinacion
 
-    ' Merged letters and uploaded reports (issue 13): J49, the bank letter and J40, each inside a rolled-back transaction.
+    ' Merged letters and uploaded reports: the social fund letters, the bank letter and the transparency files, each inside a rolled-back transaction.
     Public Class CombinacionTests
 
         ''' <summary>The text of a PDF's pages, runs of white space as one space.</summary>
@@ -16,10 +16,10 @@ Namespace InformesCombinacion
             End Using
         End Function
 
-        ' J49: a row of the aids workbook with a total gives its PDF letter (CARFONDO) in FICHEROS and a CORREOS row from
+        ' A row of the aids workbook with a total gives its PDF letter (CARFONDO) in FICHEROS and a CORREOS row from
         ' account COMISION, addressed to column K when the send is not real; a row without a total gives nothing.
         <Fact>
-        Public Sub J49_CartaDelFondoSocialEnPdfYCorreoPorFila()
+        Public Sub CartaDelFondoSocialEnPdfYCorreoPorFila()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim prueba = Guid.NewGuid.ToString("N") & "@correo.example"
                 Dim wb As New Workbook
@@ -58,11 +58,11 @@ Namespace InformesCombinacion
             End Using
         End Sub
 
-        ' J40: a deputies' liquidation gives one file per senior official and per member of the current term on the SFTP
+        ' A deputies' liquidation gives one file per senior official and per member of the current term on the SFTP
         ' store (retribuciones_diputados/YYYY/MM, cleared first); the official without extra pay gets template TRAWEBSE,
         ' a member with no payslip the template asked for (the one ucTransparencia looks up for a run with extra pay).
         <Fact>
-        Public Sub J40_TransparenciaSubeUnFicheroPorDiputadoAlSftp()
+        Public Sub TransparenciaSubeUnFicheroPorDiputadoAlSftp()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction(), sftp = Utilidades.ConectaServidorSftp(bd)
                 ' The ten concepts the job reads by name are seeded.
                 Dim sueldo = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "SUELDO")

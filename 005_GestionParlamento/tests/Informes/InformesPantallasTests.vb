@@ -4,7 +4,7 @@ Imports Xunit
 
 Namespace InformesPantallas
 
-    ' Jobs J25, J31, J35, J41 and J44 through the modules their screens call, each inside a transaction that is rolled back.
+    ' Report jobs through the modules their screens call, each inside a transaction that is rolled back.
     Public Class InformesPantallasTests
 
         Private Shared Function Conexion() As parlamentoEntities
@@ -38,10 +38,10 @@ Namespace InformesPantallas
             Next
         End Sub
 
-        ' J25: the letter lists, per payroll, each employer account whose Social Security payslips total non-zero
+        ' The letter lists, per payroll, each employer account whose Social Security payslips total non-zero
         ' (L03 for a complementary payroll), with the IBAN of the chosen account and the months covered.
         <Fact>
-        Public Sub J25_LaCartaListaLasCuentasConImporteYElIban()
+        Public Sub LaCartaListaLasCuentasConImporteYElIban()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CABFD.DEST1").VALORALFABETICOLARGO = "TESORERIA GENERAL"
                 Dim cuenta = Enumeracion(bd, "CUENTA I16A")
@@ -94,10 +94,10 @@ Namespace InformesPantallas
             End Using
         End Sub
 
-        ' J31: the summary gets the payroll's senior-official payslips (not settlements) of the persons whose party on the
+        ' The summary gets the payroll's senior-official payslips (not settlements) of the persons whose party on the
         ' payslip's date is the chosen one; template RESNOMPAPO renders them as Informes.ResumenNominasPartidoPolitico asks.
         <Fact>
-        Public Sub J31_ElResumenLlevaLasNominasDelPartidoEnLaFechaDeLaNomina()
+        Public Sub ElResumenLlevaLasNominasDelPartidoEnLaFechaDeLaNomina()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim partido As New PARTIDOSPOLITICOS With {.NOMBRE = "PARTIDO I16A"}
                 Dim otro As New PARTIDOSPOLITICOS With {.NOMBRE = "OTRO I16A"}
@@ -129,11 +129,11 @@ Namespace InformesPantallas
             End Using
         End Sub
 
-        ' J35: the year's sheet (template PLARETFON): one row per person in service, with the 1 July post (12 ordinary + 2
+        ' The year's sheet (template PLARETFON): one row per person in service, with the 1 July post (12 ordinary + 2
         ' extra amounts) and both trienio kinds at the rates of VALORESNOMINA of 1 January of the next year. Year 1985
         ' keeps other tests' persons out.
         <Fact>
-        Public Sub J35_LaHojaSumaElPuestoDeJulioYLosTrienios()
+        Public Sub LaHojaSumaElPuestoDeJulioYLosTrienios()
             Const Año = 1985
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 For Each d In {"PRODUCTIVIDAD", "FONDO ACCION SOCIAL"}
@@ -176,12 +176,12 @@ Namespace InformesPantallas
             End Using
         End Sub
 
-        ' J41: one row per chosen person from row 3 (template CUARET): salary x12 and its extra x2, destination and specific
+        ' One row per chosen person from row 3 (template CUARET): salary x12 and its extra x2, destination and specific
         ' complements x14, "PAGA" incidences, accident insurance, the total formula, and a note when not in the Social Security.
         ' The person's official group, written by id, prints as its description (A1) and prorates the triennium completed on
         ' 1 July: round(40 x 12 x 184 / 365, 2) + one A1 extra-pay rate of 10.
         <Fact>
-        Public Sub J41_ElCuadroAnualizaLosConceptosDelUltimoPuesto()
+        Public Sub ElCuadroAnualizaLosConceptosDelUltimoPuesto()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 ' the routine reads the values with no end: other tests' committed ones end here (rolled back)
                 For Each v In bd.VALORESNOMINA.Where(Function(x) x.FECHAFIN Is Nothing) : v.FECHAFIN = #12/31/2098# : Next
@@ -228,10 +228,10 @@ Namespace InformesPantallas
             End Using
         End Sub
 
-        ' J44: per member of the legislature (by name), the NIF and name, then every term served (number as two digits,
+        ' Per member of the legislature (by name), the NIF and name, then every term served (number as two digits,
         ' start, end if any), oldest first, and a blank row before the next member.
         <Fact>
-        Public Sub J44_LaHojaListaCadaDiputadoConTodasSusLegislaturas()
+        Public Sub LaHojaListaCadaDiputadoConTodasSusLegislaturas()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim l7 As New LEGISLATURAS With {.NUMERO = 7}
                 Dim l8 As New LEGISLATURAS With {.NUMERO = 8}

@@ -15,7 +15,7 @@ Public Class InformesTests
         Return p
     End Function
 
-    ' J51: an unhandled screen error is queued as a CORREOS row for support (account JALBEREN).
+    ' An unhandled screen error is queued as a CORREOS row for support (account JALBEREN).
     <Fact>
     Public Sub UnErrorNoControladoQuedaEnLaColaDeCorreosDeSoporte()
         Dim rutina = "Prueba" & Guid.NewGuid.ToString("N")
@@ -68,7 +68,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J46: one CORREOS row per payslip, body from CUNOMI, attachment path of the PDF on the file store
+    ' One CORREOS row per payslip, body from CUNOMI, attachment path of the PDF on the file store
     ' (ordinary payslips under nominas/ordinarias, settlements under nominas/dietas).
     <Fact>
     Public Sub LosCorreosDeNominasLlevanLaRutaDelPdfAdjunto()
@@ -96,7 +96,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J34: the social fund's yearly sheet (the 2017 routine, which 2018 and later reuse with their own
+    ' The social fund's yearly sheet (the 2017 routine, which 2018 and later reuse with their own
     ' reference dates): one row per person who joined by the end of the year, with the post of 1 July
     ' (12 ordinary + 2 extra amounts) and the administration trienios at the rates of VALORESNOMINA (12 + 2 times). Year 1991 keeps other tests' persons out.
     <Fact>
@@ -179,7 +179,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J39: the loan balances of a payroll: one row per loan payment line with the balance left that month
+    ' The loan balances of a payroll: one row per loan payment line with the balance left that month
     ' (template LISAPR); loans started this year after January are also listed apart (E:F, current year).
     <Fact>
     Public Sub ElSaldoDePrestamosDaElSaldoRestanteYLosDelEjercicioCorriente()
@@ -215,7 +215,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J42: persons whose post ends on the chosen day are listed (template FINPUESTO) and that post's end date is
+    ' Persons whose post ends on the chosen day are listed (template FINPUESTO) and that post's end date is
     ' cleared (saved by the screen after the file); a post ending another day is left alone.
     <Fact>
     Public Sub ElListadoDeFinDePuestoListaYLiberaLosPuestosQueAcabanEseDia()
@@ -253,7 +253,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J45/J92: time in office (years, months, days) from the earlier date to the later one: missing days borrow the
+    ' Time in office (years, months, days) from the earlier date to the later one: missing days borrow the
     ' month before the later date (February 2024 has 29), or the later date's own month when no month is left.
     <Fact>
     Public Sub ElTiempoEntreDosFechasPideDiasAlMesAnterior()
@@ -262,7 +262,7 @@ Public Class InformesTests
         Assert.Equal({0, 0, 0}, CType(GestionParlamento.Informes.Calculatiempo(#3/5/2024#, #3/5/2024#), Integer()))
     End Sub
 
-    ' J43: staff who held posts of more than one post type within the range are listed, each such post once,
+    ' Staff who held posts of more than one post type within the range are listed, each such post once,
     ' by surname; a person who kept one post type is not.
     <Fact>
     Public Sub ElCambioDePuestoListaAQuienTuvoDosTiposDePuestoEnElRango()
@@ -288,7 +288,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J46/J48: PERSONAS.CORREOELECTRONICOLDAP reads the mail of the directory entry whose employeeID is the NIF
+    ' PERSONAS.CORREOELECTRONICOLDAP reads the mail of the directory entry whose employeeID is the NIF
     ' (here a stand-in directory on a free local port, named by the program's LDAP.Servidor setting); an unknown
     ' person gives the error text the screens check.
     <Fact>
@@ -310,7 +310,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J47: each certificate PDF on the SFTP store (NIF_SURNAME.pdf in certificadosYYYY) gives a person whose
+    ' Each certificate PDF on the SFTP store (NIF_SURNAME.pdf in certificadosYYYY) gives a person whose
     ' e-mail is queued with that file as attachment.
     <Fact>
     Public Sub LosCertificadosDeRentaDelSftpSeEnvianPorCorreo()
@@ -342,7 +342,7 @@ Public Class InformesTests
     End Sub
 
 
-    ' J32: the persons x concepts workbook: one row per person and payroll, one column per concept (by ORDEN),
+    ' The persons x concepts workbook: one row per person and payroll, one column per concept (by ORDEN),
     ' retributions and deductions in their concept's column.
     <Fact>
     Public Sub ElLibroPersonasPorConceptosPoneCadaImporteEnSuColumna()
@@ -374,7 +374,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J36: active staff with children under the age limit (calendar years), counted per person; deputies left out.
+    ' Active staff with children under the age limit (calendar years), counted per person; deputies left out.
     <Fact>
     Public Sub ElListadoDeHijosMenoresCuentaLosDeMenosDeLaEdadDada()
         Dim u = Guid.NewGuid.ToString("N").Substring(0, 8)
@@ -396,7 +396,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J38: the seniority sheet: the trienio date less 3 years and 3 per trienio served, then years and months to the base date.
+    ' The seniority sheet: the trienio date less 3 years and 3 per trienio served, then years and months to the base date.
     <Fact>
     Public Sub LaHojaDeAntiguedadRestaLosTrieniosYDaAñosYMeses()
         Dim u = Guid.NewGuid.ToString("N").Substring(0, 8)
@@ -418,7 +418,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J45: severance sheet: time served in the legislature to the day after its end (years, months, days), months
+    ' Severance sheet: time served in the legislature to the day after its end (years, months, days), months
     ' to pay (3 to 12) and the monthly base (the deputy post's ordinary concepts + trienio amount).
     <Fact>
     Public Sub LaHojaDeCesantiaDaElTiempoYLosMesesAPagar()
@@ -446,7 +446,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J48: a monthly time-balance notice is queued per person from its type's template (SAHONO for a positive
+    ' A monthly time-balance notice is queued per person from its type's template (SAHONO for a positive
     ' balance), with month, name, balances and the end of the half-year filled in.
     <Fact>
     Public Sub ElAvisoDeSaldoHorarioSeEncolaConSuPlantilla()
@@ -466,7 +466,7 @@ Public Class InformesTests
         End Using
     End Sub
 
-    ' J33: the annual RC summary of accumulated payrolls: one sheet per staff type, retributions summed by budget
+    ' The annual RC summary of accumulated payrolls: one sheet per staff type, retributions summed by budget
     ' line (zero lines left out), then the total formula.
     <Fact>
     Public Sub ElResumenRcSumaLasRetribucionesPorAplicacion()

@@ -4,7 +4,7 @@ Imports Xunit
 ' Waits with ucCalculoparapagas (group 13 lines of the test project): ucListadoMatRedPer needs PersonaMatRedPer (group 16).
 Public Class PagasTests
 
-    ' J37: the maternity, reduced-day and unpaid-leave periods that touch the range, per person.
+    ' The maternity, reduced-day and unpaid-leave periods that touch the range, per person.
     <Fact>
     Public Sub LosPeriodosDeMaternidadReduccionYPermisoQueTocanElRango()
         Using bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)

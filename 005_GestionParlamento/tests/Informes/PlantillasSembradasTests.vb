@@ -4,13 +4,13 @@ Imports GestionParlamento.Tests.InformesCombinacion
 Imports GestionParlamento.Tests.PantallasNominas
 Imports Xunit
 
-' Issue 24: the jobs that stopped on a template or code the seed lacked, run on the seeded rows (those that write,
+' The jobs that stopped on a template or code the seed lacked, run on the seeded rows (those that write,
 ' inside a rolled-back transaction).
 Public Class PlantillasSembradasTests
 
-    ' J43: ucLisPerCamPues prints CambiosPuesto's list with template LIPECAPU and the screen's dates as parameters.
+    ' ucLisPerCamPues prints CambiosPuesto's list with template LIPECAPU and the screen's dates as parameters.
     <Fact>
-    Public Sub J43_ElListadoDeCambiosDePuestoSaleConSusPuestosYFechas()
+    Public Sub ElListadoDeCambiosDePuestoSaleConSusPuestosYFechas()
         Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
             Dim p As New PERSONAS With {.NOMBRE = "CAMBIA", .APELLIDOS = "PUESTO" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper, .NIF = "24000001A",
                                         .IDTIPO = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO").IDENUMERACION}
@@ -44,10 +44,10 @@ Public Class PlantillasSembradasTests
             .SaldoSemestreAnterior = New TimeSpan(1, 30, 0), .SaldoSemestreAnteriorHorasRecuperables = TimeSpan.Zero, .SaldoSemestreFinal = New TimeSpan(1, 2, 5, 0)}
     End Function
 
-    ' J48, months 1-5 and 7-11: a row typed TIPCOR.1 or TIPCOR.2 (previous half-year balance negative) is mailed with
+    ' Months 1-5 and 7-11: a row typed TIPCOR.1 or TIPCOR.2 (previous half-year balance negative) is mailed with
     ' body "1" or "2", every placeholder filled.
     <Fact>
-    Public Sub J48_ElAvisoMensualSaleConElCuerpoDeSuTipo()
+    Public Sub ElAvisoMensualSaleConElCuerpoDeSuTipo()
         Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
             Dim p As New PERSONAS With {.NOMBRE = "SALDO", .APELLIDOS = "MENSUAL" & Guid.NewGuid.ToString("N").Substring(0, 6)}
             Dim positivo = Saldo(bd, p, "TIPCOR.1"), negativo = Saldo(bd, p, "TIPCOR.2")
@@ -68,10 +68,10 @@ Public Class PlantillasSembradasTests
         End Using
     End Sub
 
-    ' J48, June and December: each of the closing types TIPCOR.3 to TIPCOR.36 the screen gives is mailed with its body,
+    ' June and December: each of the closing types TIPCOR.3 to TIPCOR.36 the screen gives is mailed with its body,
     ' the final balance in hours ($012) filled, and the final balance kept in HORASMES.
     <Fact>
-    Public Sub J48_CadaTipoDeCierreDeSemestreTieneSuCuerpo()
+    Public Sub CadaTipoDeCierreDeSemestreTieneSuCuerpo()
         Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
             Dim p As New PERSONAS With {.NOMBRE = "SALDO", .APELLIDOS = "CIERRE" & Guid.NewGuid.ToString("N").Substring(0, 6)}
             Dim filas = Enumerable.Range(3, 34).Select(Function(n) Saldo(bd, p, "TIPCOR." & n)).ToList
@@ -90,10 +90,10 @@ Public Class PlantillasSembradasTests
         End Using
     End Sub
 
-    ' J37: a leaver, an unjustified sickness and two strikes (one of hours) in the range fill sheets 6, 7 and 8 of the
+    ' A leaver, an unjustified sickness and two strikes (one of hours) in the range fill sheets 6, 7 and 8 of the
     ' DATPAGAS workbook: the days to take off after the leaving date, the sickness records, a day or 2/7 per strike.
     <Fact>
-    Public Sub J37_LaBajaLaEnfermedadYLaHuelgaLlenanSusHojas()
+    Public Sub LaBajaLaEnfermedadYLaHuelgaLlenanSusHojas()
         Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
             ' the sickness incidences the job reads (kept by the staff in the incidences screen)
             Dim Incidencia = Function(codigo As String, descripcion As String)
@@ -136,9 +136,9 @@ Public Class PlantillasSembradasTests
         End Using
     End Sub
 
-    ' J71: the card screens offer the template of GRUPLA.TARJETAVERTICAL; printed for a person it shows the photo and name.
+    ' The card screens offer the template of GRUPLA.TARJETAVERTICAL; printed for a person it shows the photo and name.
     <Fact>
-    Public Sub J71_LaTarjetaVerticalLlevaLaFotoYElNombre()
+    Public Sub LaTarjetaVerticalLlevaLaFotoYElNombre()
         Using bd = NominasTests.Conexion(), foto As New IO.MemoryStream, imagen As New System.Drawing.Bitmap(60, 80)
             Dim t = Comun.ObtienePlantillas(bd, {"GRUPLA.TARJETAVERTICAL"}, False).Single(Function(x) x.Descripcion = "TARJETA VERTICAL")
             imagen.Save(foto, System.Drawing.Imaging.ImageFormat.Png)
@@ -151,10 +151,10 @@ Public Class PlantillasSembradasTests
         End Using
     End Sub
 
-    ' J79: ucPersonas offers the templates of GRUPLA.PERSONAS and opens the non-compliance screen for the one coded
+    ' ucPersonas offers the templates of GRUPLA.PERSONAS and opens the non-compliance screen for the one coded
     ' LISINCU (its listing is tested in 002's IncumplimientoTests).
     <Fact>
-    Public Sub J79_LasPersonasOfrecenElListadoDeIncumplimiento()
+    Public Sub LasPersonasOfrecenElListadoDeIncumplimiento()
         Using bd = NominasTests.Conexion()
             Dim lisincu = bd.PLANTILLAS.First(Function(x) x.CODIGO = "LISINCU").IDPLANTILLA
             Assert.Contains(lisincu, Comun.ObtienePlantillas(bd, {"GRUPLA.PERSONAS"}, False).Select(Function(x) x.idPlantilla))

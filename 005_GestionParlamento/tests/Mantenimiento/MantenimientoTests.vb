@@ -18,7 +18,7 @@ Namespace Mantenimiento
         End Function
 
         <Fact>
-        Public Sub J87_UnNuevoTipoPIBEDesdeUnaFechaRecalculaLasAmortizacionesDesdeEseMes()
+        Public Sub UnNuevoTipoPIBEDesdeUnaFechaRecalculaLasAmortizacionesDesdeEseMes()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim pibe = Grupo(bd, "NOM").ENUMERACIONES.First(Function(x) x.CODIGO = "NOM.PIBE")
                 pibe.VALORNUMERICO1 = 3D : pibe.VALORNUMERICO2 = 20990301D
@@ -44,7 +44,7 @@ Namespace Mantenimiento
         End Sub
 
         <Fact>
-        Public Sub J87_UnaNuevaCuotaSindicalPasaALasPersonasDeEseSindicatoEnCualquieraDeSusDosPuestos()
+        Public Sub UnaNuevaCuotaSindicalPasaALasPersonasDeEseSindicatoEnCualquieraDeSusDosPuestos()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim sind = Grupo(bd, "SIND")
                 Dim nuevo As New ENUMERACIONES With {.CODIGO = "SIND.PRUEBA", .DESCRIPCION = "SINDICATO DE PRUEBA", .VALORNUMERICO1 = 10D}
@@ -71,7 +71,7 @@ Namespace Mantenimiento
         End Sub
 
         <Fact>
-        Public Sub J87_CopiarUnGrupoDaOtroGrupoFechadoConSusCodigosYNoRepiteDescripcion()
+        Public Sub CopiarUnGrupoDaOtroGrupoFechadoConSusCodigosYNoRepiteDescripcion()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim origen As New GRUPOSENUMERACIONES With {.GRUPO = "PRUCOPIA", .DESCRIPCION = "GRUPO A COPIAR"}
                 origen.ENUMERACIONES.Add(New ENUMERACIONES With {.CODIGO = "PRUCOPIA.01", .DESCRIPCION = "UNO", .VALORNUMERICO1 = 1.5D, .ORDEN = 2})
@@ -93,7 +93,7 @@ Namespace Mantenimiento
         End Sub
 
         <Fact>
-        Public Sub J86_CopiarUnConceptoGeneralGuardaOtraFilaConElNuevoNombreYDejaLaOriginal()
+        Public Sub CopiarUnConceptoGeneralGuardaOtraFilaConElNuevoNombreYDejaLaOriginal()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim c As New CONCEPTOSGENERALES With {.CODIGOCONCEPTO = "PRU", .DESCRIPCION = "CONCEPTO A COPIAR", .RETRIBUCIONES = True, .ORDEN = 7}
                 bd.CONCEPTOSGENERALES.AddObject(c)
@@ -113,7 +113,7 @@ Namespace Mantenimiento
         End Sub
 
         <Fact>
-        Public Sub J89_LaAutorizacionDelUsuarioSustituyeALaDeSuGrupoYExportarSigueAImprimir()
+        Public Sub LaAutorizacionDelUsuarioSustituyeALaDeSuGrupoYExportarSigueAImprimir()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim u As New USUARIOS With {.USUARIO = "conautorizacion", .NOMBRE = "PRUEBA", .IDGRUPO = 1}
                 Dim jefe As New USUARIOS With {.USUARIO = "RAMIRO", .NOMBRE = "OTRO", .IDGRUPO = 1}
@@ -137,7 +137,7 @@ Namespace Mantenimiento
         End Sub
 
         <Fact>
-        Public Sub J66_LaCuentaDeUnPartidoDaSusDigitosDeControlYSuIBAN()
+        Public Sub LaCuentaDeUnPartidoDaSusDigitosDeControlYSuIBAN()
             ' what ucPartidoPolitico's validation calls: a 20-digit account 2100 0418 45 0200051332 -> its IBAN
             Assert.Equal("45", norbeno.Bancos.Genericas.CalcularDigitoControlBancario(2100, 418, 200051332))
             Assert.NotEqual("45", norbeno.Bancos.Genericas.CalcularDigitoControlBancario(2100, 418, 200051333))

@@ -5,7 +5,7 @@ Imports zendaVex
 
 Namespace Mantenimiento
 
-    ' Issue 26: the rows the maintenance screens write (banks, holidays, courses and rooms), the SILTRA tranche opened
+    ' The rows the maintenance screens write (banks, holidays, courses and rooms), the SILTRA tranche opened
     ' from its period and the seeded administrator. Each test works inside a transaction that is rolled back.
     Public Class TablasMantenimientoTests
 
@@ -21,10 +21,10 @@ Namespace Mantenimiento
             Return e
         End Function
 
-        ' J86, J83: the new rows of ucBancos (CODIGO, NOMBRE, BIC, OBSOLETO) and ucFiestas (FECHA, DESCRIPCION) are saved
+        ' The new rows of ucBancos (CODIGO, NOMBRE, BIC, OBSOLETO) and ucFiestas (FECHA, DESCRIPCION) are saved
         ' by the grid screens' save (their record is the table's query) with every column they fill.
         <Fact>
-        Public Sub J86_J83_LosBancosYLasFiestasNuevasGuardanLasColumnasQueRellenanSusPantallas()
+        Public Sub LosBancosYLasFiestasNuevasGuardanLasColumnasQueRellenanSusPantallas()
             Using bd = PantallasNominas.NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim bancos = {New BANCOS With {.CODIGO = "2100", .NOMBRE = "BANCO UNO", .BIC = "CAIXESBBXXX", .OBSOLETO = False},
                               New BANCOS With {.CODIGO = "0049", .NOMBRE = "BANCO DOS", .BIC = "BSCHESMMXXX", .OBSOLETO = True}}
@@ -44,10 +44,10 @@ Namespace Mantenimiento
             End Using
         End Sub
 
-        ' J84: a room keeps its name and location (UBISALA, ucSalas' grid), a course its room (ucCurso's SALASTABLE.IDSALA)
+        ' A room keeps its name and location (UBISALA, ucSalas' grid), a course its room (ucCurso's SALASTABLE.IDSALA)
         ' and teaching mode (MODIMP); a course naming a room that does not exist is not saved.
         <Fact>
-        Public Sub J84_LasSalasGuardanSuUbicacionYLosCursosSuSalaYSuModo()
+        Public Sub LasSalasGuardanSuUbicacionYLosCursosSuSalaYSuModo()
             Using bd = PantallasNominas.NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim planta = Enumeracion(bd, "UBISALA", "PLANTA BAJA"), sotano = Enumeracion(bd, "UBISALA", "SÓTANO")
                 Dim presencial = Enumeracion(bd, "MODIMP", "PRESENCIAL"), distancia = Enumeracion(bd, "MODIMP", "A DISTANCIA")

@@ -4,11 +4,11 @@ Imports Xunit
 
 Namespace PantallasNominas
 
-    ' J02 (ucNomina): the payroll's rows its grids show and the defaults of the rows added in them.
+    ' ucNomina: the payroll's rows its grids show and the defaults of the rows added in them.
     Public Class NominaPantallaTests
 
         <Fact>
-        Public Sub J02_LaNominaMuestraSusFilasYLasNuevasLlevanSuAñoMesYTipo()
+        Public Sub LaNominaMuestraSusFilasYLasNuevasLlevanSuAñoMesYTipo()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim n = NominasTests.Nomina(bd, "TIPONOM.N", 7)
                 Dim zeta As New PERSONAS With {.NOMBRE = "Z", .APELLIDOS = "ZETA"}, alfa As New PERSONAS With {.NOMBRE = "A", .APELLIDOS = "ALFA"}

@@ -7,13 +7,13 @@ Imports Xunit
 
 Namespace PantallasNominas
 
-    ' J02's payslip grid, J06's regularisation and J15's export, on the builders of NominasTests and NominasTrabajosTests
+    ' ucNomina's payslip grid, the regularisation and the export, on the builders of NominasTests and NominasTrabajosTests
     ' (each inside a transaction that is rolled back).
     Public Class NominaRejillaRegularizacionExportacionTests
 
-        ' J02: the columns of ucNomina's payslip grid (gcNominas) read the payslip's person and its own days and totals.
+        ' The columns of ucNomina's payslip grid (gcNominas) read the payslip's person and its own days and totals.
         <Fact>
-        Public Sub J02_LaRejillaDeNominasLeeLaPersonaYLosDiasDeCadaNomina()
+        Public Sub LaRejillaDeNominasLeeLaPersonaYLosDiasDeCadaNomina()
             Dim x = XNamespace.Get("http://schemas.microsoft.com/winfx/2006/xaml")
             Dim xaml = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "ucNomina.xaml"))
             Dim columnas = xaml.Descendants.First(Function(e) CStr(e.Attribute(x + "Name")) = "gcNominas").Descendants.Where(Function(e) e.Name.LocalName = "GridColumn").
@@ -33,12 +33,12 @@ Namespace PantallasNominas
             Next
         End Sub
 
-        ' J06: the CM quota of a worker of the monthly payroll differs from the closing payroll's. A: the band-500 bases differ
+        ' The CM quota of a worker of the monthly payroll differs from the closing payroll's. A: the band-500 bases differ
         ' (no sick leave); B: a sick-leave period (the seeded TIPPERTRAM.ENF) in the closing payroll; C: not in the closing
         ' payroll; D: as A, a deputy in temporary allowance. A and B get the RESS incidence of closing - monthly; C and D none.
         ' The persons' type and group are written by id, as the person file writes them, and their descriptions read back.
         <Fact>
-        Public Sub J06_RegularizacionPorBase500ConBajaYSinNominaDeCierre()
+        Public Sub RegularizacionPorBase500ConBajaYSinNominaDeCierre()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim concepto = Function(Nombre As String) If(bd.CONCEPTOSGENERALES.FirstOrDefault(Function(y) y.NOMBRE = Nombre), NominasTrabajosTests.Concepto(bd, Nombre))
                 Dim ress = concepto("RESS") : concepto("PREECOITACOM") : concepto("PREPORDIRREENIT")
@@ -79,10 +79,10 @@ Namespace PantallasNominas
             End Using
         End Sub
 
-        ' J15: the export of the file type GESTION ECONOMICA (combo value 0) writes the economic-management records of the
+        ' The export of the file type GESTION ECONOMICA (combo value 0) writes the economic-management records of the
         ' payroll's payslips of the chosen staff (PERSONAL = 1: not the senior post); without a staff choice, all of them.
         <Fact>
-        Public Sub J15_ExportarGestionEconomicaEscribeLosRegistrosDelColectivo()
+        Public Sub ExportarGestionEconomicaEscribeLosRegistrosDelColectivo()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim n = NominasTests.Nomina(bd, "TIPONOM.N", 3)
                 Dim sueldo = NominasTrabajosTests.Concepto(bd, "SUELDO EXPORTAR")

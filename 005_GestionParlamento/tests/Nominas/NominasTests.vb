@@ -4,7 +4,7 @@ Imports Xunit
 
 Namespace PantallasNominas
 
-    ' Payroll screens' job logic (issue 11), each test inside a transaction that is rolled back.
+    ' Payroll screens' job logic, each test inside a transaction that is rolled back.
     Public Class NominasTests
 
         Friend Shared Function Conexion() As parlamentoEntities
@@ -21,7 +21,7 @@ Namespace PantallasNominas
         End Function
 
         <Fact>
-        Public Sub J05_AcumularMarcaNominasTrieniosYPrestamoYCierraLaNomina()
+        Public Sub AcumularMarcaNominasTrieniosYPrestamoYCierraLaNomina()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim grupo As New ENUMERACIONES With {.CODIGO = "GRUPOFUNCIONARIO.PRUEBA", .DESCRIPCION = "A1"}
                 bd.ENUMERACIONES.AddObject(grupo)
@@ -58,7 +58,7 @@ Namespace PantallasNominas
         End Sub
 
         <Fact>
-        Public Sub J07_CopiarIncidenciasLasInsertaEnLaNominaDestinoYDejaLasDeOrigen()
+        Public Sub CopiarIncidenciasLasInsertaEnLaNominaDestinoYDejaLasDeOrigen()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim origen = Nomina(bd, "TIPONOM.N", 1), destino = Nomina(bd, "TIPONOM.N", 2)
                 Dim p As New PERSONAS With {.NOMBRE = "INCIDENCIAS"}
@@ -83,7 +83,7 @@ Namespace PantallasNominas
         End Sub
 
         <Fact>
-        Public Sub J08_CopiarIncidenciasAUnaPersonaLasPoneASuNombreEnLaNominaDestino()
+        Public Sub CopiarIncidenciasAUnaPersonaLasPoneASuNombreEnLaNominaDestino()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim origen = Nomina(bd, "TIPONOM.N", 4), destino = Nomina(bd, "TIPONOM.N", 5)
                 Dim p1 As New PERSONAS With {.NOMBRE = "ORIGEN"}, p2 As New PERSONAS With {.NOMBRE = "DESTINO"}
@@ -109,7 +109,7 @@ Namespace PantallasNominas
         End Function
 
         <Fact>
-        Public Sub J09_IncidenciasDesdeFicheroPorNifConTextoYMarcasDeLaLinea()
+        Public Sub IncidenciasDesdeFicheroPorNifConTextoYMarcasDeLaLinea()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim n = Nomina(bd, "TIPONOM.N", 6)
                 Dim c As New CONCEPTOSGENERALES With {.NOMBRE = "PRUEBA", .DESCRIPCION = "CONCEPTO PRUEBA", .COTIZAIRPF = True}
@@ -136,7 +136,7 @@ Namespace PantallasNominas
         End Sub
 
         <Fact>
-        Public Sub J10_HuelgasDesdeFicheroCreaOActualizaLaDelDia()
+        Public Sub HuelgasDesdeFicheroCreaOActualizaLaDelDia()
             Using bd = Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim n = Nomina(bd, "TIPONOM.N", 7)
                 Dim nif1 = Nif()

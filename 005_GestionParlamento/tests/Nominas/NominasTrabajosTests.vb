@@ -5,7 +5,7 @@ Imports Xunit
 
 Namespace PantallasNominas
 
-    ' The other payroll jobs of issue 11 (J13, J06, J12, J11, J17), each inside a transaction that is rolled back
+    ' The other payroll jobs, each inside a transaction that is rolled back
     ' (connection and payrolls made as in NominasTests).
     Public Class NominasTrabajosTests
 
@@ -39,10 +39,10 @@ Namespace PantallasNominas
             Return c
         End Function
 
-        ' J13: the payslip PDF from template RECNOMPER goes to nominas/ordinarias/YYYY/MM/YYYYMM-IDPERSONA.pdf; the person's
+        ' The payslip PDF from template RECNOMPER goes to nominas/ordinarias/YYYY/MM/YYYYMM-IDPERSONA.pdf; the person's
         ' second payslip in the selection is appended to it.
         <Fact>
-        Public Sub J13_NominillasPdfSeSubenAlSftpYLaSegundaSeUneALaPrimera()
+        Public Sub NominillasPdfSeSubenAlSftpYLaSegundaSeUneALaPrimera()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction(), sftp = Utilidades.ConectaServidorSftp(bd)
                 Dim n = NominasTests.Nomina(bd, "TIPONOM.N", 5), p = Persona(bd, "NOMINILLA")
                 p.SEXO = New ENUMERACIONES With {.CODIGO = "SEXO.PRUEBA", .DESCRIPCION = "MUJER"}
@@ -64,10 +64,10 @@ Namespace PantallasNominas
             End Using
         End Sub
 
-        ' J06: a CM contribution that differs from the closing payroll's (with a sick-leave period) becomes a RESS incidence
+        ' A CM contribution that differs from the closing payroll's (with a sick-leave period) becomes a RESS incidence
         ' of closing - monthly in the destination payroll; the previous run's incidences are replaced.
         <Fact>
-        Public Sub J06_RegularizacionCreaLaDiferenciaDeCuotaYSustituyeLaAnterior()
+        Public Sub RegularizacionCreaLaDiferenciaDeCuotaYSustituyeLaAnterior()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 ' The concepts the job reads by name (none is seeded): taken or created.
                 Dim c = Function(Nombre As String) If(bd.CONCEPTOSGENERALES.FirstOrDefault(Function(x) x.NOMBRE = Nombre), Concepto(bd, Nombre))
@@ -96,10 +96,10 @@ Namespace PantallasNominas
             End Using
         End Sub
 
-        ' J12: a concept whose amount changed gives its difference (origin - destination); one missing in the destination
+        ' A concept whose amount changed gives its difference (origin - destination); one missing in the destination
         ' is a "CONCEPTO NUEVO"; the totals go by budget item.
         <Fact>
-        Public Sub J12_ComparacionDaLasDiferenciasPorConceptoYAplicacion()
+        Public Sub ComparacionDaLasDiferenciasPorConceptoYAplicacion()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim sueldo = Concepto(bd, "SUELDO PRUEBA"), plus = Concepto(bd, "PLUS PRUEBA")
                 Dim tipo = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.LABORAL")
@@ -119,10 +119,10 @@ Namespace PantallasNominas
             End Using
         End Sub
 
-        ' J11: the sheet's row (NIF in J, productivity in AP, yearly amount in AR) becomes the person's PRODUCTIVIDAD of the
+        ' The sheet's row (NIF in J, productivity in AP, yearly amount in AR) becomes the person's PRODUCTIVIDAD of the
         ' month (monthly = yearly / 12) and an incidence of that amount in the month's ordinary payroll.
         <Fact>
-        Public Sub J11_VuelcoDeProductividadDesdeHojaCreaProductividadEIncidencia()
+        Public Sub VuelcoDeProductividadDesdeHojaCreaProductividadEIncidencia()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim prod = NominasTests.Nomina(bd, "TIPONOM.P", 12), normal = NominasTests.Nomina(bd, "TIPONOM.N", 12)
                 Dim p = Persona(bd, "PRODUCTIVIDAD")
@@ -144,12 +144,12 @@ Namespace PantallasNominas
             End Using
         End Sub
 
-        ' J17: civil servants from row 14 and their total, the labour staff two rows below and theirs; each prorated share
+        ' Civil servants from row 14 and their total, the labour staff two rows below and theirs; each prorated share
         ' of the semester amount (J12) = its earnings over both totals. On September's payroll, as the engine computes it
         ' (committed rows, the engine saves through its own connection), a leaver's row takes the incidence of concept 60,
         ' the productivity of her month of leaving (AN), and the productivity she has on March's normal payroll (AQ).
         <Fact>
-        Public Sub J17_HojaDeProductividadRepartePorTramos()
+        Public Sub HojaDeProductividadRepartePorTramos()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim n = NominasTests.Nomina(bd, "TIPONOM.P", 6)
                 Dim f = Persona(bd, "FUNCIONARIA"), l = Persona(bd, "LABORAL")
@@ -192,10 +192,10 @@ Namespace PantallasNominas
 
     
 
-        ' J14: ucNomina Acts 12-14 give one key-A accrual per payslip of the payroll for its payee: earnings and withholding of
+        ' ucNomina Acts 12-14 give one key-A accrual per payslip of the payroll for its payee: earnings and withholding of
         ' the staff payslips (12) or of the liquidations (13), the pay in kind (14); a second run adds nothing.
         <Fact>
-        Public Sub J14_DevengosDeLaNominaLiquidacionYPagoEnEspecie()
+        Public Sub DevengosDeLaNominaLiquidacionYPagoEnEspecie()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim n = NominasTests.Nomina(bd, "TIPONOM.S", 6)
                 Dim personal = Cabecera(n, Persona(bd, "PERSONAL"), 1200)
@@ -225,10 +225,10 @@ Namespace PantallasNominas
 
     
 
-        ' J16: the "Incremento 2%" grid lists the payrolls with an ICO incidence of officials in a period of extended service
+        ' The "Incremento 2%" grid lists the payrolls with an ICO incidence of officials in a period of extended service
         ' once "Carga grupo" has made their extension active; a labour contract stays out.
         <Fact>
-        Public Sub J16_IncrementoListaLasNominasDeFuncionariosEnAmpliacionTrasCargarElGrupo()
+        Public Sub IncrementoListaLasNominasDeFuncionariosEnAmpliacionTrasCargarElGrupo()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim periodo As New PERIODOS With {.ESAMPLIACIONICO = True, .FECHAINICIO = New Date(2099, 1, 1)}
                 Dim ico As New ENUMERACIONES With {.CODIGO = "ICO", .DESCRIPCION = "INCREMENTO"}

@@ -5,11 +5,11 @@ Imports Xunit
 
 Namespace PersonalPantallas
 
-    ' J29 (ucPersonas, Act 5): the AEAT withholding program's output compared with the persons' IRPF rates.
+    ' ucPersonas, Act 5: the AEAT withholding program's output compared with the persons' IRPF rates.
     Public Class ComparativaIRPFTests
 
         <Fact>
-        Public Sub J29_ComparaElTipoDeLaBDConElDelFicheroDeLaAEAT()
+        Public Sub ComparaElTipoDeLaBDConElDelFicheroDeLaAEAT()
             Dim nif = "T" & Guid.NewGuid().ToString("N").Substring(0, 8).ToUpper, ajeno = "X" & nif.Substring(1)
             Dim fichero = Path.GetTempFileName()
             File.WriteAllText(fichero, "<AEATRetencionesSalida2024><Retenedor><Nif>S4111001F</Nif>" &

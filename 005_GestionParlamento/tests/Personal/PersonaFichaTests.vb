@@ -5,7 +5,7 @@ Imports Xunit
 
 Namespace PersonaFicha
 
-    ' Issue 21: what the person file (ucPersona) and its dialogs read, each inside a transaction that is rolled back
+    ' What the person file (ucPersona) and its dialogs read, each inside a transaction that is rolled back
     ' (connection and payrolls as in NominasTests).
     Public Class PersonaFichaTests
 
@@ -23,10 +23,10 @@ Namespace PersonaFicha
             End Using
         End Function
 
-        ' J54 "Impresión de varias nóminas": the dialog gets the person's payslips that have their PDF (March's and the
+        ' "Impresión de varias nóminas": the dialog gets the person's payslips that have their PDF (March's and the
         ' April allowance, newest first), not one without it nor another person's; the print merges their PDFs.
         <Fact>
-        Public Sub J54_ElDialogoDeVariasNominasRecibeLasNominasConPdfDeLaPersona()
+        Public Sub ElDialogoDeVariasNominasRecibeLasNominasConPdfDeLaPersona()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim p = Persona(bd), otra = Persona(bd)
                 Dim cabecera = Function(n As NOMINAS, q As PERSONAS, ConFichero As Boolean)
@@ -51,10 +51,10 @@ Namespace PersonaFicha
             End Using
         End Sub
 
-        ' J60: the causes dialog lists the seeded group CAUREG, and each cause, once chosen, leaves set only its own flag
+        ' The causes dialog lists the seeded group CAUREG, and each cause, once chosen, leaves set only its own flag
         ' CAUSAREGULARIZACION1..11 of the person's IRPF situation.
         <Fact>
-        Public Sub J60_CadaCausaDelDialogoMarcaSuIndicador()
+        Public Sub CadaCausaDelDialogoMarcaSuIndicador()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim p = Persona(bd)
                 p.SITUACIONACTUALIRPF = New SITUACIONACTUALIRPF
@@ -71,10 +71,10 @@ Namespace PersonaFicha
             End Using
         End Sub
 
-        ' J57 (ucPersona action 1): the listing after an IRPF regularisation prints template CALIRPF16 over the records the
+        ' ucPersona action 1: the listing after an IRPF regularisation prints template CALIRPF16 over the records the
         ' run made (rendered as MuestraImpresos does): NIF, name, year, date and both rates.
         <Fact>
-        Public Sub J57_ElListadoDeLaRegularizacionImprimeCalirpf16()
+        Public Sub ElListadoDeLaRegularizacionImprimeCalirpf16()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim p = Persona(bd)
                 Dim h As New HISTORICOIRPF With {.PERSONAS = p, .ANNO = 2099, .FECHACALCULO = New Date(2099, 6, 10), .TIPODERETENCIONCALCULADO = 16.13D, .TIPODERETENCIONAAPLICAR = 17D}

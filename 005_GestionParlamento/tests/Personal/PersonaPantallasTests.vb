@@ -5,7 +5,7 @@ Imports Xunit
 
 Namespace PersonaPantallas
 
-    ' Issue 16: the person file's jobs J53, J54, J55, J62 and the deputies list (J63), each inside a transaction that is
+    ' The person file's jobs and the deputies list, each inside a transaction that is
     ' rolled back (connection and payrolls as in NominasTests).
     Public Class PersonaPantallasTests
 
@@ -21,11 +21,11 @@ Namespace PersonaPantallas
             Return c
         End Function
 
-        ' J53: on save a 1200x900 photo is stored as a 600x450 JPEG; after a leave on 15/03, the April payslip without
+        ' On save a 1200x900 photo is stored as a 600x450 JPEG; after a leave on 15/03, the April payslip without
         ' incidences goes with its PDF on the SFTP server (first question; the name the payslip run uploads,
         ' YYYYMM-IDPERSONA.pdf), the April allowance stays (second question: No).
         <Fact>
-        Public Sub J53_FotoA600JpegYLaBajaBorraLasNominasPosterioresYSuPdf()
+        Public Sub FotoA600JpegYLaBajaBorraLasNominasPosterioresYSuPdf()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction(), sftp = Utilidades.ConectaServidorSftp(bd)
                 Dim p = Persona(bd, "PRUEBA BAJA")
                 Dim png As New IO.MemoryStream
@@ -68,10 +68,10 @@ Namespace PersonaPantallas
             End Using
         End Sub
 
-        ' J54 "Generar Periodos Complementaria": the complementary payslip's old periods go; it gets the social security
+        ' "Generar Periodos Complementaria": the complementary payslip's old periods go; it gets the social security
         ' payslip's periods (20 + 10 days), its base 1000 prorated (666.67 for 20 days) into each band, and the 598/998 totals.
         <Fact>
-        Public Sub J54_PeriodosDeLaComplementariaProrrateanSuBasePorDias()
+        Public Sub PeriodosDeLaComplementariaProrrateanSuBasePorDias()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim tipo = Function(c As String)
                                Dim t = bd.TIPOSTRAMOS.FirstOrDefault(Function(x) x.CODIGO = c)
@@ -106,10 +106,10 @@ Namespace PersonaPantallas
             End Using
         End Sub
 
-        ' J55 "Retribuciones Puesto Básico": c:\tmp\<categoria>_<fecha>.xlsx lists the post's concepts (12 payments, 2 for
+        ' "Retribuciones Puesto Básico": c:\tmp\<categoria>_<fecha>.xlsx lists the post's concepts (12 payments, 2 for
         ' an extra) and the employer's contributions on the monthly base 2000 + 1200/6 capped at NOM.TMXSS (2100), summed.
         <Fact>
-        Public Sub J55_HojaDeRetribucionesDelPuestoConCotizacionesSobreLaBaseTopada()
+        Public Sub HojaDeRetribucionesDelPuestoConCotizacionesSobreLaBaseTopada()
             Dim carpeta = IO.Path.Combine(IO.Path.GetTempPath(), "i16b" & Guid.NewGuid.ToString("N"))
             IO.Directory.CreateDirectory(carpeta)
             Dim anterior = Environment.CurrentDirectory
@@ -149,10 +149,10 @@ Namespace PersonaPantallas
             End Using
         End Sub
 
-        ' J62 (ucPersona action 3 -> ucDevengosContabilidad): the years of the person's key-A accruals not in a payroll, once
+        ' ucPersona action 3 -> ucDevengosContabilidad: the years of the person's key-A accruals not in a payroll, once
         ' each; the accruals of one year. An accrual in a payroll or of another key is left out.
         <Fact>
-        Public Sub J62_DevengosDeContabilidadSinNominaPorNifYAño()
+        Public Sub DevengosDeContabilidadSinNominaPorNifYAño()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim p = Persona(bd)
                 Dim a = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CLAVDEV.A")
@@ -174,10 +174,10 @@ Namespace PersonaPantallas
             End Using
         End Sub
 
-        ' J63: the deputies list holds deputies whose allowances have not ended (all deputies with the leave box), no other
+        ' The deputies list holds deputies whose allowances have not ended (all deputies with the leave box), no other
         ' staff; opened from the tarjetas/controlhorario menus it cannot create or delete.
         <Fact>
-        Public Sub J63_ListaDeDiputadosYPermisosSegunElMenu()
+        Public Sub ListaDeDiputadosYPermisosSegunElMenu()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
                 Dim alto = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.ALTOCARGO").IDENUMERACION
                 Dim activo = Persona(bd), futuro = Persona(bd), baja = Persona(bd), personal = Persona(bd)

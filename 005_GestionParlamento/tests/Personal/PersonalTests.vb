@@ -5,7 +5,7 @@ Imports Xunit
 
 Namespace Personal
 
-    ''' <summary>The person file's data work (issue 10): rows the tests insert themselves, unique per run.</summary>
+    ''' <summary>The person file's data work: rows the tests insert themselves, unique per run.</summary>
     Public Class PersonalTests
 
         Private Shared Function Conexion() As parlamentoEntities
