@@ -130,9 +130,9 @@ namespace zendaVex
                                         // The PropiedadesTs object is read from the focused
                                         // control's parent, found by case-insensitive reflection;
                                         // a parent without that property makes InvokeMember throw.
-                                        var argoPts = (PropiedadesTS)ObtienePropiedadTardia(ObtienePropiedadTardia(ObjetoActual, "parent"), "PropiedadesTs");
-                                        inIndice = argoPts.NumeroObjeto;
-                                        blCapturarEnter = argoPts.CapturarEnter;
+                                        var propiedades = (PropiedadesTS)ObtienePropiedadTardia(ObtienePropiedadTardia(ObjetoActual, "parent"), "PropiedadesTs");
+                                        inIndice = propiedades.NumeroObjeto;
+                                        blCapturarEnter = propiedades.CapturarEnter;
                                     }
 
                                     bool blPasarFoco;
@@ -158,8 +158,8 @@ namespace zendaVex
                                         // index; when none exists, e.g. Enter on the
                                         // highest-numbered control, the search wraps to the
                                         // first entry.
-                                        object arogbtBoton = ObjetosSeleccionables.Where((os) => os.PropiedadesTS.NumeroObjeto > inIndice).FirstOrDefault();
-                                        int inSiguiente = arogbtBoton != null ? ObjetosSeleccionables.IndexOf((ObjetoSeleccionable)arogbtBoton) - 1 : ObjetosSeleccionables.Count - 1;
+                                        var siguienteSeleccionable = ObjetosSeleccionables.Where((os) => os.PropiedadesTS.NumeroObjeto > inIndice).FirstOrDefault();
+                                        int inSiguiente = siguienteSeleccionable != null ? ObjetosSeleccionables.IndexOf(siguienteSeleccionable) - 1 : ObjetosSeleccionables.Count - 1;
                                         // Starts one before the chosen entry so it is tried first,
                                         // wraps from the last index to 0, skipping entries without
                                         // UsualCorreccion. If no entry has UsualCorreccion the
@@ -173,20 +173,20 @@ namespace zendaVex
                                         }
                                         while (!(ObjetosSeleccionables[inSiguiente].PropiedadesTS.UsualCorreccion));
 
-                                        object argoBoton = ObjetosSeleccionables[inSiguiente].Objeto;
+                                        object controlSiguiente = ObjetosSeleccionables[inSiguiente].Objeto;
 
                                         // Walks up the parent chain and selects every visible,
                                         // unselected DXTabItem, so the target control sits on a
                                         // shown page before focus moves. The walk ends when a
                                         // parent property returns null.
-                                        var ctrlAux = ObtienePropiedadTardia(argoBoton, "parent");
+                                        var ctrlAux = ObtienePropiedadTardia(controlSiguiente, "parent");
                                         while (ctrlAux != null)
                                         {
                                             if (ctrlAux.GetType() == typeof(DXTabItem))
                                             {
-                                                DXTabItem argiPagina = (DXTabItem)ctrlAux;
-                                                if (!argiPagina.IsSelected & argiPagina.Visibility == Visibility.Visible)
-                                                    argiPagina.IsSelected = true;
+                                                DXTabItem paginaPadre = (DXTabItem)ctrlAux;
+                                                if (!paginaPadre.IsSelected & paginaPadre.Visibility == Visibility.Visible)
+                                                    paginaPadre.IsSelected = true;
                                                 ctrlAux = ObtienePropiedadTardia(ctrlAux, "Parent");
                                             }
                                             else
@@ -199,7 +199,7 @@ namespace zendaVex
                                         // so controls that opt out still receive Return.
                                         e.Handled = blCapturarEnter;
                                         // Forzamos a que se capture el foco
-                                        this.Dispatcher.BeginInvoke(new Action(() => InvocaMetodoTardio(argoBoton, "Focus")), System.Windows.Threading.DispatcherPriority.ContextIdle);
+                                        this.Dispatcher.BeginInvoke(new Action(() => InvocaMetodoTardio(controlSiguiente, "Focus")), System.Windows.Threading.DispatcherPriority.ContextIdle);
                                     }
                                 }
                                 else
