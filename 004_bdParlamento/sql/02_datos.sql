@@ -715,7 +715,7 @@ UPDATE ENUMERACIONES SET IDENUMERACION = CASE CODIGO WHEN 'TIPPERTRAM.ACTI' THEN
   WHEN 'TIPPERTRAM.RJOM' THEN 214 WHEN 'TIPPERTRAM.DPNR' THEN 219 WHEN 'TIPLIQ.L00' THEN 126 WHEN 'TIPONOM.C' THEN 95 END
 WHERE CODIGO IN ('TIPPERTRAM.ACTI', 'TIPPERTRAM.ENF', 'TIPPERTRAM.ENF-PD', 'TIPPERTRAM.ACC', 'TIPPERTRAM.MAT', 'TIPPERTRAM.RJOR',
   'TIPPERTRAM.RJOM', 'TIPPERTRAM.DPNR', 'TIPLIQ.L00', 'TIPONOM.C');
--- The person types a payslip line's budget application reads by id (Calculos/Nominas.8 LeeAplicaIncidencia, Nominas.11
+-- The person types a payslip line's budget application reads by id (Calculos/Nominas.Incidencias LeeAplicaIncidencia, Nominas.Generar
 -- AplicacionPresupuestaria): EVENTUAL 99, LABORAL 25 (ALTOCARGO is 100); TIPONOM.S and GRUPLA.MOD111, which held them,
 -- take the ids freed (102, 105), and the MOD111 template's group follows.
 UPDATE ENUMERACIONES SET IDENUMERACION = -IDENUMERACION WHERE CODIGO IN ('TIPONOM.S', 'GRUPLA.MOD111');

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' One sick-leave or accident stretch of a payroll month, as EnfermedadMes builds it
-''' (Calculos/Nominas.5.vb): days and amounts at full pay and in the 60% and 75% bands.
+''' (Calculos/Nominas.Enfermedad.vb): days and amounts at full pay and in the 60% and 75% bands.
 ''' </summary>
 Public Class enfermedades
     Public FechaInicio As Date?
@@ -51,7 +51,7 @@ Public Class EnfermedadPeriodos
 End Class
 
 ''' <summary>
-''' One strike stretch, as HuelgaMes builds it (Calculos/Nominas.7.vb); shaped like PermisosSinRetribuir.
+''' One strike stretch, as HuelgaMes builds it (Calculos/Nominas.HuelgaYLineas.vb); shaped like PermisosSinRetribuir.
 ''' </summary>
 Public Class Huelga
     Public idHuelga As Integer

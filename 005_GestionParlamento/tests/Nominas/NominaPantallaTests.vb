@@ -46,7 +46,7 @@ Namespace PantallasNominas
                 Dim id = n.IDNOMINAS
                 Dim nueva = bd.INCIDENCIAS.Single(Function(x) x.IDNOMINA = id And x.ESDELIQUIDACION And x.TEXTO Is Nothing)
                 Assert.Equal({2099, 7}, {nueva.AÑONOMINA.Value, nueva.MESNOMINA.Value})
-                ' with the payroll's dates, by which the payroll engine takes a person's incidences (Calculos/Nominas.8)
+                ' with the payroll's dates, by which the payroll engine takes a person's incidences (Calculos/Nominas.Incidencias)
                 Assert.Equal({#7/1/2099#, #7/31/2099#}, {nueva.FECHAINICIO.Value, nueva.FECHAFIN.Value})
                 Assert.Equal(1D, nueva.CANTIDAD)
                 Assert.Equal(2, bd.OTRASRETRIBUCIONES.Count(Function(x) x.AÑO = 2099 And x.MES = 7))
