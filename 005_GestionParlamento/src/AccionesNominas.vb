@@ -746,7 +746,7 @@ Public Module AccionesNominas
         Return listaincidencias
     End Function
 
-    ' Moved unchanged from ucComparaNominas (its Comparar button and Informes.4 call them).
+    ' Moved unchanged from ucComparaNominas (its Comparar button and Informes.ResumenNomina call them).
     ''' <summary>
     ''' Obtiene un objeto ComparadorNomina, con todas las diferencias existentes entre las dos nominas pasadas como parámetro
     ''' </summary>
@@ -1358,7 +1358,7 @@ Public Module AccionesNominas
         bd.SaveChanges()
     End Sub
 
-    ''' <summary>ucCalculoProductividad.Calcular_ItemClick: the productivity sheet of payroll idNomina for the days fi-ff (RellenaTramo moved from ucCalculoProductividad.3).</summary>
+    ''' <summary>ucCalculoProductividad.Calcular_ItemClick: the productivity sheet of payroll idNomina for the days fi-ff (RellenaTramo moved from ucCalculoProductividad.MetodosExcel).</summary>
     Public Function HojaProductividad(bd As parlamentoEntities, idNomina As Integer, ImporteSemestre As Double, fi As Date, ff As Date) As Workbook
         Dim DiasProd As Integer = CInt((ff - fi).TotalDays) + 1
         Dim cabeceras = bd.NOMINATRABAJADORCABECERA.Where(Function(x) x.IDNOMINA = idNomina And x.ESLIQUIDACIONDIPUTADO = False).ToList
@@ -1653,7 +1653,7 @@ Public Module AccionesNominas
     ''' ucNomina Acts 12-14: one accrual (DEVENGOS, key A, not yet audited) per payslip of payroll idNomina for its payee
     ''' (GestionDevengos.ObtienePerceptor): 12 the staff payslips and 13 the deputies' liquidations
     ''' (IRPF earnings and withholding), 14 the pay in kind (valuation and payment on account). Inferred from their readers:
-    ''' Model 190 (key A, FECHA's year, VALORACION/INGRESOSACUENTAEFECTUADOS), the pay-in-kind summary (Informes.4: IDNOMINA,
+    ''' Model 190 (key A, FECHA's year, VALORACION/INGRESOSACUENTAEFECTUADOS), the pay-in-kind summary (Informes.ResumenNomina: IDNOMINA,
     ''' EJERCICIO/MES, DIPUTADO in CONCEPTO) and the sheets that leave out accruals with IDNOMINA. A payslip whose payee
     ''' already has an accrual of this payroll and origin is skipped. Returns how many were added.
     ''' </summary>

@@ -3,7 +3,7 @@ Imports bdParlamento
 Partial Public Class Comun
 
     ''' <summary>
-    ''' The clocks' error message box (DXMessageBox). In a method of its own so that the clock routines of Comun.2, which
+    ''' The clocks' error message box (DXMessageBox). In a method of its own so that the clock routines of Comun.RelojPersonas, which
     ''' call it only when a clock fails, name no WPF type and run without WPF.
     ''' </summary>
     Friend Shared Sub MuestraAviso(Mensaje As String, Titulo As String)

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The program's Utilidades: bdParlamento.Utilidades (inherited, so Utilidades.NuevaConexion, .dsc ... work
 ''' unqualified in files that import both bdParlamento and norbeno, whose classes Utilidades would clash)
-''' and the connection to a clock's database that Comun.3 calls as Utilidades.Conectar.
+''' and the connection to a clock's database that Comun.RelojTarjetasIncidencias calls as Utilidades.Conectar.
 ''' </summary>
 Public Class Utilidades
     Inherits bdParlamento.Utilidades

@@ -1,5 +1,5 @@
 ' Rows of a clock's own database (one database "controlhorario" per clock), with the members the
-' program reads and writes (Comun.2/Comun.3, ucReloj). Navigation properties are Overridable for
+' program reads and writes (Comun.RelojPersonas/Comun.RelojTarjetasIncidencias, ucReloj). Navigation properties are Overridable for
 ' lazy loading.
 ' They sit in a module: bdReloj.personas etc. still name them, while in files importing both bdReloj and
 ' bdParlamento a bare PERSONAS/TARJETAS/CUENTASCORREO finds bdParlamento's types (a namespace's type wins over a module member).
