@@ -125,7 +125,7 @@ Public Module AccionesPersonas
         Return (From x In bd.ENUMERACIONES Where x.GRUPOSENUMERACIONES.GRUPO = "CAUREG" Order By x.DESCRIPCION).ToList()
     End Function
 
-    ''' <summary>"Impresión de varias nóminas" (dxwImpresionVariasNominas, ucPersona.12 template -1): the person's
+    ''' <summary>"Impresión de varias nóminas" (dxwImpresionVariasNominas, ucPersona.MenusContextuales template -1): the person's
     ''' payslips that have their PDF (the FICHEROS of IDFICHERONOMINA, whose bytes the print merges), newest first.</summary>
     Public Function NominasConPdf(bd As parlamentoEntities, IDPERSONA As Integer) As List(Of NOMINATRABAJADORCABECERA)
         Return (From x In bd.NOMINATRABAJADORCABECERA Where x.IDPERSONA = IDPERSONA AndAlso x.FICHEROS.FICHERO IsNot Nothing
@@ -162,7 +162,7 @@ Public Module AccionesPersonas
                 Order By x.PERSONAS.APELLIDOS, x.PERSONAS.NOMBRE, x.HORA).ToList
     End Function
 
-    ''' <summary>ucPersona.9 btGenerarAmortizacion_Click (moved unchanged): the loan's schedule is deleted and
+    ''' <summary>ucPersona.Liquidaciones btGenerarAmortizacion_Click (moved unchanged): the loan's schedule is deleted and
     ''' rebuilt, one instalment a month from its start payroll, interest in kind at NOM.PIBE. Not saved.</summary>
     Public Sub GeneraAmortizaciones(bd As parlamentoEntities, PR As PRESTAMOS)
         ' The plan starts from the loan's stored SALDO, not from IMPORTE.
@@ -211,7 +211,7 @@ Public Module AccionesPersonas
         Next
     End Sub
 
-    ''' <summary>ucPersona.14 btEliminaAmortizacion_Click: an instalment not yet repaid leaves the context (not
+    ''' <summary>ucPersona.Amortizaciones btEliminaAmortizacion_Click: an instalment not yet repaid leaves the context (not
     ''' saved); False, and nothing done, for a repaid one.</summary>
     Public Function EliminaAmortizacion(bd As parlamentoEntities, o As AMORTIZACIONESPRESTAMOS) As Boolean
         If o.AMORTIZADO Then Return False
@@ -281,7 +281,7 @@ Public Module AccionesPersonas
         bd.SaveChanges()
     End Sub
 
-    ''' <summary>ucPersona.2 apCL_AntesGuardar (moved unchanged): a stored photo wider or taller than 600 px is
+    ''' <summary>ucPersona.GuardarEliminar apCL_AntesGuardar (moved unchanged): a stored photo wider or taller than 600 px is
     ''' resized to fit 600x600 and kept as JPEG; nothing when the save is already cancelled.</summary>
     Public Sub ReduceFoto(jnt As PERSONAS, Cancelar As Boolean)
         ' The photo is not touched when validation has already cancelled the save.
@@ -301,7 +301,7 @@ Public Module AccionesPersonas
         End If
     End Sub
 
-    ''' <summary>ucPersona.12 apCL_DespuesGuardar (moved unchanged): after a leave is saved, the later payslips
+    ''' <summary>ucPersona.MenusContextuales apCL_DespuesGuardar (moved unchanged): after a leave is saved, the later payslips
     ''' without incidences (ordinary, then deputy allowances) are deleted with their PDFs on the SFTP server when
     ''' Pregunta (the screen's Yes/No box) says so. Saved.</summary>
     Public Sub EliminaNominasPosterioresBaja(bd As parlamentoEntities, per As PERSONAS, Pregunta As Func(Of String, Boolean))
@@ -377,7 +377,7 @@ Public Module AccionesPersonas
 
     End Sub
 
-    ''' <summary>ucPersona.8 GenerarPerCom (moved unchanged): the complementary payslip nom gets the periods and
+    ''' <summary>ucPersona.PeriodosComplementaria GenerarPerCom (moved unchanged): the complementary payslip nom gets the periods and
     ''' bands of the same month's social security payslip, its base prorated by days. Saved.</summary>
     Public Sub GeneraPeriodosComplementaria(bd As parlamentoEntities, nom As NOMINATRABAJADORCABECERA)
         ' Pairs this payslip with the social security payslip of the same person, month and year.

@@ -27,7 +27,7 @@ Public Class CalculoSiltraTramo
     Public Property PORCENTAJETRABAJADOR As Double
 End Class
 
-''' <summary>One line of a CRA file (ucGenerarFicheroSILTRA.5): pay-concept type, its text, exempt flag, amount.</summary>
+''' <summary>One line of a CRA file (ucGenerarFicheroSILTRA.FicheroCRA): pay-concept type, its text, exempt flag, amount.</summary>
 Public Class DatosFicherosCra
     Public Property TipoTramoCra As String
     Public Property DescripcionTramoCra As String

@@ -48,7 +48,7 @@ Public Module CartaTransferenciaSS
                                                                      idsTipos.Contains(x.IDTIPOPERSONA) And
                                                                      x.ESLIQUIDACIONDIPUTADO = False).ToList
                 If nominaTrab.Count > 0 Then
-                    ' The 998 totals (not stored) worked out from the bands, as the SILTRA screen does (ucGenerarFicheroSILTRA.2).
+                    ' The 998 totals (not stored) worked out from the bands, as the SILTRA screen does (ucGenerarFicheroSILTRA.FicheroBases).
                     For Each p In nominaTrab
                         p.SUMACONCEPTO998IMPORTEGLOBAL = p.PERIODOSSILTRA.Where(AddressOf dto.EsAltaRegularMes).SelectMany(Function(x) x.TRAMOSSILTRA).Where(Function(x) x.TIPOSTRAMOS.CODIGO = "998").Sum(Function(x) x.IMPORTEGLOBAL)
                     Next

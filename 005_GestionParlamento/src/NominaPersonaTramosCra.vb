@@ -1,6 +1,6 @@
 Namespace Calculos
     ''' <summary>
-    ''' A person's CRA check (ucGenerarFicheroSILTRA.5 fills it, Informes.ListadotramosCRA prints it): contribution
+    ''' A person's CRA check (ucGenerarFicheroSILTRA.FicheroCRA fills it, Informes.ListadotramosCRA prints it): contribution
     ''' base of the payslip, sum of the CRA amounts sent, their difference, the difference up to the ceiling and a message.
     ''' </summary>
     Public Class NominaPersonaTramosCra

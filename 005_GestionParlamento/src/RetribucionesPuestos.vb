@@ -2,7 +2,7 @@ Imports System.IO
 Imports bdParlamento
 Imports DevExpress.Spreadsheet
 
-''' <summary>The job-post retributions sheet of the person file (ucPersona.5 RetribucionesPuestoBasico, moved
+''' <summary>The job-post retributions sheet of the person file (ucPersona.RetribucionesPuestoBasico RetribucionesPuestoBasico, moved
 ''' unchanged so that it runs without WPF; the screen opens the file).</summary>
 Public Module RetribucionesPuestos
 

@@ -1,4 +1,4 @@
-''' <summary>Month codes of the SILTRA schemas (moved unchanged from ucGenerarFicheroSILTRA.6 so the request builders run without WPF).</summary>
+''' <summary>Month codes of the SILTRA schemas (moved unchanged from ucGenerarFicheroSILTRA.Acciones so the request builders run without WPF).</summary>
 Public Module SiltraMeses
 
     ''' <summary>

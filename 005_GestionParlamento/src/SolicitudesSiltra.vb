@@ -1,7 +1,7 @@
 Imports bdParlamento
 
 ''' <summary>
-''' SILTRA requests, moved unchanged from ucGenerarFicheroSILTRA.3 so that they run without WPF.
+''' SILTRA requests, moved unchanged from ucGenerarFicheroSILTRA.SolicitudesBorradorTramos so that they run without WPF.
 ''' </summary>
 Public Module SolicitudesSiltra
 

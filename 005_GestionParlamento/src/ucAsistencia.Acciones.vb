@@ -2,7 +2,7 @@ Imports DevExpress.Xpf.Core
 
 ''' <summary>
 ''' The two events of ucAsistencia no code handled: the check before saving and Act 1
-''' "COPIAR INCIDENCIA ENTRE FECHAS". Both use CompruebaAsistenciaEntreFechas (ucAsistencia.2).
+''' "COPIAR INCIDENCIA ENTRE FECHAS". Both use CompruebaAsistenciaEntreFechas (ucAsistencia.CompruebaFechas).
 ''' </summary>
 Partial Public Class ucAsistencia
 

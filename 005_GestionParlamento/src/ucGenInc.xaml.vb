@@ -3,7 +3,7 @@ Imports bdParlamento
 
 ''' <summary>
 ''' Read-only screen, as ucSalHor, printing the time-control incidences (template GEINHO) of the people in lp over a
-''' chosen date range; opened from the person list's template GEINHO (ucPersonas.3).
+''' chosen date range; opened from the person list's template GEINHO (ucPersonas.SeleccionEImpresion).
 ''' </summary>
 Public Class ucGenInc
     Implements IApCabLin

@@ -3,7 +3,7 @@ Imports zendaVex
 
 ''' <summary>
 ''' One person's payslip (NOMINATRABAJADORCABECERA by IDNOMINATRABAJADOR) with its lines, read-only; opened from the
-''' person file's payslip grids (ucPersona.9) and from the payslip e-mail screens.
+''' person file's payslip grids (ucPersona.Liquidaciones) and from the payslip e-mail screens.
 ''' </summary>
 Public Class ucNominaPersona
     Implements IApCabLin

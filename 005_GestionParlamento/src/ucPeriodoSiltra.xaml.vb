@@ -3,7 +3,7 @@ Imports zendaVex
 
 ''' <summary>
 ''' A SILTRA period of a payslip (PERIODOSSILTRA), opened from the person file's periods grid
-''' (ucPersona.13 hlFechaInicio_Click); a new period belongs to the payslip given to New.
+''' (ucPersona.Inicializacion hlFechaInicio_Click); a new period belongs to the payslip given to New.
 ''' Its tranches (TRAMOSSILTRA) open in ucTramoSiltra: a row of the grid that tranche, action 1 a new one of the period.
 ''' </summary>
 Public Class ucPeriodoSiltra

@@ -1,4 +1,4 @@
-' Spanish bank account (CCC) control digits and IBAN, as ucPartidoPolitico and ucPersona.3 call them
+' Spanish bank account (CCC) control digits and IBAN, as ucPartidoPolitico and ucPersona.Validaciones call them
 ' (Genericas.X under Imports norbeno, bare under Imports norbeno.Bancos).
 Namespace Bancos
     Public Module Genericas

@@ -1,6 +1,6 @@
 Imports System.Runtime.CompilerServices
 
-''' <summary>Spanish tax identifiers (NIF/NIE) and the text helper the person file uses with them (ucPersona.3).</summary>
+''' <summary>Spanish tax identifiers (NIF/NIE) and the text helper the person file uses with them (ucPersona.Validaciones).</summary>
 Public Module Nif
 
     Private Const Letras As String = "TRWAGMYFPDXBNJZSQVHLCKE"

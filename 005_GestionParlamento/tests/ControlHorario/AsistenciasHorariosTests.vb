@@ -78,7 +78,7 @@ Namespace ControlHorarioAsistencias
             End Using
         End Sub
 
-        ' The view binds the record's own property names, and the fields ucAsistencia.3 reacts to (incidence, start and
+        ' The view binds the record's own property names, and the fields ucAsistencia.Eventos reacts to (incidence, start and
         ' end dates) are editors in a tsLayoutItem whose binding reports its updates (ApCabLin's CampoActualizado).
         <Fact>
         Public Sub LaVistaDeLaAsistenciaEditaLosCamposQueElCodigoLee()
