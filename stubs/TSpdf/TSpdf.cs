@@ -1,5 +1,5 @@
 // Stand-in for TSpdf, the maker's iText-7-shaped PDF API: only the members that
-// 006 Sellado.cs and 005 ucFirmaCertificadoFormacion.xaml.vb call. Pages are opened, stamped,
+// tsPDFUtilsCore_de's Sellado.cs and GestionParlamento's ucFirmaCertificadoFormacion.xaml.vb call. Pages are opened, stamped,
 // copied and saved with PDFsharp 6.2.4; page text is read with PdfPig 0.1.16.
 // Coordinates follow iText: points, origin at the bottom-left corner of the page.
 using System;

@@ -1,4 +1,4 @@
-// Stand-in for TSpdfUtils, the maker's PDF helper library, as 005 calls it:
+// Stand-in for TSpdfUtils, the maker's PDF helper library, as GestionParlamento calls it:
 // pdf.UnePdfs (merge PDFs given as bytes, into a stream or a file) and Firmas.FirmaPDF (sign a PDF
 // file with a PKCS#12 certificate given as a stream and its password). Done with PDFsharp 6.2.4
 // (page import; signing through PdfSharp.Cryptography, which uses System.Security.Cryptography.Pkcs).

@@ -1,4 +1,4 @@
-// Stand-in for DevExpress.BarCodes (v23.2) as 006 Sellado.montarQr calls it: a QR code saved as a
+// Stand-in for DevExpress.BarCodes (v23.2) as tsPDFUtilsCore_de's Sellado.montarQr calls it: a QR code saved as a
 // PNG of ImageWidth x ImageHeight pixels. The code is made by QRCoder 1.8.1 and drawn with
 // System.Drawing.
 using System;

@@ -1,5 +1,5 @@
 // Stand-in for DevExpress.Drawing and DevExpress.Drawing.Printing (v23.2): the font, margin,
-// paper and image-format types that the report designer files and 006 Sellado.cs name.
+// paper and image-format types that the report designer files and tsPDFUtilsCore_de's Sellado.cs name.
 namespace DevExpress.Drawing
 {
     public enum DXFontStyle { Regular = 0, Bold = 1, Italic = 2, Underline = 4, Strikeout = 8 }

@@ -1,4 +1,4 @@
-// Stand-in for DevExpress.Pdf (v23.2) as 006 Sellado.borrarFirmas calls it: PdfDocumentProcessor
+// Stand-in for DevExpress.Pdf (v23.2) as tsPDFUtilsCore_de's Sellado.borrarFirmas calls it: PdfDocumentProcessor
 // loads a file, clears the text drawn inside a rectangle of a page and saves the file. Done with
 // PDFsharp 6.2.4: the page's content operators are read, text-showing operators whose start point
 // falls inside the rectangle are dropped (images, vector graphics and annotations stay), and the

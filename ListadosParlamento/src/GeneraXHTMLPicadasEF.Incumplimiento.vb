@@ -3,7 +3,7 @@ Partial Public Class GeneraXHTMLPicadasEF
     Private SoloIncumplimientos As Boolean
 
     ''' <summary>
-    ''' The 8-argument call of 005 ucPicadasEF (Incumplimiento False: the whole punches listing) and of
+    ''' The 8-argument call of GestionParlamento's ucPicadasEF (Incumplimiento False: the whole punches listing) and of
     ''' ucPicadasEFincumplimiento ("LISTADO INCUMPLIMIENTO ENTRE FECHA", True): the same report, with Incumplimiento
     ''' only the days on which a row records a breach (Incumplimientos), each person's headers and totals kept.
     ''' </summary>

@@ -416,7 +416,7 @@ INSERT INTO PLANTILLAS (CODIGO, DESCRIPCION, IDFICHERO) VALUES ('CARBAN', 'CARTA
 -- Menu rows and templates of the screens below.
 -- Sicalwin: the accounting view read through the Oracle client stand-in (stubs/Oracle.ManagedDataAccess, over
 -- MySql.Data): Oracle-style connection string whose Data Source is host:port/database of the MariaDB playing Sicalwin,
--- and the view's name (the 005 tests create database sicalwin and the view).
+-- and the view's name (GestionParlamento's tests create database sicalwin and the view).
 UPDATE ENUMERACIONES SET VALORALFABETICOLARGO = 'Data Source=127.0.0.1:3306/sicalwin;User Id=parlamento;Password=parlamento' WHERE CODIGO = 'CONF.SICALWIN-CS';
 UPDATE ENUMERACIONES SET VALORALFABETICO1 = 'V_DEVENGOS190' WHERE CODIGO = 'CONF.SICALWIN-NV';
 INSERT INTO MENUS (GRUPO, DESCRIPCION, APLICACION, PARAMETROS, ORDEN) VALUES

@@ -152,7 +152,7 @@ Public Class PlantillasSembradasTests
     End Sub
 
     ' ucPersonas offers the templates of GRUPLA.PERSONAS and opens the non-compliance screen for the one coded
-    ' LISINCU (its listing is tested in 002's IncumplimientoTests).
+    ' LISINCU (its listing is tested in ListadosParlamento's IncumplimientoTests).
     <Fact>
     Public Sub LasPersonasOfrecenElListadoDeIncumplimiento()
         Using bd = NominasTests.Conexion()

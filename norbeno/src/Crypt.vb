@@ -1,8 +1,8 @@
 Imports System.Text
 
 ''' <summary>
-''' Encryption of stored secrets (005 ucReloj: the clock mail password, as the clock software keeps it) and hashes
-''' (005 ucFirmaCertificadoFormacion: VALIDACIONDOCUMENTOS). Only what the callers need: no decoder.
+''' Encryption of stored secrets (GestionParlamento's ucReloj: the clock mail password, as the clock software keeps it) and hashes
+''' (GestionParlamento's ucFirmaCertificadoFormacion: VALIDACIONDOCUMENTOS). Only what the callers need: no decoder.
 ''' </summary>
 Public Class crypt
 

@@ -1,4 +1,4 @@
-''' <summary>Image helpers (005 ucPersona.GuardarEliminar, ucPersonaDatosTarjeta: photos shrunk to 600x600).</summary>
+''' <summary>Image helpers (GestionParlamento's ucPersona.GuardarEliminar, ucPersonaDatosTarjeta: photos shrunk to 600x600).</summary>
 Public Class Imagen
 
     ''' <summary>A copy of img drawn at Tamaño; with MantenerProporcion the whole image fits inside Tamaño unstretched.</summary>

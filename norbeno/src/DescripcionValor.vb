@@ -1,5 +1,5 @@
 ''' <summary>
-''' A description and its value, for lookup lists (005 ucPersona.Acciones, ucPersonaControlHorario: List(Of DescripcionValor)).
+''' A description and its value, for lookup lists (GestionParlamento's ucPersona.Acciones, ucPersonaControlHorario: List(Of DescripcionValor)).
 ''' </summary>
 Public Class DescripcionValor
     Public Property Descripcion As String
