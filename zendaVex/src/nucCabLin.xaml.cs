@@ -65,8 +65,7 @@ namespace zendaVex
                                     NewLateBinding.LateSet(valor, null, "isreadonly", new object[] { x.PropiedadesTS.Modificable == TiposModificacion.NoModificable | x.PropiedadesTS.Modificable == TiposModificacion.ModificableEnNuevos }, null, null);
                                     if (valor.GetType() == typeof(ComboBoxEdit)) // Poner los botones de los combos que no hay
                                     {
-                                        ComboBoxEdit CbE = (ComboBoxEdit)valor;
-                                        foreach (ButtonInfoBase bib in ((ButtonEdit)CbE).Buttons)
+                                        foreach (ButtonInfoBase bib in ((ButtonEdit)valor).Buttons)
                                         {
                                             // The button enabling reads IsReadOnly back after it
                                             // was set above, so combo buttons are enabled exactly
@@ -141,7 +140,7 @@ namespace zendaVex
                                     // buttons follow the field's read-only state.
                                     if (controles.GetType() == typeof(ComboBoxEdit)) // Poner los botones de los combos que no hay
                                     {
-                                        foreach (ButtonInfoBase bib in ((ButtonEdit)(ComboBoxEdit)controles).Buttons)
+                                        foreach (ButtonInfoBase bib in ((ButtonEdit)controles).Buttons)
                                         {
                                             bib.IsEnabled = Conversions.ToBoolean(Operators.NotObject(NewLateBinding.LateGet(controles, null, "IsReadOnly", new object[] { }, null, null, null)));
                                         }
