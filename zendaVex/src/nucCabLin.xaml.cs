@@ -26,7 +26,7 @@ namespace zendaVex
             if (DesignerProperties.GetIsInDesignMode(this))
                 return false;
 
-            Boolean isNUcCabLin = false;
+            Boolean cambioAplicado = false;
 
             try
             {
@@ -35,7 +35,7 @@ namespace zendaVex
                 // reloading data.
                 if (EstadoAnterior != EstadoNuevo | FuerzaCambio == true)
                 {
-                    isNUcCabLin = true;
+                    cambioAplicado = true;
                     switch (EstadoNuevo)
                     {
                         case EstadosCablin.ModificandoRegistro:
@@ -45,12 +45,12 @@ namespace zendaVex
                             else
                                 _ContenedorAplicacion.siEstado.Content = "Operación Actual: Mostrando " + DescripcionRegistro;
                             _ContenedorAplicacion.btNuevo.IsEnabled = false;
-                            _ContenedorAplicacion.btGuardar.IsEnabled = isNUcCabLin & PermisosConcedidos.Modificar;
-                            _ContenedorAplicacion.btGuardarYBuscar.IsEnabled = isNUcCabLin & PermisosConcedidos.Modificar;
-                            _ContenedorAplicacion.btEliminar.IsEnabled = isNUcCabLin & PermisosConcedidos.Eliminar;
+                            _ContenedorAplicacion.btGuardar.IsEnabled = cambioAplicado & PermisosConcedidos.Modificar;
+                            _ContenedorAplicacion.btGuardarYBuscar.IsEnabled = cambioAplicado & PermisosConcedidos.Modificar;
+                            _ContenedorAplicacion.btEliminar.IsEnabled = cambioAplicado & PermisosConcedidos.Eliminar;
                             // This overwrites the false set two lines above, so the New button
                             // ends up following the Nuevos permission while modifying.
-                            _ContenedorAplicacion.btNuevo.IsEnabled = isNUcCabLin & PermisosConcedidos.Nuevos;
+                            _ContenedorAplicacion.btNuevo.IsEnabled = cambioAplicado & PermisosConcedidos.Nuevos;
                             _ContenedorAplicacion.btActualizar.IsEnabled = true;
                             // Poner todos los controles Readonly=readonlyexistente
                             foreach (tsLayoutItem x in this.ControlesTS)
@@ -75,8 +75,7 @@ namespace zendaVex
                                     }
                                     if (valor.GetType() == typeof(ButtonEdit)) // Poner los botones de los combos que no hay
                                     {
-                                        ButtonEdit be = (ButtonEdit)valor;
-                                        foreach (ButtonInfoBase bib in be.Buttons)
+                                        foreach (ButtonInfoBase bib in ((ButtonEdit)valor).Buttons)
                                         {
                                             bib.IsEnabled = Conversions.ToBoolean(Operators.NotObject(NewLateBinding.LateGet(valor, null, "IsReadOnly", new object[] { }, null, null, null)));
                                         }
@@ -89,11 +88,10 @@ namespace zendaVex
                             }
                             foreach (tsGridControl x in (Lineas))
                             {
-                                // Despite its name, EditablePorPropiedad is true when the grid
-                                // must be read-only: only Modificable and ModificableEnExistentes
-                                // grids stay editable on existing records.
-                                var EditablePorPropiedad = !(x.PropiedadesTS.Modificable == TiposModificacion.Modificable | x.PropiedadesTS.Modificable == TiposModificacion.ModificableEnExistentes);
-                                if (EditablePorPropiedad)
+                                // Only Modificable and ModificableEnExistentes grids stay editable
+                                // on existing records.
+                                var SoloLecturaPorPropiedad = !(x.PropiedadesTS.Modificable == TiposModificacion.Modificable | x.PropiedadesTS.Modificable == TiposModificacion.ModificableEnExistentes);
+                                if (SoloLecturaPorPropiedad)
                                     x.EstableceSoloLectura();
                                 else
                                     x.ReEstableceValoresDefectoSoloLectura();
@@ -102,13 +100,13 @@ namespace zendaVex
                                     // The direct cast to MenuItem throws if the context menu holds
                                     // a separator or any other item type; that exception reaches
                                     // the outer catch and shows a message box.
-                                    var menuitemelimina = x.ContextMenu.Items.Cast<object>().Select(m => (MenuItem)m).Where(m => Operators.ConditionalCompareObjectEqual(m.Tag, "MI_ELIMINA", false));
+                                    var menuitemelimina = x.ContextMenu.Items.Cast<MenuItem>().Where(m => Operators.ConditionalCompareObjectEqual(m.Tag, "MI_ELIMINA", false));
                                     if (menuitemelimina.Count() > 0)
                                     {
                                         MenuItem mie = menuitemelimina.First();
                                         // The grid's delete menu item is enabled only when the
                                         // grid itself is editable.
-                                        mie.IsEnabled = !EditablePorPropiedad;
+                                        mie.IsEnabled = !SoloLecturaPorPropiedad;
                                     }
                                 }
                             }
@@ -118,7 +116,7 @@ namespace zendaVex
                             break;
                         case EstadosCablin.Nuevo:
                             _ContenedorAplicacion.siEstado.Content = "Operacion Actual: Añadiendo " + DescripcionRegistro;
-                            _ContenedorAplicacion.btNuevo.IsEnabled = isNUcCabLin & PermisosConcedidos.Nuevos;
+                            _ContenedorAplicacion.btNuevo.IsEnabled = cambioAplicado & PermisosConcedidos.Nuevos;
                             _ContenedorAplicacion.btGuardar.IsEnabled = true;
                             _ContenedorAplicacion.btGuardarYBuscar.IsEnabled = true;
                             _ContenedorAplicacion.btEliminar.IsEnabled = false;
@@ -162,41 +160,41 @@ namespace zendaVex
                             {
                                 // On new records, only Modificable and ModificableEnNuevos grids
                                 // stay editable.
-                                var EditablePorPropiedad = !(x.PropiedadesTS.Modificable == TiposModificacion.Modificable | x.PropiedadesTS.Modificable == TiposModificacion.ModificableEnNuevos);
-                                if (EditablePorPropiedad)
+                                var SoloLecturaPorPropiedad = !(x.PropiedadesTS.Modificable == TiposModificacion.Modificable | x.PropiedadesTS.Modificable == TiposModificacion.ModificableEnNuevos);
+                                if (SoloLecturaPorPropiedad)
                                     x.EstableceSoloLectura();
                                 else
                                     x.ReEstableceValoresDefectoSoloLectura();
                                 if (x.ContextMenu != null)
                                 {
-                                    var menuitemelimina = x.ContextMenu.Items.Cast<object>().Select(m => (MenuItem)m).Where(m => Operators.ConditionalCompareObjectEqual(m.Tag, "MI_ELIMINA", false));
+                                    var menuitemelimina = x.ContextMenu.Items.Cast<MenuItem>().Where(m => Operators.ConditionalCompareObjectEqual(m.Tag, "MI_ELIMINA", false));
                                     if (menuitemelimina.Count() > 0)
                                     {
                                         MenuItem mie = menuitemelimina.First();
-                                        mie.IsEnabled = !EditablePorPropiedad;
+                                        mie.IsEnabled = !SoloLecturaPorPropiedad;
                                     }
                                 }
                             }
                             break;
                     }
-                    isNUcCabLin = true;
+                    cambioAplicado = true;
 
 
                 }
                 else
                 {
-                    isNUcCabLin = false;
+                    cambioAplicado = false;
                 }
             }
             catch (Exception ex)
             {
                 Interaction.MsgBox(ex.Message, MsgBoxStyle.OkOnly, "en cambiarestado");
-                isNUcCabLin = false;
+                cambioAplicado = false;
 
             }
             // Returns true only when the state setup was applied without an exception; an
             // unchanged state without FuerzaCambio returns false.
-            return isNUcCabLin;
+            return cambioAplicado;
         }
 
         /// <summary>
@@ -209,7 +207,7 @@ namespace zendaVex
             {
                 switch (Estado)
                 {
-                    case var @case when @case == EstadosAplicacion.ModificandoRegistro:
+                    case EstadosAplicacion.ModificandoRegistro:
                         {
                             Contexto = ObtieneBD();
                             // Only the direct base type is checked, so a context that derives from
@@ -228,7 +226,7 @@ namespace zendaVex
                             break;
                         }
 
-                    case var case1 when case1 == EstadosAplicacion.Nuevo:
+                    case EstadosAplicacion.Nuevo:
                         {
                             // A new record keeps its unsaved context and main data; only the
                             // secondary data is reloaded.
@@ -237,7 +235,7 @@ namespace zendaVex
                             break;
                         }
 
-                    case var case2 when case2 == EstadosAplicacion.AplicacionSinIndice:
+                    case EstadosAplicacion.AplicacionSinIndice:
                         {
                             Contexto = ObtieneBD();
                             DCPrincipal(Background, false, true);
@@ -282,7 +280,7 @@ namespace zendaVex
             }
         }
 
-        public f ContenedorAplicacion { get { return (f)_ContenedorAplicacion; } }
+        public f ContenedorAplicacion { get { return _ContenedorAplicacion; } }
 
 
 
@@ -318,18 +316,16 @@ namespace zendaVex
             try
             {
                 {
-                    var withBlock = Contexto as DbContext;
                     // If Contexto is not a DbContext, the as yields null and the interface cast
                     // throws; the exception is rewrapped with the same message.
-                    ContextoOc = ((IObjectContextAdapter)withBlock).ObjectContext;
+                    ContextoOc = ((IObjectContextAdapter)(Contexto as DbContext)).ObjectContext;
                 }
 
             }
             catch (Exception ex)
             {
                 {
-                    var withBlock = ex;
-                    throw new Exception(withBlock.Message, ex);
+                    throw new Exception(ex.Message, ex);
                 }
 
             }
@@ -346,12 +342,12 @@ namespace zendaVex
                 // The print template controls are visible only when the template list has items
                 // and the user has the Impresion permission; Count is read late-bound because
                 // ItemsSource is untyped.
-                _ContenedorAplicacion.bePlantilla.IsVisible = !(!(((LookUpEditSettingsBase)_ContenedorAplicacion.cbPlantillaAImprimir).ItemsSource != null && !Operators.ConditionalCompareObjectEqual(NewLateBinding.LateGet(((LookUpEditSettingsBase)_ContenedorAplicacion.cbPlantillaAImprimir).ItemsSource, null, "Count", new object[] { }, null, null, null), 0, false)) || !PermisosConcedidos.Impresion);
-                _ContenedorAplicacion.btImprimirPlantilla.IsVisible = !(!(((LookUpEditSettingsBase)_ContenedorAplicacion.cbPlantillaAImprimir).ItemsSource != null && !Operators.ConditionalCompareObjectEqual(NewLateBinding.LateGet(((LookUpEditSettingsBase)_ContenedorAplicacion.cbPlantillaAImprimir).ItemsSource, null, "Count", new object[] { }, null, null, null), 0, false)) || !PermisosConcedidos.Impresion);
+                _ContenedorAplicacion.bePlantilla.IsVisible = !(!(_ContenedorAplicacion.cbPlantillaAImprimir.ItemsSource != null && !Operators.ConditionalCompareObjectEqual(NewLateBinding.LateGet(_ContenedorAplicacion.cbPlantillaAImprimir.ItemsSource, null, "Count", new object[] { }, null, null, null), 0, false)) || !PermisosConcedidos.Impresion);
+                _ContenedorAplicacion.btImprimirPlantilla.IsVisible = !(!(_ContenedorAplicacion.cbPlantillaAImprimir.ItemsSource != null && !Operators.ConditionalCompareObjectEqual(NewLateBinding.LateGet(_ContenedorAplicacion.cbPlantillaAImprimir.ItemsSource, null, "Count", new object[] { }, null, null, null), 0, false)) || !PermisosConcedidos.Impresion);
                 // The action controls are visible only when the action list is non-null and not
                 // empty.
-                _ContenedorAplicacion.beAcciones.IsVisible = !((((LookUpEditSettingsBase)_ContenedorAplicacion.cbAcciones).ItemsSource == null) || Operators.ConditionalCompareObjectEqual(NewLateBinding.LateGet(((LookUpEditSettingsBase)_ContenedorAplicacion.cbAcciones).ItemsSource, null, "Count", new object[] { }, null, null, null), 0, false));
-                _ContenedorAplicacion.btAcciones.IsVisible = !((((LookUpEditSettingsBase)_ContenedorAplicacion.cbAcciones).ItemsSource == null) || Operators.ConditionalCompareObjectEqual(NewLateBinding.LateGet(((LookUpEditSettingsBase)_ContenedorAplicacion.cbAcciones).ItemsSource, null, "Count", new object[] { }, null, null, null), 0, false));
+                _ContenedorAplicacion.beAcciones.IsVisible = !((_ContenedorAplicacion.cbAcciones.ItemsSource == null) || Operators.ConditionalCompareObjectEqual(NewLateBinding.LateGet(_ContenedorAplicacion.cbAcciones.ItemsSource, null, "Count", new object[] { }, null, null, null), 0, false));
+                _ContenedorAplicacion.btAcciones.IsVisible = !((_ContenedorAplicacion.cbAcciones.ItemsSource == null) || Operators.ConditionalCompareObjectEqual(NewLateBinding.LateGet(_ContenedorAplicacion.cbAcciones.ItemsSource, null, "Count", new object[] { }, null, null, null), 0, false));
             }
             catch (Exception ex)
             {
