@@ -211,7 +211,7 @@ namespace zendaVex
                                             var grid = (tsGridControl)ObjetoActual;
                                             if (grid.PropiedadesTS.CapturarEnter)
                                             {
-                                                (ObjetoActual as tsGridControl).View.MoveNextCell();
+                                                grid.View.MoveNextCell();
                                                 e.Handled = true;
                                             }
                                         }
@@ -429,7 +429,7 @@ namespace zendaVex
                     tsGridControl.EstableceFilterPopupModePredeterminados(grid);
 
                 // Navigation follows TabIndex order, not discovery order.
-                ObjetosSeleccionables = ObjetosSeleccionables.OrderBy(os => os.TabIndex).Select(os => os).ToList();
+                ObjetosSeleccionables = ObjetosSeleccionables.OrderBy(os => os.TabIndex).ToList();
 
                 //Establecemos la Conexión para las aplicaciones
                 this.Loaded += uc_Loaded;
@@ -454,8 +454,7 @@ namespace zendaVex
 
                         if (Diseño != null)
                         {
-                            var Diseños = new DiseñoRejillas();
-                            Diseños = (DiseñoRejillas)norbeno.Utilidades.deserializar(System.Text.Encoding.Unicode.GetString(Diseño), Diseños.GetType());
+                            var Diseños = (DiseñoRejillas)norbeno.Utilidades.deserializar(System.Text.Encoding.Unicode.GetString(Diseño), typeof(DiseñoRejillas));
 
                             int Contador = 0;
                             foreach (tsGridControl Grid in Lineas)
