@@ -170,8 +170,8 @@ namespace tsPDFUtilsCore_de
                     PdfRectangle pdfRectangle = ((PdfPageTreeObject)documentProcessor.Document.Pages[i]).CropBox;
                     // The cleared band runs from the crop box bottom up to one sixth of its Top
                     // value. With a CropBox of 0 to 842 the band ends at about 140.3.
-                    double terciopaginaY = pdfRectangle.Top/6;
-                    PdfRectangle rectangle = new PdfRectangle(pdfRectangle.Left, pdfRectangle.Bottom, pdfRectangle.Right, terciopaginaY);
+                    double sextoPaginaY = pdfRectangle.Top/6;
+                    PdfRectangle rectangle = new PdfRectangle(pdfRectangle.Left, pdfRectangle.Bottom, pdfRectangle.Right, sextoPaginaY);
                     PdfClearContentOptions options = new PdfClearContentOptions();
                     // Only text is cleared; images, annotations and vector graphics inside the
                     // band stay.
@@ -382,7 +382,7 @@ namespace tsPDFUtilsCore_de
                     distanciaDesdeX = coordenada;
                     break;
                 case (int)EsquinaEnum.INFERIOR_DERECHA:
-                    distanciaDesdeX = (float)tamañoPagina.GetWidth() - coordenada;
+                    distanciaDesdeX = tamañoPagina.GetWidth() - coordenada;
                     break;
                 case (int)EsquinaEnum.SUPERIOR_IZQUIERDA:
                     distanciaDesdeX = coordenada;
@@ -466,10 +466,10 @@ namespace tsPDFUtilsCore_de
                     distanciaDesdeY = coordenada;
                     break;
                 case (int)EsquinaEnum.SUPERIOR_IZQUIERDA:
-                    distanciaDesdeY = (float)tamañoPagina.GetHeight() - coordenada;
+                    distanciaDesdeY = tamañoPagina.GetHeight() - coordenada;
                     break;
                 case (int)EsquinaEnum.SUPERIOR_DERECHA:
-                    distanciaDesdeY = (float)tamañoPagina.GetHeight() - coordenada;
+                    distanciaDesdeY = tamañoPagina.GetHeight() - coordenada;
                     break;
                 case (int)EsquinaEnum.InferiorIzquierdaVisor: // coordenada, otra: viewer's y, x
                     distanciaDesdeY = rotacion == 90 ? otra : rotacion == 180 ? tamañoPagina.GetHeight() - coordenada : rotacion == 270 ? tamañoPagina.GetWidth() - otra : coordenada;
