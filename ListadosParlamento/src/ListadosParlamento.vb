@@ -165,9 +165,9 @@ Public Class ListadosParlamento
                 ' Counts whole years from three years before the FECHACUMPLIMIENTOTRIENIO year up
                 ' to Anno, never below zero, and zero with no date. Anno 2024 with a 2025 date
                 ' gives 2024 - 2022 = 2.
-                Dim vTrienios = CInt(If(p.FECHACUMPLIMIENTOTRIENIO.HasValue, Math.Max(0, CDbl(VACodigo) - (p.FECHACUMPLIMIENTOTRIENIO.Value.Year - 3)), 0))
+                Dim vAñosDesdeUltimoTrienio = CInt(If(p.FECHACUMPLIMIENTOTRIENIO.HasValue, Math.Max(0, CDbl(VACodigo) - (p.FECHACUMPLIMIENTOTRIENIO.Value.Year - 3)), 0))
 
-                Dim vNTrienioUltimo = p.TRIENIOSADMINISTRACIONA1 + p.TRIENIOSADMINISTRACIONA2 +
+                Dim vNumeroTrienios = p.TRIENIOSADMINISTRACIONA1 + p.TRIENIOSADMINISTRACIONA2 +
                                       p.TRIENIOSADMINISTRACIONC1 + p.TRIENIOSADMINISTRACIONC2 +
                                         p.TRIENIOSADMINISTRACIONE +
                                       p.TRIENIOSPARLAMENTOA1 + p.TRIENIOSPARLAMENTOA2 +
@@ -176,18 +176,18 @@ Public Class ListadosParlamento
 
                 Dim vLibresTotal = vDIAsDefaultAPri
                 Dim vDiasTotal = vDIAsDefault
-                ' Each trienio counts 3, plus vTrienios. Six trienios and vTrienios 2 give 20,
+                ' Each trienio counts 3, plus vAñosDesdeUltimoTrienio. Six trienios and vAñosDesdeUltimoTrienio 2 give 20,
                 ' which clears only the > 15 threshold, so one extra holiday day. Above 30 the
                 ' four steps add 4 days at most.
-                Dim vTotalMeses = vNTrienioUltimo * 3 + vTrienios
-                If vNTrienioUltimo > 5 Then vLibresTotal = vLibresTotal + 2
+                Dim vAñosServicio = vNumeroTrienios * 3 + vAñosDesdeUltimoTrienio
+                If vNumeroTrienios > 5 Then vLibresTotal = vLibresTotal + 2
                 ' From 8 trienios one more day is added per trienio above 7, on top of the 2
                 ' above. Nine trienios give 2 + 2 = 4 extra personal days.
-                If vNTrienioUltimo >= 8 Then vLibresTotal = vLibresTotal + (vNTrienioUltimo - 7)
-                If vTotalMeses > 15 Then vDiasTotal = vDiasTotal + 1
-                If vTotalMeses > 20 Then vDiasTotal = vDiasTotal + 1
-                If vTotalMeses > 25 Then vDiasTotal = vDiasTotal + 1
-                If vTotalMeses > 30 Then vDiasTotal = vDiasTotal + 1
+                If vNumeroTrienios >= 8 Then vLibresTotal = vLibresTotal + (vNumeroTrienios - 7)
+                If vAñosServicio > 15 Then vDiasTotal = vDiasTotal + 1
+                If vAñosServicio > 20 Then vDiasTotal = vDiasTotal + 1
+                If vAñosServicio > 25 Then vDiasTotal = vDiasTotal + 1
+                If vAñosServicio > 30 Then vDiasTotal = vDiasTotal + 1
 
                 tVac.LibreAlfabetico1 = leVacLab.Count.ToString
                 tVac.LibreAlfabetico2 = vDiasTotal.ToString
