@@ -29,17 +29,17 @@ Partial Public Class GeneraXHTMLPicadasEF
                          "Jueves",
                          "Viernes",
                          "Sabado"}
-            Dim by As Integer = ListadoPersonas.Count
-            Dim Indpe As Integer
-            Dim Fentr As Date
+            Dim TotalPersonas As Integer = ListadoPersonas.Count
+            Dim IndicePersona As Integer
+            Dim FechaInicioPedida As Date
             ' FechaInicio is overwritten for each person by the hire-date adjustment below, so the
             ' requested start is kept here and restored at the top of each iteration.
-            Fentr = FechaInicio
+            FechaInicioPedida = FechaInicio
             For Each p In ListadoPersonas.Where(Function(x) x.LISTABLEPARAELHORARIO).ToList
-                Indpe = Indpe + 1
+                IndicePersona = IndicePersona + 1
                 Dim horasextras As New List(Of bdParlamento.HORASEXTRAS)
-                If Not Background Then DXSplashScreen.SetState("Generando Listado de Picadas. " & p.APELLIDOSNOMBRE & " (" & Indpe.ToString & " de " & by.ToString & ")")
-                FechaInicio = Fentr
+                If Not Background Then DXSplashScreen.SetState("Generando Listado de Picadas. " & p.APELLIDOSNOMBRE & " (" & IndicePersona.ToString & " de " & TotalPersonas.ToString & ")")
+                FechaInicio = FechaInicioPedida
                 ' Persons who left before the start get no header, and the running totals below
                 ' are neither copied nor reset for them.
                 If p.FECHABAJA >= FechaInicio Or p.FECHABAJA Is Nothing Then
@@ -116,8 +116,8 @@ Partial Public Class GeneraXHTMLPicadasEF
                 ' Both ends are included: a range from day 1 to day 3 gives 2, and the loop visits
                 ' 0, 1 and 2. When the hire date is after FechaFin the difference is negative and
                 ' no day is processed.
-                Dim diferencIndias As Double = FechaFin.Subtract(FechaInicio).TotalDays
-                For y As Double = 0 To diferencIndias
+                Dim DiferenciaDias As Double = FechaFin.Subtract(FechaInicio).TotalDays
+                For y As Double = 0 To DiferenciaDias
                     ' The time of day is dropped so comparisons with punch dates match whole days.
                     Dim Fecha As Date = FechaInicio.AddDays(y).Date
                     Dim EsSabadoDomingo As Boolean = EsFiestaSabadoDomingo(bd, Fecha.Date)
@@ -221,10 +221,10 @@ Partial Public Class GeneraXHTMLPicadasEF
                             ' A working day without punches is explained by an attendance record
                             ' covering it; without one, the day is charged as absent.
                             If PichasNCT.Count = 0 And Not EsSabadoDomingo Then
-                                Dim ha As Boolean
-                                ha = p.ASISTENCIAS.Any(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= Fecha AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= Fecha)
+                                Dim TieneAsistencia As Boolean
+                                TieneAsistencia = p.ASISTENCIAS.Any(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= Fecha AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= Fecha)
                                 Maota = "DIA"
-                                If ha Then
+                                If TieneAsistencia Then
                                     Dim asis = p.ASISTENCIAS.Where(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= Fecha AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= Fecha).ToList
                                     LeeAsistencias(bd, asis, BloquesPlantilla, p, Fecha, horDia, False, Turno, Numpicha, Numpichatar)
                                 Else
@@ -676,13 +676,13 @@ Partial Public Class GeneraXHTMLPicadasEF
                                             Horasextragua = TimeSpan.FromMilliseconds(tsex)
                                             Horasextracom = HoraCero
                                             If Not tsex = 0 Then
-                                                Dim iaq As New bdParlamento.HORASEXTRAS
-                                                iaq.FECHAHORAINICIO = Fecha
-                                                iaq.FECHAHORAFIN = Fecha
-                                                iaq.HORASASUMAR = TimeSpan.FromMilliseconds(tsex)
-                                                iaq.FACTOR = 2
-                                                iaq.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & hs1.ToString & " a " & hs2.ToString
-                                                horasextras.Add(iaq)
+                                                Dim NuevaHoraExtra As New bdParlamento.HORASEXTRAS
+                                                NuevaHoraExtra.FECHAHORAINICIO = Fecha
+                                                NuevaHoraExtra.FECHAHORAFIN = Fecha
+                                                NuevaHoraExtra.HORASASUMAR = TimeSpan.FromMilliseconds(tsex)
+                                                NuevaHoraExtra.FACTOR = 2
+                                                NuevaHoraExtra.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & hs1.ToString & " a " & hs2.ToString
+                                                horasextras.Add(NuevaHoraExtra)
                                             End If
                                         End If
                                         ' The afternoon pair then starts at the third punch, so
@@ -802,13 +802,13 @@ Partial Public Class GeneraXHTMLPicadasEF
                                                         ' whole span counts at factor 1 in a single record.
                                                         If Horam(Numpichatar) <= HsextP1i Then
                                                             Horasextragua = Htratar
-                                                            Dim iaq As New bdParlamento.HORASEXTRAS
-                                                            iaq.FECHAHORAINICIO = Fecha
-                                                            iaq.FECHAHORAFIN = Fecha
-                                                            iaq.HORASASUMAR = Htratar
-                                                            iaq.FACTOR = 1
-                                                            iaq.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & Horam(Numpichat).ToString & " a " & Horam(Numpichatar).ToString
-                                                            horasextras.Add(iaq)
+                                                            Dim NuevaHoraExtra As New bdParlamento.HORASEXTRAS
+                                                            NuevaHoraExtra.FECHAHORAINICIO = Fecha
+                                                            NuevaHoraExtra.FECHAHORAFIN = Fecha
+                                                            NuevaHoraExtra.HORASASUMAR = Htratar
+                                                            NuevaHoraExtra.FACTOR = 1
+                                                            NuevaHoraExtra.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & Horam(Numpichat).ToString & " a " & Horam(Numpichatar).ToString
+                                                            horasextras.Add(NuevaHoraExtra)
                                                         Else
                                                             ' Time before the possible afternoon start is
                                                             ' doubled, and each band adds its overlap times its
@@ -825,32 +825,32 @@ Partial Public Class GeneraXHTMLPicadasEF
                                                             ' so a record is written only for a portion that
                                                             ' counts.
                                                             If tram1i Then
-                                                                Dim isq As New bdParlamento.HORASEXTRAS
-                                                                isq.FECHAHORAINICIO = Fecha
-                                                                isq.FECHAHORAFIN = Fecha
-                                                                isq.HORASASUMAR = TimeSpan.FromMilliseconds(tram1i)
-                                                                isq.FACTOR = 2
-                                                                isq.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & Horam(Numpichat).ToString & " a " & horDia.POSIBLEINICIOTARDE.ToString
-                                                                horasextras.Add(isq)
+                                                                Dim NuevaHoraExtra As New bdParlamento.HORASEXTRAS
+                                                                NuevaHoraExtra.FECHAHORAINICIO = Fecha
+                                                                NuevaHoraExtra.FECHAHORAFIN = Fecha
+                                                                NuevaHoraExtra.HORASASUMAR = TimeSpan.FromMilliseconds(tram1i)
+                                                                NuevaHoraExtra.FACTOR = 2
+                                                                NuevaHoraExtra.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & Horam(Numpichat).ToString & " a " & horDia.POSIBLEINICIOTARDE.ToString
+                                                                horasextras.Add(NuevaHoraExtra)
                                                             End If
 
                                                             If tram1f Then
-                                                                Dim isq As New bdParlamento.HORASEXTRAS
-                                                                isq.FECHAHORAINICIO = Fecha
-                                                                isq.FECHAHORAFIN = Fecha
-                                                                isq.HORASASUMAR = TimeSpan.FromMilliseconds(tram1f)
-                                                                isq.FACTOR = HsextP1fa
-                                                                isq.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & HsextP1i.ToString & " al " & TimeSpan.FromMilliseconds(Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP1f.Value.TotalMilliseconds))).ToString & " Factor x " & HsextP1fa.ToString
-                                                                horasextras.Add(isq)
+                                                                Dim NuevaHoraExtra As New bdParlamento.HORASEXTRAS
+                                                                NuevaHoraExtra.FECHAHORAINICIO = Fecha
+                                                                NuevaHoraExtra.FECHAHORAFIN = Fecha
+                                                                NuevaHoraExtra.HORASASUMAR = TimeSpan.FromMilliseconds(tram1f)
+                                                                NuevaHoraExtra.FACTOR = HsextP1fa
+                                                                NuevaHoraExtra.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & HsextP1i.ToString & " al " & TimeSpan.FromMilliseconds(Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP1f.Value.TotalMilliseconds))).ToString & " Factor x " & HsextP1fa.ToString
+                                                                horasextras.Add(NuevaHoraExtra)
                                                             End If
                                                             If tram2f Then
-                                                                Dim isq As New bdParlamento.HORASEXTRAS
-                                                                isq.FECHAHORAINICIO = Fecha
-                                                                isq.FECHAHORAFIN = Fecha
-                                                                isq.HORASASUMAR = TimeSpan.FromMilliseconds(tram2f)
-                                                                isq.FACTOR = HsextP2fa
-                                                                isq.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & HsextP2i.ToString & " al " & TimeSpan.FromMilliseconds(Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP2f.Value.TotalMilliseconds))).ToString & " Factor x " & HsextP2fa.ToString
-                                                                horasextras.Add(isq)
+                                                                Dim NuevaHoraExtra As New bdParlamento.HORASEXTRAS
+                                                                NuevaHoraExtra.FECHAHORAINICIO = Fecha
+                                                                NuevaHoraExtra.FECHAHORAFIN = Fecha
+                                                                NuevaHoraExtra.HORASASUMAR = TimeSpan.FromMilliseconds(tram2f)
+                                                                NuevaHoraExtra.FACTOR = HsextP2fa
+                                                                NuevaHoraExtra.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & HsextP2i.ToString & " al " & TimeSpan.FromMilliseconds(Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP2f.Value.TotalMilliseconds))).ToString & " Factor x " & HsextP2fa.ToString
+                                                                horasextras.Add(NuevaHoraExtra)
                                                             End If
                                                         End If
                                                     Else
@@ -870,22 +870,22 @@ Partial Public Class GeneraXHTMLPicadasEF
                                                         End If
 
                                                         If tram1f Then
-                                                            Dim isq As New bdParlamento.HORASEXTRAS
-                                                            isq.FECHAHORAINICIO = Fecha
-                                                            isq.FECHAHORAFIN = Fecha
-                                                            isq.HORASASUMAR = TimeSpan.FromMilliseconds(tram1f)
-                                                            isq.FACTOR = HsextP1fa
-                                                            isq.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & Horam(Numpichat).ToString & " al " & TimeSpan.FromMilliseconds(Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP1f.Value.TotalMilliseconds))).ToString & " Factor x " & HsextP1fa.ToString
-                                                            horasextras.Add(isq)
+                                                            Dim NuevaHoraExtra As New bdParlamento.HORASEXTRAS
+                                                            NuevaHoraExtra.FECHAHORAINICIO = Fecha
+                                                            NuevaHoraExtra.FECHAHORAFIN = Fecha
+                                                            NuevaHoraExtra.HORASASUMAR = TimeSpan.FromMilliseconds(tram1f)
+                                                            NuevaHoraExtra.FACTOR = HsextP1fa
+                                                            NuevaHoraExtra.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & Horam(Numpichat).ToString & " al " & TimeSpan.FromMilliseconds(Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP1f.Value.TotalMilliseconds))).ToString & " Factor x " & HsextP1fa.ToString
+                                                            horasextras.Add(NuevaHoraExtra)
                                                         End If
                                                         If tram2f Then
-                                                            Dim isq As New bdParlamento.HORASEXTRAS
-                                                            isq.FECHAHORAINICIO = Fecha
-                                                            isq.FECHAHORAFIN = Fecha
-                                                            isq.HORASASUMAR = TimeSpan.FromMilliseconds(tram2f)
-                                                            isq.FACTOR = HsextP2fa
-                                                            isq.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & HsextP2i.ToString & " al " & TimeSpan.FromMilliseconds(Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP2f.Value.TotalMilliseconds))).ToString & " Factor x " & HsextP2fa.ToString
-                                                            horasextras.Add(isq)
+                                                            Dim NuevaHoraExtra As New bdParlamento.HORASEXTRAS
+                                                            NuevaHoraExtra.FECHAHORAINICIO = Fecha
+                                                            NuevaHoraExtra.FECHAHORAFIN = Fecha
+                                                            NuevaHoraExtra.HORASASUMAR = TimeSpan.FromMilliseconds(tram2f)
+                                                            NuevaHoraExtra.FACTOR = HsextP2fa
+                                                            NuevaHoraExtra.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & HsextP2i.ToString & " al " & TimeSpan.FromMilliseconds(Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP2f.Value.TotalMilliseconds))).ToString & " Factor x " & HsextP2fa.ToString
+                                                            horasextras.Add(NuevaHoraExtra)
                                                         End If
                                                     End If
                                                     ' With fewer than six punches the overtime span is
@@ -918,13 +918,13 @@ Partial Public Class GeneraXHTMLPicadasEF
                                                     Horasextragua = TimeSpan.FromMilliseconds(tsex)
                                                     Horasextracom = HoraCero
                                                     If Not tsex = 0 Then
-                                                        Dim iaq As New bdParlamento.HORASEXTRAS
-                                                        iaq.FECHAHORAINICIO = Fecha
-                                                        iaq.FECHAHORAFIN = Fecha
-                                                        iaq.HORASASUMAR = TimeSpan.FromMilliseconds(tsex)
-                                                        iaq.FACTOR = 2
-                                                        iaq.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & hs1.ToString & " a " & hs2.ToString
-                                                        horasextras.Add(iaq)
+                                                        Dim NuevaHoraExtra As New bdParlamento.HORASEXTRAS
+                                                        NuevaHoraExtra.FECHAHORAINICIO = Fecha
+                                                        NuevaHoraExtra.FECHAHORAFIN = Fecha
+                                                        NuevaHoraExtra.HORASASUMAR = TimeSpan.FromMilliseconds(tsex)
+                                                        NuevaHoraExtra.FACTOR = 2
+                                                        NuevaHoraExtra.DESCRIPCION = "SERVICIOS EXTRAORDINARIOS de " & hs1.ToString & " a " & hs2.ToString
+                                                        horasextras.Add(NuevaHoraExtra)
                                                     End If
                                                 End If
                                                 Htratar = HoraCero
@@ -1003,10 +1003,10 @@ Partial Public Class GeneraXHTMLPicadasEF
                                 ' Compensation records are read after the punches; ForzarLeer
                                 ' tells LeeAsistencias the day had punches.
                                 If Ho = True Then
-                                    Dim aaa = p.ASISTENCIAS.Where(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= Fecha AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= Fecha AndAlso x.COMPENSACIONESYDESCUENTOS).ToList
+                                    Dim Compensaciones = p.ASISTENCIAS.Where(Function(x) x.FECHAOCURRENCIA.HasValue AndAlso x.FECHAOCURRENCIA.Value.Date <= Fecha AndAlso If(x.FECHAOCURRENCIAFIN, x.FECHAOCURRENCIA).Value.Date >= Fecha AndAlso x.COMPENSACIONESYDESCUENTOS).ToList
                                     Dim ForzarLeer = False
                                     If PichasNCT.Count > 0 Then ForzarLeer = True
-                                    LeeAsistencias(bd, aaa, BloquesPlantilla, p, Fecha, horDia, ForzarLeer, Turno, Numpicha, Numpichatar)
+                                    LeeAsistencias(bd, Compensaciones, BloquesPlantilla, p, Fecha, horDia, ForzarLeer, Turno, Numpicha, Numpichatar)
                                     Htra = HoraCero
                                     Inci = ""
                                 End If
@@ -1015,11 +1015,11 @@ Partial Public Class GeneraXHTMLPicadasEF
                     End If
                 Next
                 Datostot(BloquesPlantilla, Horario)
-                Dim hmes As Boolean
+                Dim ExisteHorasMes As Boolean
                 ' FechaInicio here is the start adjusted for this person, so the check matches
                 ' only a HORASMES row for exactly that period.
-                hmes = p.HORASMES.Any(Function(x) x.FECHAINICIO.Date = FechaInicio.Date And x.FECHAFIN.Value.Date = FechaFin.Date)
-                If hmes And ActualizoMes Then
+                ExisteHorasMes = p.HORASMES.Any(Function(x) x.FECHAINICIO.Date = FechaInicio.Date And x.FECHAFIN.Value.Date = FechaFin.Date)
+                If ExisteHorasMes And ActualizoMes Then
                     ' Nothing is saved by this call when this throws, because SaveChanges runs
                     ' after the loop. Entities already added for earlier persons stay attached to
                     ' the context passed in.
@@ -1044,14 +1044,14 @@ Partial Public Class GeneraXHTMLPicadasEF
                     paraActualizar.SALDOHORASRECUPERABLES = Horainasist
                     'Procedemos a salvar el superavit para el mes siguiente
                     If Horario.APLICAFACTPERSONHAB Then
-                        Dim iaq As New bdParlamento.HORASEXTRAS
-                        iaq.FECHAHORAINICIO = FechaFin.AddDays(1)
-                        iaq.FECHAHORAFIN = FechaFin.AddDays(1)
-                        iaq.HORASASUMAR = Saldoa + Horabonguat + Horabont
+                        Dim NuevaHoraExtra As New bdParlamento.HORASEXTRAS
+                        NuevaHoraExtra.FECHAHORAINICIO = FechaFin.AddDays(1)
+                        NuevaHoraExtra.FECHAHORAFIN = FechaFin.AddDays(1)
+                        NuevaHoraExtra.HORASASUMAR = Saldoa + Horabonguat + Horabont
                         paraActualizar.SALDOJORNADAHABITUAL = Saldoa + Horabonguat + Horabont
-                        iaq.FACTOR = 1
-                        iaq.DESCRIPCION = "Superávit mes de " & FechaFin.MesCastellano
-                        horasextras.Add(iaq)
+                        NuevaHoraExtra.FACTOR = 1
+                        NuevaHoraExtra.DESCRIPCION = "Superávit mes de " & FechaFin.MesCastellano
+                        horasextras.Add(NuevaHoraExtra)
                     End If
                     ' horasextras is created for each person, so every extra-time record of this
                     ' person is attached here. Without ActualizoMes these records are discarded.
