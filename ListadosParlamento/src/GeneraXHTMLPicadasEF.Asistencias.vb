@@ -79,7 +79,6 @@ Partial Public Class GeneraXHTMLPicadasEF
     End Sub
     Private Sub Datoshor(BloquesPlantilla As List(Of BloquesXHTML), Nif As String, Fecha As Date)
         Try
-            Dim S As TimeSpan = TimeSpan.Parse("00:00:00")
             Dim miparametro As ParametroXHTML
             Dim parametro As String = ""
             Dim ListaParametros As List(Of ParametroXHTML) = New List(Of ParametroXHTML)
@@ -100,17 +99,17 @@ Partial Public Class GeneraXHTMLPicadasEF
 
             miparametro = New ParametroXHTML
             parametro = HOR.Hours.ToString.PadLeft(2, "0") & ":" & HOR.Minutes.ToString.PadLeft(2, "0")
-            If HOR < S Then parametro = "-" & HOR.Hours.ToString.PadLeft(2, "0") & ":" & HOR.Minutes.ToString.PadLeft(2, "0")
+            If HOR < HoraCero Then parametro = "-" & HOR.Hours.ToString.PadLeft(2, "0") & ":" & HOR.Minutes.ToString.PadLeft(2, "0")
             ' A zero value is left blank in the row, not shown as 00:00.
-            If HOR = S Then parametro = ""
+            If HOR = HoraCero Then parametro = ""
             miparametro.Codigo = "$002"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
 
             miparametro = New ParametroXHTML
             parametro = Hora.Hours.ToString.PadLeft(2, "0") & ":" & Hora.Minutes.ToString.PadLeft(2, "0")
-            If Hora < S Then parametro = "-" & Hora.Hours.ToString.PadLeft(2, "0") & ":" & Hora.Minutes.ToString.PadLeft(2, "0")
-            If Hora = S Then parametro = ""
+            If Hora < HoraCero Then parametro = "-" & Hora.Hours.ToString.PadLeft(2, "0") & ":" & Hora.Minutes.ToString.PadLeft(2, "0")
+            If Hora = HoraCero Then parametro = ""
             miparametro.Codigo = "$003"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
@@ -124,38 +123,38 @@ Partial Public Class GeneraXHTMLPicadasEF
 
             miparametro = New ParametroXHTML
             parametro = Horatra.Hours.ToString.PadLeft(2, "0") & ":" & Horatra.Minutes.ToString.PadLeft(2, "0")
-            If Horatra < S Then parametro = "-" & Horatra.Hours.ToString.PadLeft(2, "0") & ":" & Horatra.Minutes.ToString.PadLeft(2, "0")
-            If Horatra = S Then parametro = ""
+            If Horatra < HoraCero Then parametro = "-" & Horatra.Hours.ToString.PadLeft(2, "0") & ":" & Horatra.Minutes.ToString.PadLeft(2, "0")
+            If Horatra = HoraCero Then parametro = ""
             miparametro.Codigo = "$005"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
 
             miparametro = New ParametroXHTML
             parametro = Htra.Hours.ToString.PadLeft(2, "0") & ":" & Htra.Minutes.ToString.PadLeft(2, "0")
-            If Htra < S Then parametro = "-" & Math.Abs(Htra.Hours).ToString.PadLeft(2, "0") & ":" & Math.Abs(Htra.Minutes).ToString.PadLeft(2, "0")
-            If Htra = S Then parametro = ""
+            If Htra < HoraCero Then parametro = "-" & Math.Abs(Htra.Hours).ToString.PadLeft(2, "0") & ":" & Math.Abs(Htra.Minutes).ToString.PadLeft(2, "0")
+            If Htra = HoraCero Then parametro = ""
             miparametro.Codigo = "$006"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
 
             miparametro = New ParametroXHTML
             parametro = Horabon.Hours.ToString.PadLeft(2, "0") & ":" & Horabon.Minutes.ToString.PadLeft(2, "0")
-            If Horabon = S Then parametro = ""
+            If Horabon = HoraCero Then parametro = ""
             miparametro.Codigo = "$007"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
 
             miparametro = New ParametroXHTML
             parametro = Horabongua.Hours.ToString.PadLeft(2, "0") & ":" & Horabongua.Minutes.ToString.PadLeft(2, "0")
-            If Horabongua = S Then parametro = ""
+            If Horabongua = HoraCero Then parametro = ""
             miparametro.Codigo = "$008"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
 
             miparametro = New ParametroXHTML
             parametro = Horainasis.Hours.ToString.PadLeft(2, "0") & ":" & Horainasis.Minutes.ToString.PadLeft(2, "0")
-            If Horainasis < S Then parametro = "-" & Math.Abs(Horainasis.Hours).ToString.PadLeft(2, "0") & ":" & Math.Abs(Horainasis.Minutes).ToString.PadLeft(2, "0")
-            If Horainasis = S Then parametro = ""
+            If Horainasis < HoraCero Then parametro = "-" & Math.Abs(Horainasis.Hours).ToString.PadLeft(2, "0") & ":" & Math.Abs(Horainasis.Minutes).ToString.PadLeft(2, "0")
+            If Horainasis = HoraCero Then parametro = ""
             miparametro.Codigo = "$014"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
@@ -164,25 +163,25 @@ Partial Public Class GeneraXHTMLPicadasEF
             miparametro.Codigo = "$101"
             miparametro.Valor = ""
             ' Any bonus hours mark this cell verde.
-            If Horabon > S Then miparametro.Valor = "verde"
+            If Horabon > HoraCero Then miparametro.Valor = "verde"
             ListaParametros.Add(miparametro)
 
             miparametro = New ParametroXHTML
             miparametro.Codigo = "$102"
             miparametro.Valor = ""
-            If Horabongua > S Then miparametro.Valor = "verde"
+            If Horabongua > HoraCero Then miparametro.Valor = "verde"
             ListaParametros.Add(miparametro)
 
             miparametro = New ParametroXHTML
             parametro = Dif.Hours.ToString.PadLeft(2, "0") & ":" & Dif.Minutes.ToString.PadLeft(2, "0")
-            If (Dif < S) Then
+            If (Dif < HoraCero) Then
                 ' A negative TimeSpan has negative Hours and Minutes, so the ticks are negated
                 ' before formatting. For example, -01:30 gives Hours -1 and Minutes -30, and it is
                 ' printed as "-01:30".
-                Dim TabsOL = New TimeSpan(Dif.Ticks * -1)
-                parametro = "-" & TabsOL.Hours.ToString.PadLeft(2, "0") & ":" & TabsOL.Minutes.ToString.PadLeft(2, "0")
+                Dim DifAbsoluta = New TimeSpan(Dif.Ticks * -1)
+                parametro = "-" & DifAbsoluta.Hours.ToString.PadLeft(2, "0") & ":" & DifAbsoluta.Minutes.ToString.PadLeft(2, "0")
             End If
-            If Dif = S Then parametro = ""
+            If Dif = HoraCero Then parametro = ""
             miparametro.Codigo = "$009"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
@@ -190,14 +189,14 @@ Partial Public Class GeneraXHTMLPicadasEF
             miparametro = New ParametroXHTML
             ' This value is always shown with a leading minus over its absolute value.
             parametro = "-" & Math.Abs(Horainc.Hours).ToString.PadLeft(2, "0") & ":" & Math.Abs(Horainc.Minutes).ToString.PadLeft(2, "0")
-            If Horainc = S Then parametro = ""
+            If Horainc = HoraCero Then parametro = ""
             miparametro.Codigo = "$010"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
 
             miparametro = New ParametroXHTML
             parametro = Htratar.Hours.ToString.PadLeft(2, "0") & ":" & Htratar.Minutes.ToString.PadLeft(2, "0")
-            If Htratar = S Then parametro = ""
+            If Htratar = HoraCero Then parametro = ""
             miparametro.Codigo = "$011"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
@@ -209,7 +208,7 @@ Partial Public Class GeneraXHTMLPicadasEF
 
             miparametro = New ParametroXHTML
             parametro = Horascurso.Hours.ToString.PadLeft(2, "0") & ":" & Horascurso.Minutes.ToString.PadLeft(2, "0")
-            If Horascurso = S Then parametro = ""
+            If Horascurso = HoraCero Then parametro = ""
             miparametro.Codigo = "$013"
             miparametro.Valor = parametro
             ListaParametros.Add(miparametro)
@@ -218,7 +217,7 @@ Partial Public Class GeneraXHTMLPicadasEF
             miparametro.Codigo = "$100"
             miparametro.Valor = ""
             ' Any bonus hours also mark the row rojo. Absence can set rojo again further down.
-            If Horabon > S Then miparametro.Valor = "rojo"
+            If Horabon > HoraCero Then miparametro.Valor = "rojo"
             ListaParametros.Add(miparametro)
 
             ' Trim below would fail on Nothing. This also leaves the Inci field as "" for later
@@ -228,11 +227,11 @@ Partial Public Class GeneraXHTMLPicadasEF
             ' example, Horatra 07:00 and Htra 00:00 give Dif -07:00. Unless the afternoon has
             ' hours or the incident is one of the two excused ones, the incident text is replaced
             ' and the row is marked rojo.
-            If -Horatra = Dif And Horatra <> S And Htratar = S And Inci.Trim <> "AUSENCIA POR ACUMULACIÓN HORARIA" And Inci.Trim <> "HORAS RECUPERABLES INASISTENCIA" Then
+            If -Horatra = Dif And Horatra <> HoraCero And Htratar = HoraCero And Inci.Trim <> "AUSENCIA POR ACUMULACIÓN HORARIA" And Inci.Trim <> "HORAS RECUPERABLES INASISTENCIA" Then
                 ' First cannot fail here because $004 and $100 are always added above.
                 miparametro = ListaParametros.Where(Function(x As ParametroXHTML) x.Codigo = "$004").First
                 miparametro.Valor = "AUSENTE"
-                If Hora <> S Then miparametro.Valor = "FALTA PICADAS"
+                If Hora <> HoraCero Then miparametro.Valor = "FALTA PICADAS"
                 miparametro = ListaParametros.Where(Function(x As ParametroXHTML) x.Codigo = "$100").First
                 miparametro.Valor = "rojo"
 

@@ -123,7 +123,6 @@ Partial Public Class GeneraXHTMLPicadasEF
             If Pila <> "" Then Cuerpo &= vbCrLf & "StackTrace: " & Pila
             ' First throws if no account has this code, so no mail is queued.
             Dim cuenta = bd.CUENTASCORREO.Where(Function(c) c.CODIGO = "JALBEREN").First
-            Dim Adjuntos() As Byte = Nothing
             GeneraRegistroCorreo(bd, "Mensaje Automático. Error en " & Rutina, Cuerpo, cuenta, "avisos@soporte.example")
         Catch ex2 As Exception
             Throw ex2
