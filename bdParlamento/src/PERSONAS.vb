@@ -30,8 +30,7 @@ Partial Public Class PERSONAS
             Try
                 Using raiz As New DirectoryEntry(ConfigurationManager.AppSettings("LDAP.Servidor"))
                     Using buscador As New DirectorySearcher(raiz, "(employeeID=" & NIF & ")", {"mail"})
-                        Dim r = buscador.FindOne()
-                        Return r.Properties("mail")(0).ToString()
+                        Return buscador.FindOne().Properties("mail")(0).ToString()
                     End Using
                 End Using
             Catch ex As Exception

@@ -91,8 +91,7 @@ Public Class Utilidades
     ''' </summary>
     Public Shared Function ConectaServidorSftp(ByVal bd As parlamentoEntities) As SftpClient
         Dim v = Function(c As String) bd.ENUMERACIONES.First(Function(x) x.CODIGO = c).VALORALFABETICO1
-        Dim cliente As New SftpClient(v("CONF.SFTP-SERVIDOR"), CInt(v("CONF.SFTP-PUERTO")), v("CONF.SFTP-USUARIO"), v("CONF.SFTP-CONTRASENNA"))
-        Return cliente
+        Return New SftpClient(v("CONF.SFTP-SERVIDOR"), CInt(v("CONF.SFTP-PUERTO")), v("CONF.SFTP-USUARIO"), v("CONF.SFTP-CONTRASENNA"))
     End Function
 
 End Class
