@@ -18,7 +18,7 @@ Public Class PuestoDeTrabajo
     Public Sub New()
         idPuesto = 0
         idTipoPuesto = 0
-        FechaFin = New DateTime
+        FechaInicio = New DateTime
         FechaFin = New DateTime
         diasPuesto = 0
         diasPuestoSS = 0

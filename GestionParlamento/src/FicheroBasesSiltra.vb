@@ -201,7 +201,7 @@ Public Module FicheroBasesSiltra
                                 If c.TIPOSTRAMOS.CODIGO = "601" And InCubChoqueTotal Then
                                     d.Codigo = "611"
                                 End If
-                                d.Valor = Convert.ToDouble(c.IMPORTE) * CDbl(100.ToString)
+                                d.Valor = Convert.ToDouble(c.IMPORTE) * 100
                                 Select Case c.TIPOSTRAMOS.TIPOFICHEROXML.DESCRIPCION
                                     Case "C"
                                         d.TipoDato = siltra.TipoDato.C
@@ -220,7 +220,7 @@ Public Module FicheroBasesSiltra
                                 ' wins, even over the whole number set for H. An
                                 ' IMPORTEEMPRESA of 80.25 gives 8025.
                                 If c.TIPOSTRAMOS.SEMANDAIMPORTEEMPRESA Then
-                                    d.Valor = Convert.ToDouble(c.IMPORTEEMPRESA) * CDbl(100.ToString)
+                                    d.Valor = Convert.ToDouble(c.IMPORTEEMPRESA) * 100
                                 End If
                                 lstDatos.Add(d)
                             End If

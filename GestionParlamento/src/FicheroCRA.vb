@@ -326,7 +326,7 @@ Public Module FicheroCRA
                         ' Amounts are prorated over the days actually payable, excluding
                         ' unpaid leave and strike days. Example: 31 over 30 days with 3
                         ' unpaid days gives 31 / 30 * 27 = 27.90.
-                        DatosFichero.ImporteTramoCra = CType(Math.Round(CDbl(inf.NOMINATRABAJADORPAGOESPECIE.Where(Function(x) x.DESCRIPCION = "PRESTAMO").Sum(Function(x) x.IMPORTE) / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero), Double)
+                        DatosFichero.ImporteTramoCra = Math.Round(CDbl(inf.NOMINATRABAJADORPAGOESPECIE.Where(Function(x) x.DESCRIPCION = "PRESTAMO").Sum(Function(x) x.IMPORTE) / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero)
                         If inf.PERSONAS.NIF = "00000001R" And inf.NOMINAS.AÑO = 2020 And inf.NOMINAS.MES = 12 Then
                             DatosFichero.ImporteTramoCra = 2.06
                         End If
@@ -348,7 +348,7 @@ Public Module FicheroCRA
                     If Antiguo Then
                         DatosFichero.ImporteTramoCra = CType(inf.NOMINATRABAJADORPAGOESPECIE.Where(Function(x) x.DESCRIPCION <> "PRESTAMO").Sum(Function(x) x.IMPORTE), Double)
                     Else
-                        DatosFichero.ImporteTramoCra = CType(Math.Round(CDbl(inf.NOMINATRABAJADORPAGOESPECIE.Where(Function(x) x.DESCRIPCION <> "PRESTAMO").Sum(Function(x) x.IMPORTE) / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero), Double)
+                        DatosFichero.ImporteTramoCra = Math.Round(CDbl(inf.NOMINATRABAJADORPAGOESPECIE.Where(Function(x) x.DESCRIPCION <> "PRESTAMO").Sum(Function(x) x.IMPORTE) / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero)
                         If inf.PERSONAS.NIF = "00000001R" And inf.NOMINAS.AÑO = 2020 And inf.NOMINAS.MES = 12 Then
                             DatosFichero.ImporteTramoCra = 29.14
                         End If
@@ -390,7 +390,7 @@ Public Module FicheroCRA
                     If Antiguo Then
                         DatosFichero.ImporteTramoCra = inf.PRORRATAPAGAEXTRA
                     Else
-                        DatosFichero.ImporteTramoCra = CType(Math.Round(CDbl(inf.PRORRATAPAGAEXTRA / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero), Double)
+                        DatosFichero.ImporteTramoCra = Math.Round(CDbl(inf.PRORRATAPAGAEXTRA / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero)
                         If inf.PERSONAS.NIF = "00000001R" And inf.NOMINAS.AÑO = 2020 And inf.NOMINAS.MES = 12 Then
                             DatosFichero.ImporteTramoCra = 390.02
                         End If
@@ -411,7 +411,7 @@ Public Module FicheroCRA
                     If Antiguo Then
                         DatosFichero.ImporteTramoCra = inf.PRORRATAPRODUCTIVIDAD
                     Else
-                        DatosFichero.ImporteTramoCra = CType(Math.Round(CDbl(inf.PRORRATAPRODUCTIVIDAD / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero), Double)
+                        DatosFichero.ImporteTramoCra = Math.Round(CDbl(inf.PRORRATAPRODUCTIVIDAD / TotalDias * (TotalDias - inf.DIASPERMISOSSINRETRIBUIR - CREDiasDeHuelga)), 2, MidpointRounding.AwayFromZero)
                         If inf.PERSONAS.NIF = "00000001R" And inf.NOMINAS.AÑO = 2020 And inf.NOMINAS.MES = 12 Then
                             DatosFichero.ImporteTramoCra = 134.07
                         End If

@@ -170,8 +170,8 @@ Partial Public Class Informes
 
             ' Quinquenios and sexenios are appended to whatever Trienios already holds, even when
             ' no trienio text was written.
-            If CBool(personas.QUINQUENIO) Then Trienios.Value = Trienios.Value & " QUINQUENIOS: " & personas.NUMEROQUINQUENIO
-            If CBool(personas.SEXENIOS) Then Trienios.Value = Trienios.Value & " SEXENIOS: " & personas.NUMEROSEXENIO
+            If personas.QUINQUENIO Then Trienios.Value = Trienios.Value & " QUINQUENIOS: " & personas.NUMEROQUINQUENIO
+            If personas.SEXENIOS Then Trienios.Value = Trienios.Value & " SEXENIOS: " & personas.NUMEROSEXENIO
 
             ' Only the first line with this exact description is used. Without such a line, the
             ' three Cot1 parameters keep their template values. IMPORTE fills the base and

@@ -107,10 +107,9 @@ Partial Public Class Informes
                                         .Trienios = "TRIENIOS: " + Trienios
                                     End If
                                     ' Quinquennia and sexennia are appended whether or not
-                                    ' triennia were written. CType to Boolean treats any non-zero
-                                    ' flag as set.
-                                    If CType(C.PERSONAS.QUINQUENIO, Boolean) Then .Trienios = .Trienios + " QUINQUENIOS: " + CStr(C.PERSONAS.NUMEROQUINQUENIO)
-                                    If CType(C.PERSONAS.SEXENIOS, Boolean) Then .Trienios = .Trienios + " SEXENIOS: " + CStr(C.PERSONAS.NUMEROSEXENIO)
+                                    ' triennia were written.
+                                    If C.PERSONAS.QUINQUENIO Then .Trienios = .Trienios + " QUINQUENIOS: " + CStr(C.PERSONAS.NUMEROQUINQUENIO)
+                                    If C.PERSONAS.SEXENIOS Then .Trienios = .Trienios + " SEXENIOS: " + CStr(C.PERSONAS.NUMEROSEXENIO)
                                     Dim NumIrpf As Integer = 0
                                     ' Lists each distinct non-zero IRPF percentage among the
                                     ' lines, in ascending order. For example, lines at 15 and 19

@@ -297,8 +297,7 @@ Partial Public Class Informes
                                 ' period bound makes the comparison Nothing, which If treats as
                                 ' False.
                                 If fcumt >= n.NOMINAS.FECHAINICIO And fcumt <= n.NOMINAS.FECHAFIN Then
-                                    Dim val1 As Double = 0
-                                    anyos = Math.Max(val1, n.NOMINAS.FECHAFIN.Value.Subtract(fcumt.Value).TotalDays() + 1)
+                                    anyos = Math.Max(0, n.NOMINAS.FECHAFIN.Value.Subtract(fcumt.Value).TotalDays() + 1)
                                     If anyos = 0 Then
                                         anyos = n.NOMINAS.FECHAFIN.Value.Subtract(n.NOMINAS.FECHAINICIO.Value).TotalDays() + 1
                                     End If

@@ -62,13 +62,13 @@ Partial Public Class Informes
                                                                                    x.NOMINAS.IDTIPO = idTipoNominaNormal And
                                                                                    x.NOMINAS.AÑO = 2018
                                                                                    Order By x.PERSONAS.APELLIDOS).GroupBy(Function(x) x.IDPERSONA).ToList
-            Dim daba As List(Of ENUMERACIONES) = (From n In dcn.ENUMERACIONES Select n).ToList
-            Dim pagasExtraAltoCargoMarzo = daba.Where(Function(n) n.CODIGO = "NOM.TMXSS").First.VALORNUMERICO1
-            Dim pagasMensualidadesSuprimidasMarzo = daba.Where(Function(n) n.CODIGO = "NOM.TMISS").First.VALORNUMERICO1
-            Dim porcentajeCSSU = daba.Where(Function(n) n.CODIGO = "NOM.CSSU").First.VALORNUMERICO1
-            Dim porcentajeCDSU = daba.Where(Function(n) n.CODIGO = "NOM.CDSU").First.VALORNUMERICO1
-            Dim porcentajeCFPR = daba.Where(Function(n) n.CODIGO = "NOM.CFPR").First.VALORNUMERICO1
-            Dim porcentajeRTRP = daba.Where(Function(n) n.CODIGO = "NOM.PTRP").First.VALORNUMERICO1
+            Dim listaEnumeraciones As List(Of ENUMERACIONES) = (From n In dcn.ENUMERACIONES Select n).ToList
+            Dim pagasExtraAltoCargoMarzo = listaEnumeraciones.Where(Function(n) n.CODIGO = "NOM.TMXSS").First.VALORNUMERICO1
+            Dim pagasMensualidadesSuprimidasMarzo = listaEnumeraciones.Where(Function(n) n.CODIGO = "NOM.TMISS").First.VALORNUMERICO1
+            Dim porcentajeCSSU = listaEnumeraciones.Where(Function(n) n.CODIGO = "NOM.CSSU").First.VALORNUMERICO1
+            Dim porcentajeCDSU = listaEnumeraciones.Where(Function(n) n.CODIGO = "NOM.CDSU").First.VALORNUMERICO1
+            Dim porcentajeCFPR = listaEnumeraciones.Where(Function(n) n.CODIGO = "NOM.CFPR").First.VALORNUMERICO1
+            Dim porcentajeRTRP = listaEnumeraciones.Where(Function(n) n.CODIGO = "NOM.PTRP").First.VALORNUMERICO1
 
             ' These are fixed amounts per trienio. The B and D amounts price the administration
             ' trienio extra, and the sueldoParlamento amounts price the parliament trienio extra.
@@ -202,7 +202,7 @@ Partial Public Class Informes
                             If linea.IDPUESTOTRABAJO <> 0 Then
                                 idGrupo = dcn.PUESTOSTRABAJO.First(Function(x) x.IDPUESTOSTRABAJO = linea.IDPUESTOTRABAJO).IDGRUPOFUNCIONARIO
                             End If
-                            Dim grupo As String = daba.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
+                            Dim grupo As String = listaEnumeraciones.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
                             ' The position type's amount, scaled as here, is kept only for groups
                             ' not listed below. For example, an IMPORTE of 1000 gives 1000 * 12 *
                             ' 1.015 / 12 = 1015.00.
@@ -239,7 +239,7 @@ Partial Public Class Informes
                                     If desglose.IDPUESTOTRABAJO <> 0 Then
                                         idGrupo = dcn.PUESTOSTRABAJO.First(Function(x) x.IDPUESTOSTRABAJO = desglose.IDPUESTOTRABAJO).IDGRUPOFUNCIONARIO
                                     End If
-                                    grupo = daba.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
+                                    grupo = listaEnumeraciones.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
                                     Select Case grupo.Trim
                                         Case "A1"
                                             pretrNomin = 1148.34
@@ -281,7 +281,7 @@ Partial Public Class Informes
                                 idGrupo = puesto.IDGRUPOFUNCIONARIO
                                 If puesto.NIVEL > nivel Then nivel = puesto.NIVEL
                             End If
-                            Dim grupo As String = daba.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
+                            Dim grupo As String = listaEnumeraciones.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
                             Dim complementoDestino As Double = Math.Round(CDbl(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = idCgComplementoDestino).IMPORTE * 12) * 1.015 / 12, 2, MidpointRounding.AwayFromZero)
                             ' Each literal is rounded half away from zero to two decimals; for
                             ' example, 408.77095 gives 408.77.
@@ -378,8 +378,7 @@ Partial Public Class Informes
                                 ' For example, 16 June in a 1 to 30 June payroll gives 15 days and
                                 ' 15 / 30 = 0.5.
                                 If primerasDias >= nom.NOMINAS.FECHAINICIO And primerasDias <= nom.NOMINAS.FECHAFIN Then
-                                    Dim dtA As Double = 0
-                                    diasTrienio = CInt(Math.Max(dtA, nom.NOMINAS.FECHAFIN.Value.Subtract(primerasDias.Value).TotalDays + 1))
+                                    diasTrienio = CInt(Math.Max(0, nom.NOMINAS.FECHAFIN.Value.Subtract(primerasDias.Value).TotalDays + 1))
                                     If diasTrienio = 0 Then
                                         diasTrienio = CInt(nom.NOMINAS.FECHAFIN.Value.Subtract(nom.NOMINAS.FECHAINICIO.Value).TotalDays + 1)
                                     End If
@@ -399,7 +398,7 @@ Partial Public Class Informes
                             If linea.IDPUESTOTRABAJO <> 0 Then
                                 idGrupo = dcn.PUESTOSTRABAJO.First(Function(x) x.IDPUESTOSTRABAJO = linea.IDPUESTOTRABAJO).IDGRUPOFUNCIONARIO
                             End If
-                            Dim grupo As String = daba.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
+                            Dim grupo As String = listaEnumeraciones.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
                             ' Only the count for the employee's current group is adjusted; other
                             ' groups use their stored counts. For example, A1 with 4 trienios,
                             ' auxDias 1 and fraction 0.5 gives 3.5 * 80.38 = 281.33.
@@ -428,7 +427,7 @@ Partial Public Class Informes
                             If linea.IDPUESTOTRABAJO <> 0 Then
                                 idGrupo = dcn.PUESTOSTRABAJO.First(Function(x) x.IDPUESTOSTRABAJO = linea.IDPUESTOTRABAJO).IDGRUPOFUNCIONARIO
                             End If
-                            Dim grupo As String = daba.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
+                            Dim grupo As String = listaEnumeraciones.First(Function(x) x.IDENUMERACION = idGrupo).DESCRIPCION.Trim
                             Dim sueldoExtra As Double = CDbl(Math.Round(tipoPuesto.CONCEPTOSTIPOSPUESTOSTRABAJO.First(Function(x) x.IDCONCEPTOGENERAL = idCgSueldoExtra).IMPORTE.GetValueOrDefault, 2, MidpointRounding.AwayFromZero))
                             ' The ratio is taken before the group amount below replaces
                             ' sueldoExtra, so it compares the paid amount with the position type's

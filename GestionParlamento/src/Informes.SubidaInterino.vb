@@ -383,8 +383,7 @@ Partial Public Class Informes
                                 ' period length. A date of 21 June in a 1–30 June payroll gives 10
                                 ' / 30 ≈ 0.333.
                                 If fechaDia >= oNominaCabeceraMes.NOMINAS.FECHAINICIO And fechaDia <= oNominaCabeceraMes.NOMINAS.FECHAFIN Then
-                                    Dim dias5 As Double = 0
-                                    dias4 = CInt(Math.Max(dias5, oNominaCabeceraMes.NOMINAS.FECHAFIN.Value.Subtract(fechaDia.Value).TotalDays + 1))
+                                    dias4 = CInt(Math.Max(0, oNominaCabeceraMes.NOMINAS.FECHAFIN.Value.Subtract(fechaDia.Value).TotalDays + 1))
                                     If dias4 = 0 Then dias4 = CInt(oNominaCabeceraMes.NOMINAS.FECHAFIN.Value.Subtract(oNominaCabeceraMes.NOMINAS.FECHAINICIO.Value).TotalDays + 1)
                                     factParlamento = dias4 / dias
                                 ElseIf fechaDia <= oNominaCabeceraMes.NOMINAS.FECHAINICIO And fechaDia.Value.Year = 2018 Then

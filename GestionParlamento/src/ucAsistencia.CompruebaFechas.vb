@@ -227,8 +227,7 @@ Partial Public Class ucAsistencia : Inherits System.Windows.Controls.UserControl
                             ts3 = ts3 * -1
                             ts4 = ts3
                             Dim ts6 As Double = CType(ts4.Value, Double)
-                            Dim ts7 As Double = ts5 + ts6
-                            ts2 = ts7
+                            ts2 = ts5 + ts6
                         End If
                         If IncidenciaDIA.CODIGO.Substring(2).Trim = "DRECI" Then
                             If incidenciaDR.NUMEROMAXOCURRENCIASDIAS < count Then

@@ -94,10 +94,9 @@ Public Class ucDiputadoLegislatura
     End Sub
 
     Public Function ObtieneDataContext(ValorCampoIndice As Object, Optional BackGround As Boolean = False) As Object Implements IApCabLin.ObtieneDataContext
-        Dim NadaQue As Object
 
 
-        Return NadaQue
+        Return Nothing
 
 
     End Function
@@ -126,11 +125,11 @@ Public Class ucDiputadoLegislatura
 
             ' EditValue holds the legislature ID, not its number. With nothing selected, Parse
             ' throws and the error is shown.
-            Dim gxg = Integer.Parse(cbLegislatura.EditValue)
+            Dim idLegislatura = Integer.Parse(cbLegislatura.EditValue)
 
             ' The sheet is built and written by DiputadosLegislatura.GeneraFichero (this routine's lines, moved there
             ' unchanged); the file is opened here.
-            DiputadosLegislatura.GeneraFichero(bd, gxg)
+            DiputadosLegislatura.GeneraFichero(bd, idLegislatura)
 
             Process.Start("c:\tmp\DiputadosLegislatura.xlsx")
 

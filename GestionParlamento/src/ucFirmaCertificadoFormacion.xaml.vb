@@ -123,7 +123,7 @@ Public Class ucFirmaCertificadoFormacion
 
     ''' <summary>
     ''' Splits the PDF into one certificate per page, then stamps, signs, records and uploads each
-    ''' page not already on file. On success it returns quiendicemallama, which is always empty;
+    ''' page not already on file. On success it returns an empty string;
     ''' after an exception the function returns Nothing.
     ''' </summary>
     Public Shared Function ExtraeYSeparaPDF(bd As parlamentoEntities, RutaPdf As String, password As String) As String
@@ -132,7 +132,6 @@ Public Class ucFirmaCertificadoFormacion
 
             DXSplashScreen.Show(Of SplashScreenJalberen)()
             Dim nombreCurso As String = ""
-            Dim quiendicemallama As String = ""
             Dim contadorInserccionCertificados As Integer = CertificadosFormacion.SellaFirmaYRegistra(bd, RutaPdf, password, nombreCurso)
 
             DXSplashScreen.Close()
@@ -144,7 +143,7 @@ Public Class ucFirmaCertificadoFormacion
                 System.Windows.Forms.MessageBox.Show("Curso:" & nombreCurso & " ya incorporado")
 
             End If
-            Return quiendicemallama
+            Return ""
 
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.Message & vbNewLine & ex.StackTrace)

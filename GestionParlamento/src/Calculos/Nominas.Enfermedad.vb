@@ -71,7 +71,7 @@ Namespace Calculos
                             ' is still counted.
                             Dim todas = per.ENFERMEDADES.Where(Function(x) x.FECHAINICIO < itemEnfermedad.FECHAINICIO).OrderByDescending(Function(x) x.FECHAINICIO).ToList()
                             For Each ENf In todas
-                                diasdespues += Math.Max(0, CType((ENf.FECHAFIN - ENf.FECHAINICIO).Value.TotalDays + 1, Double))
+                                diasdespues += Math.Max(0, (ENf.FECHAFIN - ENf.FECHAINICIO).Value.TotalDays + 1)
                                 If Not ENf.CONTINUIDAD Then Exit For
                             Next
                             ' The chain's days that fall in days 16 to 20, which are already paid.
@@ -117,7 +117,7 @@ Namespace Calculos
                         End If
                         ' Capped at 13 and reduced by the days the leave ran before the payroll
                         ' start. It is passed only with the "ENF" periods.
-                        Dim diassinsalario9 As Integer = Math.Min(13, diasdespues - diasantes_75) - Math.Max(0, CType((nomina.FECHAINICIO - .FECHAINICIO).Value.TotalDays, Double))
+                        Dim diassinsalario9 As Integer = Math.Min(13, diasdespues - diasantes_75) - Math.Max(0, (nomina.FECHAINICIO - .FECHAINICIO).Value.TotalDays)
 
 
                         ' Accident fields stay zero on sick-leave rows.

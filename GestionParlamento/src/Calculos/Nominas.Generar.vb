@@ -79,7 +79,7 @@ Partial Public Class Nominas
                 If puestosMes.puestos.Count > 0 Then
                     FechaIniPuesto = puestosMes.puestos.Min(Function(x) x.FechaInicio)
                     FechaFinPuesto = puestosMes.puestos.Max(Function(x) x.FechaFin)
-                    GrupoTarifa = CStr(puestosMes.puestos.Last.GrupoTarifa)
+                    GrupoTarifa = puestosMes.puestos.Last.GrupoTarifa
                 End If
                 For Each tramo In puestosMes.puestos
                     Dim puesto As PUESTOSTRABAJO = per.PUESTOSTRABAJO.First(Function(x) x.IDPUESTOSTRABAJO = tramo.idPuesto)

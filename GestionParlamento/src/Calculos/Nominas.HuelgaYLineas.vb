@@ -169,7 +169,7 @@ Partial Public Class Nominas
             ' When quantity rounds above zero, Importe is treated as the total for that quantity
             ' and divided into a unit price. For example, 300 for 3 days at full time gives 100
             ' per day. Math.Round rounds half to even, so a quantity of 0.5 is not divided.
-            If Math.Round(CDec(nl.CANTIDAD), 0) > 0 Then
+            If Math.Round(nl.CANTIDAD, 0) > 0 Then
                 ' incidencias viene en cantidad y en días, luego hay que dividir
                 nl.IMPORTE = CDbl(Importe * nl.REDUCCIONJORNADA * nl.TRABAJOATIEMPOPARCIAL / CDbl(nl.CANTIDAD))
             Else
@@ -192,7 +192,7 @@ Partial Public Class Nominas
             End If
             If CotSS Then nc.TOTALSEGURIDADSOCIAL = nc.TOTALSEGURIDADSOCIAL + nl.TOTALRETRIBUCIONES - nl.TOTALDEDUCCIONES
 
-            nl.TOTALRETRIBUCIONES = Math.Round(CDec(nl.TOTALRETRIBUCIONES), 2, MidpointRounding.AwayFromZero)
+            nl.TOTALRETRIBUCIONES = Math.Round(nl.TOTALRETRIBUCIONES, 2, MidpointRounding.AwayFromZero)
             nl.TOTALDEDUCCIONES = Math.Round(CDec(nl.TOTALDEDUCCIONES), 2, MidpointRounding.AwayFromZero)
 
             ' The edited values start equal to the calculated ones.
