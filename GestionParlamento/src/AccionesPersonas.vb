@@ -10,10 +10,10 @@ Public Module AccionesPersonas
     ''' <summary>Persons by surname and name: those still in service (no FECHABAJA or a later one) unless
     ''' Bajas, and no deputies (type TIPPER.ALTOCARGO, as ucDiputados) unless Diputados.</summary>
     Public Function ObtienePersonas(bd As parlamentoEntities, Bajas As Boolean, Diputados As Boolean) As List(Of PERSONAS)
-        Dim iof = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPER.ALTOCARGO" Select CType(x.IDENUMERACION, Integer?)).FirstOrDefault
+        Dim idTipoAltoCargo = (From x In bd.ENUMERACIONES Where x.CODIGO = "TIPPER.ALTOCARGO" Select CType(x.IDENUMERACION, Integer?)).FirstOrDefault
         Dim ahora = Now
         Dim q = From p In bd.PERSONAS
-                Where (Bajas OrElse p.FECHABAJA Is Nothing OrElse p.FECHABAJA > ahora) AndAlso (Diputados OrElse p.IDTIPO Is Nothing OrElse p.IDTIPO <> iof)
+                Where (Bajas OrElse p.FECHABAJA Is Nothing OrElse p.FECHABAJA > ahora) AndAlso (Diputados OrElse p.IDTIPO Is Nothing OrElse p.IDTIPO <> idTipoAltoCargo)
                 Order By p.APELLIDOS, p.NOMBRE
         Return q.ToList
     End Function

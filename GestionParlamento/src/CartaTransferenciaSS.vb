@@ -31,11 +31,11 @@ Public Module CartaTransferenciaSS
 
             ' This throws if no account is selected. The combo is preset at load time, so this
             ' only happens after the value is cleared.
-            Dim cants = Integer.Parse(IdCuenta)
+            Dim idEnumeracionCuenta = Integer.Parse(IdCuenta)
             ' The selected account's VALORALFABETICO1 is a code, and the IBAN lives in another
             ' enumeration whose code is that value plus ".IBAN".
             Dim codigoCuenta = (From x In bd.ENUMERACIONES
-                                Where x.IDENUMERACION = cants).First.VALORALFABETICO1
+                                Where x.IDENUMERACION = idEnumeracionCuenta).First.VALORALFABETICO1
             carta.CuentaCorriente = (From x In bd.ENUMERACIONES
                                      Where x.CODIGO = codigoCuenta & ".IBAN").First.VALORALFABETICO1
             ' This is the fallback text used when no account has a non-zero total: the month and

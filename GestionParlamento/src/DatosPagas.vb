@@ -133,20 +133,20 @@ Public Module DatosPagas
                     If finicio.Month = 3 Then
                         If Cont_puestos = linea.lineasagrupadas.Count Then
                         Else
-                            Dim foo3 = 0
+                            Dim mesesRecorridos = 0
                             ' The loop walks one month at a time: backwards from FECHAFIN, or
                             ' forwards from FECHAINICIO when there is no end date. It skips
                             ' months 3, 6, 9 and 12, and ends only once a nonzero
                             ' TOTALDEVENGADO is found. For example, with FECHAFIN 15 Jul, step
                             ' 1 is June (skipped) and step 2 is May.
                             While Total_puesto_sal = 0
-                                foo3 = foo3 + 1
+                                mesesRecorridos = mesesRecorridos + 1
                                 If linea_hija.FECHAFIN IsNot Nothing Then
-                                    Año = CDate(linea_hija.FECHAFIN).AddMonths(-foo3).Year
-                                    mes = CDate(linea_hija.FECHAFIN).AddMonths(-foo3).Month
+                                    Año = CDate(linea_hija.FECHAFIN).AddMonths(-mesesRecorridos).Year
+                                    mes = CDate(linea_hija.FECHAFIN).AddMonths(-mesesRecorridos).Month
                                 Else
-                                    Año = CDate(linea_hija.FECHAINICIO).AddMonths(foo3).Year
-                                    mes = CDate(linea_hija.FECHAINICIO).AddMonths(foo3).Month
+                                    Año = CDate(linea_hija.FECHAINICIO).AddMonths(mesesRecorridos).Year
+                                    mes = CDate(linea_hija.FECHAINICIO).AddMonths(mesesRecorridos).Month
                                 End If
 
 
@@ -489,16 +489,16 @@ Public Module DatosPagas
         ' after Trim, while MEDI is compared as stored. First throws if any of the three is
         ' missing.
         Dim enf_sin_just = bd.INCIDENCIASCONTROLHORARIO.First(Function(x) x.DESCRIPCION = "ENFERMEDAD SIN JUSTIFICAR.").IDINCIDENCIA
-        Dim meh = bd.INCIDENCIASCONTROLHORARIO.First(Function(x) x.CODIGO = "MEDI").IDINCIDENCIA
+        Dim medi = bd.INCIDENCIASCONTROLHORARIO.First(Function(x) x.CODIGO = "MEDI").IDINCIDENCIA
         Dim med7 = bd.INCIDENCIASCONTROLHORARIO.First(Function(x) x.CODIGO.Trim = "MED7").IDINCIDENCIA
 
-        If bd.ASISTENCIAS.Any(Function(x) x.FECHAOCURRENCIA >= finicio And x.FECHAOCURRENCIA <= ffin And (x.PERSONAS.IDTIPO = mp_Eventual Or x.PERSONAS.IDTIPO = mp_Funcionario Or x.PERSONAS.IDTIPO = mp_Laboral Or x.PERSONAS.IDTIPO = mp_Interino) And (x.IDINCIDENCIACONTROLHORARIO = enf_sin_just Or x.IDINCIDENCIACONTROLHORARIO = meh Or x.IDINCIDENCIACONTROLHORARIO = med7)) Then
+        If bd.ASISTENCIAS.Any(Function(x) x.FECHAOCURRENCIA >= finicio And x.FECHAOCURRENCIA <= ffin And (x.PERSONAS.IDTIPO = mp_Eventual Or x.PERSONAS.IDTIPO = mp_Funcionario Or x.PERSONAS.IDTIPO = mp_Laboral Or x.PERSONAS.IDTIPO = mp_Interino) And (x.IDINCIDENCIACONTROLHORARIO = enf_sin_just Or x.IDINCIDENCIACONTROLHORARIO = medi Or x.IDINCIDENCIACONTROLHORARIO = med7)) Then
             ' This sheet is ordered by IDPERSONA, not by name, and each person gets a single
             ' row.
-            For Each grupo In (From l As ASISTENCIAS In bd.ASISTENCIAS Where (l.FECHAOCURRENCIA >= finicio And l.FECHAOCURRENCIA <= ffin And (l.PERSONAS.IDTIPO = mp_Eventual Or l.PERSONAS.IDTIPO = mp_Funcionario Or l.PERSONAS.IDTIPO = mp_Laboral Or l.PERSONAS.IDTIPO = mp_Interino) And (l.IDINCIDENCIACONTROLHORARIO = enf_sin_just Or l.IDINCIDENCIACONTROLHORARIO = meh Or l.IDINCIDENCIACONTROLHORARIO = med7)) Order By l.IDPERSONA Group By pi = l.IDPERSONA Into lineasagrupadas = Group, Count() Order By pi).ToList
+            For Each grupo In (From l As ASISTENCIAS In bd.ASISTENCIAS Where (l.FECHAOCURRENCIA >= finicio And l.FECHAOCURRENCIA <= ffin And (l.PERSONAS.IDTIPO = mp_Eventual Or l.PERSONAS.IDTIPO = mp_Funcionario Or l.PERSONAS.IDTIPO = mp_Laboral Or l.PERSONAS.IDTIPO = mp_Interino) And (l.IDINCIDENCIACONTROLHORARIO = enf_sin_just Or l.IDINCIDENCIACONTROLHORARIO = medi Or l.IDINCIDENCIACONTROLHORARIO = med7)) Order By l.IDPERSONA Group By pi = l.IDPERSONA Into lineasagrupadas = Group, Count() Order By pi).ToList
                 ' J receives the number of matching ASISTENCIAS records. Two records on the
                 ' same date count as two.
-                Dim asistencias_persona = bd.ASISTENCIAS.Where(Function(x) x.FECHAOCURRENCIA >= finicio And x.FECHAOCURRENCIA <= ffin And x.IDPERSONA = grupo.pi And (x.IDINCIDENCIACONTROLHORARIO = enf_sin_just Or x.IDINCIDENCIACONTROLHORARIO = meh Or x.IDINCIDENCIACONTROLHORARIO = med7))
+                Dim asistencias_persona = bd.ASISTENCIAS.Where(Function(x) x.FECHAOCURRENCIA >= finicio And x.FECHAOCURRENCIA <= ffin And x.IDPERSONA = grupo.pi And (x.IDINCIDENCIACONTROLHORARIO = enf_sin_just Or x.IDINCIDENCIACONTROLHORARIO = medi Or x.IDINCIDENCIACONTROLHORARIO = med7))
                 Dim pers As PERSONAS = bd.PERSONAS.First(Function(x) x.IDPERSONA = grupo.pi)
 
                 linea_a_poner_dia_enf_sin_just = linea_a_poner_dia_enf_sin_just + 1

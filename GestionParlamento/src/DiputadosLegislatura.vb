@@ -8,16 +8,16 @@ Imports System.IO
 Public Module DiputadosLegislatura
 
     ''' <summary>
-    ''' Builds the sheet for the legislature of id gxg and saves it.
+    ''' Builds the sheet for the legislature of id idLegislatura and saves it.
     ''' </summary>
-    Public Sub GeneraFichero(bd As bdParlamento.parlamentoEntities, gxg As Integer)
+    Public Sub GeneraFichero(bd As bdParlamento.parlamentoEntities, idLegislatura As Integer)
         Dim workbook As New Workbook()
 
         ' Crear un documento vacío para trabajar desde cero
         workbook.CreateNewDocument()
         workbook.SaveDocument("c:\tmp\DiputadosLegislatura.xlsx", DocumentFormat.Xlsx)
 
-        Dim PERSONASLEGISLATURAS = (From n In bd.PERSONASLEGISLATURAS Where n.IDLEGISLATURA = gxg).ToList
+        Dim PERSONASLEGISLATURAS = (From n In bd.PERSONASLEGISLATURAS Where n.IDLEGISLATURA = idLegislatura).ToList
 
         Dim i As Integer
 
@@ -29,11 +29,11 @@ Public Module DiputadosLegislatura
             ' Obtener la primera persona asociada al grupo actual
             workbook.Worksheets(0).Cells("A" & i.ToString).Value = xGrupoPersona(0).PERSONAS.NIF
             workbook.Worksheets(0).Cells("B" & i.ToString).Value = xGrupoPersona(0).PERSONAS.APELLIDOSNOMBRE
-            Dim gxh = xGrupoPersona(0).IDPERSONA
+            Dim idPersona = xGrupoPersona(0).IDPERSONA
 
             ' Lists every term the person served, not only the selected legislature, oldest
             ' first. This makes one database query per member.
-            For Each xLegislatura In (From n In bd.PERSONASLEGISLATURAS Where n.IDPERSONA = gxh Order By n.LEGISLATURAS.NUMERO).ToList
+            For Each xLegislatura In (From n In bd.PERSONASLEGISLATURAS Where n.IDPERSONA = idPersona Order By n.LEGISLATURAS.NUMERO).ToList
 
                 i += 1
                 ' Written as text so single digits keep a leading zero: 5 becomes "05", while

@@ -11,27 +11,27 @@ Public Module ListaDiputados
         Try
             ' If no enumeration has code TIPPER.ALTOCARGO, First throws InvalidOperationException
             ' and the function returns Nothing.
-            Dim iof = (From x In bd.ENUMERACIONES
+            Dim idTipoAltoCargo = (From x In bd.ENUMERACIONES
                        Where x.CODIGO = "TIPPER.ALTOCARGO"
                        Select x.IDENUMERACION).First
 
-            Dim p3 As IQueryable(Of PERSONAS)
+            Dim diputados As IQueryable(Of PERSONAS)
             If Not PersonalBaja Then
                 ' Active members are those with no FECHABAJADIETAS or one later than now. The
                 ' Includes load related data in the same query for the grid columns.
-                p3 = (From p In bd.PERSONAS
-                      Where (p.FECHABAJADIETAS Is Nothing OrElse p.FECHABAJADIETAS = Nothing Or p.FECHABAJADIETAS > Now()) AndAlso p.IDTIPO = iof
+                diputados = (From p In bd.PERSONAS
+                      Where (p.FECHABAJADIETAS Is Nothing OrElse p.FECHABAJADIETAS = Nothing Or p.FECHABAJADIETAS > Now()) AndAlso p.IDTIPO = idTipoAltoCargo
                       Order By p.APELLIDOS, p.NOMBRE
                       ).Include("ENUMERACIONES3").Include("SITUACIONACTUALIRPF").Include("MUNICIPIOS.PROVINCIAS")
             Else
                 ' Including those who left means filtering only by type.
-                p3 = (From p In bd.PERSONAS
-                      Where p.IDTIPO = iof
+                diputados = (From p In bd.PERSONAS
+                      Where p.IDTIPO = idTipoAltoCargo
                       Order By p.APELLIDOS, p.NOMBRE
                       ).Include("ENUMERACIONES3").Include("SITUACIONACTUALIRPF").Include("MUNICIPIOS.PROVINCIAS")
             End If
 
-            Return p3.ToList
+            Return diputados.ToList
         Catch exo As InvalidOperationException
             Return Nothing
         Catch ex As Exception
@@ -45,16 +45,16 @@ Public Module ListaDiputados
         ' In the tarjetas and controlhorario modes, creating and deleting are turned off;
         ' otherwise the AP.ADMINISTRATIVOS permissions apply unchanged.
         If OtrosParametros.ToLower.Contains("tarjetas") Then
-            Dim ll = Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", idUsuario)
-            ll.Eliminar = False
-            ll.Nuevos = False
-            Return ll
+            Dim permisos = Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", idUsuario)
+            permisos.Eliminar = False
+            permisos.Nuevos = False
+            Return permisos
         Else
             If OtrosParametros.ToLower.Contains("controlhorario") Then
-                Dim ll = Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", idUsuario)
-                ll.Eliminar = False
-                ll.Nuevos = False
-                Return ll
+                Dim permisos = Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", idUsuario)
+                permisos.Eliminar = False
+                permisos.Nuevos = False
+                Return permisos
             Else
                 Return Comun.ObtienePermisos(bd, "AP.ADMINISTRATIVOS", idUsuario)
             End If

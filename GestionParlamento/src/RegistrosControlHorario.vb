@@ -27,10 +27,10 @@ Public Module RegistrosControlHorario
             ' A new record needs IDPERSONA set beforehand; First throws when no person matches it.
             R.PERSONAS = (From x In bd.PERSONAS Where x.IDPERSONA = IDPERSONA).First
         Else
-            Dim ius As Integer = CInt(ValorCampoIndice)
+            Dim idPicada As Integer = CInt(ValorCampoIndice)
             ' First throws if no clock-in has this index value, and CInt throws for a non-numeric
             ' value.
-            R = (From x In bd.PICADAS Where x.IDPICADA = ius).First
+            R = (From x In bd.PICADAS Where x.IDPICADA = idPicada).First
         End If
         Return R
     End Function

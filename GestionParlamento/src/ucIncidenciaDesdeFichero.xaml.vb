@@ -56,8 +56,8 @@ Public Class ucIncidenciaDesdeFichero
                 Dim incidenciasI As New List(Of INCIDENCIAS)
                 ' Only the payroll is checked up front; the concept must also be picked, or the
                 ' lookup below fails.
-                Dim ioo As Integer = cbConceptos.EditValue
-                Dim ceg As CONCEPTOSGENERALES = bd.CONCEPTOSGENERALES.First(Function(x) x.IDCONCEPTOSGENERALES = ioo)
+                Dim idConcepto As Integer = cbConceptos.EditValue
+                Dim ceg As CONCEPTOSGENERALES = bd.CONCEPTOSGENERALES.First(Function(x) x.IDCONCEPTOSGENERALES = idConcepto)
                 incidenciasI.AddRange(AccionesNominas.IncorporaIncidencias(bd, reader, ion, nom, ceg, cbConceptos.EditValue, texto.EditValue, ceNominaNormal.EditValue, ceNominaSeguriadSocial.EditValue,
                     ceCotizaSeguridadSocial.EditValue, ceSustituyeConcepto.EditValue, ceIRPFFicha.EditValue, Sub(t) MessageBox.Show(t)))
                 ' The grid lists only the entries that passed the non-zero check.

@@ -73,8 +73,8 @@ Public Class ucLegislatura
         If ValorCampoIndice Is Nothing Then
             reg = New LEGISLATURAS
         Else
-            Dim iuq = CType(ValorCampoIndice, Integer)
-            reg = (From c In bd.LEGISLATURAS Where c.IDLEGISLATURA = iuq).First
+            Dim idLegislatura = CType(ValorCampoIndice, Integer)
+            reg = (From c In bd.LEGISLATURAS Where c.IDLEGISLATURA = idLegislatura).First
         End If
         Return reg
     End Function

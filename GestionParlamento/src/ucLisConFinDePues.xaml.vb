@@ -73,10 +73,10 @@ Public Class ucLisConFinDePues
             Case 1
                 Try
 
-                    Dim exu As Date? = teFechaInicial.EditValue
+                    Dim fechaInicial As Date? = teFechaInicial.EditValue
 
                     ' The listing is built and written by FinPuesto.GeneraListadoFinPuesto (this action's code, moved there unchanged).
-                    FinPuesto.GeneraListadoFinPuesto(bd, exu)
+                    FinPuesto.GeneraListadoFinPuesto(bd, fechaInicial)
 
                     Process.Start("c:\tmp\LISTADOFINPUESTO.xls")
 

@@ -66,13 +66,13 @@ Partial Public Class ucResumenNominaAnual
     Public Sub EstableceDataContext(ByRef DataContext As Object, Optional BackGround As Boolean = False) Implements IApLineas.EstableceDataContext
 
         Dim l As New List(Of zendaVex.Accion)
-        l.Add(New Accion With {.idAccion = 1, .Descripcion = "GENERAR FICHEROS SELECCIONADOS"})
+        l.Add(New Accion With {.idAccion = accionBase.Imprimir, .Descripcion = "GENERAR FICHEROS SELECCIONADOS"})
         apLineas.ContenedorL.cbAcciones.ItemsSource = l
         apLineas.ContenedorL.beAcciones.EditValue = l.First.idAccion
 
         ' Action 1 stays the default after this second add, because l.First is still the first
         ' entry, so the second assignment only refreshes the list.
-        l.Add(New Accion With {.idAccion = 2, .Descripcion = "GENERAR FICHEROS SELECCIONADOS 2"})
+        l.Add(New Accion With {.idAccion = accionBase.Exportar, .Descripcion = "GENERAR FICHEROS SELECCIONADOS 2"})
         apLineas.ContenedorL.cbAcciones.ItemsSource = l
         apLineas.ContenedorL.beAcciones.EditValue = l.First.idAccion
 

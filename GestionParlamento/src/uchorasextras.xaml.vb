@@ -48,12 +48,12 @@ Public Class ucHorasExtras
                 uc = New ucHoraExtra
                 Dim dxwi As dxwInicio
                 dxwi = Window.GetWindow(Me)
-                Const ABRIR_PANEL_DETALLE As Integer = 0
+                Const NUMERO_BD As Integer = 0
 
 
                 ' Passes the row's key so the editor opens that record; Nuevo passes Nothing for a
                 ' new one.
-                AbrirUcCL(uc, dxwi.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, ABRIR_PANEL_DETALLE, ApLineas.dsc, ApLineas.OtrosParametros, HEX.IDHORASEXTRA, True)
+                AbrirUcCL(uc, dxwi.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, NUMERO_BD, ApLineas.dsc, ApLineas.OtrosParametros, HEX.IDHORASEXTRA, True)
 
 
         End Select
@@ -107,9 +107,9 @@ Public Class ucHorasExtras
         uc = New ucHoraExtra
         Dim dxwi As dxwInicio
         dxwi = Window.GetWindow(Me)
-        Const ABRIR_PANEL_DETALLE As Integer = 0
+        Const NUMERO_BD As Integer = 0
 
-        AbrirUcCL(uc, dxwi.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, ABRIR_PANEL_DETALLE, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
+        AbrirUcCL(uc, dxwi.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, NUMERO_BD, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
 
     End Sub
 

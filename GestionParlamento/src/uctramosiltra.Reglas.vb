@@ -20,8 +20,8 @@ Public Module ReglasTramoSiltra
         Else
             ' The key must convert to Integer, or the cast throws. First() below throws if no
             ' tranche has that id.
-            Dim hoh As Integer = ValorCampoIndice
-            Tramo = (From n In bd.TRAMOSSILTRA Where n.IDTRAMOSILTRA = hoh).First
+            Dim idTramo As Integer = ValorCampoIndice
+            Tramo = (From n In bd.TRAMOSSILTRA Where n.IDTRAMOSILTRA = idTramo).First
         End If
         Return Tramo
     End Function

@@ -41,14 +41,14 @@ Friend Class Utilidades
     ''' This works the same way, for the person types that can be exported.
     ''' </summary>
     Friend Shared Function ListadoTipoPersonasExportar() As List(Of TipoPersonas)
-        Dim ListadoTipoFicheros = New List(Of TipoPersonas)
+        Dim ListadoTipoPersonas = New List(Of TipoPersonas)
         For Each item As EnumPersonasExportacion In [Enum].GetValues(GetType(EnumPersonasExportacion))
-            With ListadoTipoFicheros
+            With ListadoTipoPersonas
                 .Add(New TipoPersonas With {.id = CInt(item), .Descripcion = item.ToString.Replace("_", " ")})
             End With
         Next
 
-        Return ListadoTipoFicheros
+        Return ListadoTipoPersonas
     End Function
 End Class
 End Namespace
