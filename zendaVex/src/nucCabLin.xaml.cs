@@ -63,20 +63,13 @@ namespace zendaVex
                                     // the empty catch. In this state, fields marked NoModificable
                                     // or ModificableEnNuevos become read-only.
                                     NewLateBinding.LateSet(valor, null, "isreadonly", new object[] { x.PropiedadesTS.Modificable == TiposModificacion.NoModificable | x.PropiedadesTS.Modificable == TiposModificacion.ModificableEnNuevos }, null, null);
-                                    if (valor.GetType() == typeof(ComboBoxEdit)) // Poner los botones de los combos que no hay
+                                    if (valor.GetType() == typeof(ComboBoxEdit) || valor.GetType() == typeof(ButtonEdit)) // Poner los botones de los combos que no hay
                                     {
                                         foreach (ButtonInfoBase bib in ((ButtonEdit)valor).Buttons)
                                         {
                                             // The button enabling reads IsReadOnly back after it
-                                            // was set above, so combo buttons are enabled exactly
-                                            // when the field is editable.
-                                            bib.IsEnabled = Conversions.ToBoolean(Operators.NotObject(NewLateBinding.LateGet(valor, null, "IsReadOnly", new object[] { }, null, null, null)));
-                                        }
-                                    }
-                                    if (valor.GetType() == typeof(ButtonEdit)) // Poner los botones de los combos que no hay
-                                    {
-                                        foreach (ButtonInfoBase bib in ((ButtonEdit)valor).Buttons)
-                                        {
+                                            // was set above, so combo and button-edit buttons are
+                                            // enabled exactly when the field is editable.
                                             bib.IsEnabled = Conversions.ToBoolean(Operators.NotObject(NewLateBinding.LateGet(valor, null, "IsReadOnly", new object[] { }, null, null, null)));
                                         }
                                     }
@@ -136,14 +129,7 @@ namespace zendaVex
                                     NewLateBinding.LateSet(controles, null, "isreadonly", new object[] { x.PropiedadesTS.Modificable == TiposModificacion.NoModificable | x.PropiedadesTS.Modificable == TiposModificacion.ModificableEnExistentes }, null, null);
                                     // As in the modify branch, ComboBoxEdit and plain ButtonEdit
                                     // buttons follow the field's read-only state.
-                                    if (controles.GetType() == typeof(ComboBoxEdit)) // Poner los botones de los combos que no hay
-                                    {
-                                        foreach (ButtonInfoBase bib in ((ButtonEdit)controles).Buttons)
-                                        {
-                                            bib.IsEnabled = Conversions.ToBoolean(Operators.NotObject(NewLateBinding.LateGet(controles, null, "IsReadOnly", new object[] { }, null, null, null)));
-                                        }
-                                    }
-                                    if (controles.GetType() == typeof(ButtonEdit)) // Poner los botones de los combos que no hay
+                                    if (controles.GetType() == typeof(ComboBoxEdit) || controles.GetType() == typeof(ButtonEdit)) // Poner los botones de los combos que no hay
                                     {
                                         foreach (ButtonInfoBase bib in ((ButtonEdit)controles).Buttons)
                                         {
