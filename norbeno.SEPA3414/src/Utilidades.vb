@@ -117,14 +117,15 @@ Public Class Utilidades
                         infoTransferencia.RmtInf.Ustrd = {B.IdentificacionPagoFichero}
                     End If
 
-                    If B.Proposito <> "" Then
+                    ' The same-day codes are set for every beneficiary, with or without Proposito.
+                    If Ordenante.EnElMismoDia Then
                         infoTransferencia.PmtTpInf = New PaymentTypeInformation19
-                        ' The same-day codes are only set inside the purpose block, so a
-                        ' beneficiary with no Proposito never gets them.
-                        If Ordenante.EnElMismoDia Then
-                            infoTransferencia.PmtTpInf.SvcLvl = New ServiceLevel8Choice With {.Item = "SEPA"} 'Siempre está a SEPA
-                            infoTransferencia.PmtTpInf.LclInstrm = New LocalInstrument2Choice With {.Item = "SDCL"} ' Si seleccionan enmimsimo dia será este valor
-                        End If
+                        infoTransferencia.PmtTpInf.SvcLvl = New ServiceLevel8Choice With {.Item = "SEPA"} 'Siempre está a SEPA
+                        infoTransferencia.PmtTpInf.LclInstrm = New LocalInstrument2Choice With {.Item = "SDCL"} ' Si seleccionan enmimsimo dia será este valor
+                    End If
+
+                    If B.Proposito <> "" Then
+                        If infoTransferencia.PmtTpInf Is Nothing Then infoTransferencia.PmtTpInf = New PaymentTypeInformation19
 
                         infoTransferencia.PmtTpInf.CtgyPurp = New CategoryPurpose1Choice
                         infoTransferencia.PmtTpInf.CtgyPurp.Item = B.Proposito
