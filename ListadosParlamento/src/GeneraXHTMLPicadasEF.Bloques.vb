@@ -36,7 +36,7 @@ Partial Public Class GeneraXHTMLPicadasEF
                 ' Parsing expects a culture whose decimal separator is a comma. Minutes are
                 ' rounded at two decimals of hours*60/100 and seconds are always 00. For example,
                 ' "8.5" gives 0.5*60/100 = 0.30, so "3000" and "08:30:00".
-                Minuto_ = Math.Truncate(Math.Round((Double.Parse(HoraDecimal.Replace(".", ",")) - Math.Truncate(Double.Parse(HoraDecimal.Replace(".", ",")))) * 60 / 100, 2, MidpointRounding.AwayFromZero) * 100).ToString.PadLeft(2, "0") & "00"
+                Minuto_ = Math.Round(Math.Round((Double.Parse(HoraDecimal.Replace(".", ",")) - Math.Truncate(Double.Parse(HoraDecimal.Replace(".", ",")))) * 60 / 100, 2, MidpointRounding.AwayFromZero) * 100).ToString.PadLeft(2, "0") & "00"
                 ' A fraction near 1, such as .999, rounds to 60 minutes and carries into the hour.
                 If Minuto_ = "6000" Then
                     Minuto_ = "0000"
