@@ -23,7 +23,7 @@ Partial Public Class GeneraXHTMLPicadasEF
             miparametro.Codigo = "$001"
             ' Spanish accented letters are turned into HTML entities before going into the
             ' template. Other characters pass through unchanged.
-            miparametro.Valor = Departamento.Replace("á", "&aacute;").Replace("Á", "&Aacute").Replace("é", "&eacute;").Replace("É", "&Eacute").Replace("í", "&iacute;").Replace("Í", "&Iacute").Replace("ó", "&oacute;").Replace("Ó", "&Oacute").Replace("ú", "&uacute;").Replace("Ú", "&Uacute").Replace("ñ", "&ntilde;").Replace("Ñ", "&Ntilde;")
+            miparametro.Valor = Departamento.Replace("á", "&aacute;").Replace("Á", "&Aacute;").Replace("é", "&eacute;").Replace("É", "&Eacute;").Replace("í", "&iacute;").Replace("Í", "&Iacute;").Replace("ó", "&oacute;").Replace("Ó", "&Oacute;").Replace("ú", "&uacute;").Replace("Ú", "&Uacute;").Replace("ñ", "&ntilde;").Replace("Ñ", "&Ntilde;")
             ListaParametros.Add(miparametro)
 
             AñadeBloque(BloquesPlantilla, "CABEDEPA", ListaParametros, 0)
@@ -39,7 +39,7 @@ Partial Public Class GeneraXHTMLPicadasEF
             ListaParametros = New List(Of ParametroXHTML)
             Dim miparametro As New ParametroXHTML
             miparametro.Codigo = "$001"
-            miparametro.Valor = Persona.APELLIDOSNOMBRE.Replace("á", "&aacute;").Replace("Á", "&Aacute").Replace("é", "&eacute;").Replace("É", "&Eacute").Replace("í", "&iacute;").Replace("Í", "&Iacute").Replace("ó", "&oacute;").Replace("Ó", "&Oacute").Replace("ú", "&uacute;").Replace("Ú", "&Uacute").Replace("ñ", "&ntilde;").Replace("Ñ", "&Ntilde;")
+            miparametro.Valor = Persona.APELLIDOSNOMBRE.Replace("á", "&aacute;").Replace("Á", "&Aacute;").Replace("é", "&eacute;").Replace("É", "&Eacute;").Replace("í", "&iacute;").Replace("Í", "&Iacute;").Replace("ó", "&oacute;").Replace("Ó", "&Oacute;").Replace("ú", "&uacute;").Replace("Ú", "&Uacute;").Replace("ñ", "&ntilde;").Replace("Ñ", "&Ntilde;")
             ListaParametros.Add(miparametro)
             miparametro = New ParametroXHTML
             miparametro.Codigo = "$002"
@@ -117,7 +117,7 @@ Partial Public Class GeneraXHTMLPicadasEF
             miparametro = New ParametroXHTML
             miparametro.Codigo = "$004"
             miparametro.Valor = Inci
-            If Not (Inci Is Nothing) Then miparametro.Valor = Inci.Replace("á", "&aacute;").Replace("Á", "&Aacute").Replace("é", "&eacute;").Replace("É", "&Eacute").Replace("í", "&iacute;").Replace("Í", "&Iacute").Replace("ó", "&oacute;").Replace("Ó", "&Oacute").Replace("ú", "&uacute;").Replace("Ú", "&Uacute").Replace("ñ", "&ntilde;").Replace("Ñ", "&Ntilde;")
+            If Not (Inci Is Nothing) Then miparametro.Valor = Inci.Replace("á", "&aacute;").Replace("Á", "&Aacute;").Replace("é", "&eacute;").Replace("É", "&Eacute;").Replace("í", "&iacute;").Replace("Í", "&Iacute;").Replace("ó", "&oacute;").Replace("Ó", "&Oacute;").Replace("ú", "&uacute;").Replace("Ú", "&Uacute;").Replace("ñ", "&ntilde;").Replace("Ñ", "&Ntilde;")
 
             ListaParametros.Add(miparametro)
 
@@ -341,7 +341,7 @@ Partial Public Class GeneraXHTMLPicadasEF
             Dif = Htra - Horatra
             Htratat = Htratat + Htratar
             Htratacto = Htratacto + Htratarco
-            Horabont = Horabont + Horabongua
+            Horabont = Horabont + Horabon
             Horabonguat = Horabonguat + Horabongua
             Horainc = HoraCero
             Horainct = Horainct + Horainc
