@@ -108,6 +108,7 @@ Partial Public Class GeneraXHTMLPicadasEF
         End Try
     End Sub
     Public Shared Sub GeneraRegistroCorreoExcepcion(ByVal bd As parlamentoEntities, ByVal ex As Exception, ByVal Rutina As String)
+        Dim ConexionPropia As Boolean = bd Is Nothing
         Try
             ' With no context passed in, a new connection is opened to write the mail.
             If bd Is Nothing Then bd = bdParlamento.Utilidades.NuevaConexion(bdParlamento.Utilidades.ObtieneCBD(""), NivelLogs.NINGUNO, "", "")
@@ -126,6 +127,8 @@ Partial Public Class GeneraXHTMLPicadasEF
             GeneraRegistroCorreo(bd, "Mensaje Automático. Error en " & Rutina, Cuerpo, cuenta, "avisos@soporte.example")
         Catch ex2 As Exception
             Throw ex2
+        Finally
+            If ConexionPropia AndAlso bd IsNot Nothing Then bd.Dispose()
         End Try
     End Sub
     Friend Shared Sub GeneraRegistroCorreo(ByVal bd As parlamentoEntities, ByVal Asunto As String, ByVal Cuerpo As String, ByVal cuenta As CUENTASCORREO, ByVal Destinatario As String)
