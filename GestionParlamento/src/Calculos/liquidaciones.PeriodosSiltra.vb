@@ -167,6 +167,8 @@ Namespace Calculos
                                 End If
 
                                 AñadePeriodoTramoSiltra(per, XPrimerDiaMes, XUltDiaTramo, contDiasTramo, "ACTI", Base, 0, porcentajeTrabajador, FechaIniNom, FechaFinNom, nc)
+                            Else
+                                AñadePeriodoTramoSiltra(per, XPrimerDiaMes, XUltDiaTramo, contDiasTramo, "ACTI", Base, 0, porcentajeTrabajador, FechaIniNom, FechaFinNom, nc)
                             End If
                         Else
                             AñadePeriodoTramoSiltra(per, XPrimerDiaMes, XUltDiaTramo, contDiasTramo, "ACTI", Base, 0, porcentajeTrabajador, FechaIniNom, FechaFinNom, nc)
@@ -220,8 +222,8 @@ Namespace Calculos
 
                 Else
 
-                    If per.REDUCCIONDEJORNADA.Count(Function(x) x.PORCENTAJEDEREDUCCION >= 0 And x.FECHAINICIO >= FechaInicioMes And (x.FECHA <= FechaInicioMes Or x.FECHAFIN Is Nothing)) <> 0 Then
-                        porcentajeTrabajador = CDec(per.REDUCCIONDEJORNADA.First(Function(x) x.PORCENTAJEDEREDUCCION >= 0 And x.FECHAINICIO >= FechaInicioMes And (x.FECHA <= FechaInicioMes Or x.FECHAFIN Is Nothing)).PORCENTAJEDEREDUCCION) * 100
+                    If per.REDUCCIONDEJORNADA.Count(Function(x) x.PORCENTAJEDEREDUCCION >= 0 And x.FECHAINICIO <= FechaInicioMes And (x.FECHA <= FechaInicioMes Or x.FECHAFIN Is Nothing)) <> 0 Then
+                        porcentajeTrabajador = CDec(per.REDUCCIONDEJORNADA.First(Function(x) x.PORCENTAJEDEREDUCCION >= 0 And x.FECHAINICIO <= FechaInicioMes And (x.FECHA <= FechaInicioMes Or x.FECHAFIN Is Nothing)).PORCENTAJEDEREDUCCION) * 100
                         ' Math.Min caps a whole-month period at 30 days, so a 31-day month counts
                         ' 30.
                         AñadePeriodoTramoSiltra(per, FechaInicioMes, FechaFinMes, Math.Min(30, DiasMes), "RJOR", Base, 0, porcentajeTrabajador, FechaIniNom, FechaFinNom, nc)
@@ -250,9 +252,9 @@ Namespace Calculos
                             ' A reduction that starts inside the month and runs to the month end
                             ' or beyond splits the range. ACTI covers the days before the
                             ' reduction and RJOR covers the days from it onward.
-                            If per.REDUCCIONDEJORNADA.Count(Function(x) x.PORCENTAJEDEREDUCCION >= 0 And x.FECHAINICIO >= FechaInicioMes And x.FECHAFIN >= FechaFinMes) > 0 Then
+                            If per.REDUCCIONDEJORNADA.Count(Function(x) x.PORCENTAJEDEREDUCCION >= 0 And x.FECHAINICIO >= FechaInicioMes And (x.FECHAFIN >= FechaFinMes Or x.FECHAFIN Is Nothing)) > 0 Then
                                 Dim ReducJor As bd.REDUCCIONDEJORNADA
-                                ReducJor = per.REDUCCIONDEJORNADA.First(Function(x) x.PORCENTAJEDEREDUCCION >= 0 And x.FECHAINICIO >= FechaInicioMes And x.FECHAFIN >= FechaFinMes)
+                                ReducJor = per.REDUCCIONDEJORNADA.First(Function(x) x.PORCENTAJEDEREDUCCION >= 0 And x.FECHAINICIO >= FechaInicioMes And (x.FECHAFIN >= FechaFinMes Or x.FECHAFIN Is Nothing))
                                 porcentajeTrabajador = 100
                                 XPrimerDiaMes = FechaInicioMes
                                 XUltDiaTramo = DateAdd("d", -1, ReducJor.FECHAINICIO)
