@@ -77,7 +77,7 @@ Partial Public Class Nominas
 
         For x = trVaciosNoModfif.Count - 1 To 0 Step -1
             Dim tramos = trVaciosNoModfif.Item(x)
-            If Not per.TRAMOSSILTRA.Any(Function(xx) xx.IDTIPOTRAMO = tramos.IDTIPOTRAMO) Then per.TRAMOSSILTRA.Remove(tramos)
+            If Not per.TRAMOSSILTRA.Any(Function(xx) If(xx.TIPOSTRAMOS.IDCODIGOTRAMOACUMULA = tramos.IDTIPOTRAMO, False)) Then per.TRAMOSSILTRA.Remove(tramos)
 
         Next
 
