@@ -66,7 +66,7 @@ Partial Public Class Nominas
 								' direct-payment = 12 days, then maternity days are subtracted.
 								Dim DiasConBajaEnfNoGuardadas = (Math.Max(30, DiasdelMes) - nc.DIASACCIDENTES - nc.DIASENFERMOS) - nc.DIASBASEPAGODIRECTO
 								Dim DiasConBaja = DiasConBajaEnfNoGuardadas - nc.DIASMATERNIDAD
-								If If((per.FECHABAJA >= nom.FECHAINICIO), True, False) AndAlso If((per.FECHAALTA <= nom.FECHAFIN), True, False) Then
+								If If((per.FECHABAJA >= nom.FECHAINICIO), True, False) AndAlso If((per.FECHABAJA <= nom.FECHAFIN), True, False) AndAlso If((per.FECHAALTA <= nom.FECHAFIN), True, False) Then
 									' When the leaving date falls inside the period, this count
 									' replaces the one above and maternity days are not
 									' subtracted. Example: start on the 1st and leave on the 20th
