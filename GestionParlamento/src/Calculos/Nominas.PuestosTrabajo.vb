@@ -105,6 +105,10 @@ Partial Public Class Nominas
                             fechahastaRed = fechahasta
                         End If
 
+                        If fechdesdeRed > fechahastaRed Then
+                            Continue For
+                        End If
+
                         diasRealesnumnominas = CInt(Math.Max(0, fechahastaRed.Value.Subtract(fechdesdeRed.Value).TotalDays + 1))
                         diasSegunSS = diasSegunSS - diasRealesnumnominas
                         diasSegunSSrea = diasSegunSSrea - diasRealesnumnominas
@@ -144,10 +148,14 @@ Partial Public Class Nominas
 
                         Dim fechahastaPar As Date?
 
-                        If parcialidad.FECHAFIN >= fechahasta Then
+                        If parcialidad.FECHAFIN Is Nothing OrElse parcialidad.FECHAFIN >= fechahasta Then
                             fechahastaPar = fechahasta
                         Else
                             fechahastaPar = parcialidad.FECHAFIN
+                        End If
+
+                        If fechdesdePar > fechahastaPar Then
+                            Continue For
                         End If
 
                         diasRealesnumnominas = CInt(Math.Max(0, fechahastaPar.Value.Subtract(fechdesdePar.Value).TotalDays + 1))
