@@ -29,12 +29,13 @@ Namespace Calculos
                 Dim importe75Accidente As Double = 0
                 Dim Enfermedad As New EnfermedadPeriodos
                 'Si tiene enfermedad durante el mes
-                Dim ListaEnfermedades = per.ENFERMEDADES.Where(Function(x) (x.TIPOENFERMEDADESID = idTipoEnfermedad OrElse x.TIPOENFERMEDADESID = idTipoAccidentenoLaboral) AndAlso x.FECHAFIN.HasValue AndAlso x.FECHAINICIO <= nomina.FECHAFIN AndAlso x.FECHAFIN >= nomina.FECHAINICIO).OrderBy(Function(x) x.FECHAINICIO).ToList()
-                ' Declared outside both loops, so a value set for one leave carries over to later
-                ' leaves and accidents unless it is set again.
+                Dim ListaEnfermedades = per.ENFERMEDADES.Where(Function(x) (x.TIPOENFERMEDADESID = idTipoEnfermedad OrElse x.TIPOENFERMEDADESID = idTipoAccidentenoLaboral) AndAlso x.FECHAINICIO <= nomina.FECHAFIN AndAlso (Not x.FECHAFIN.HasValue OrElse x.FECHAFIN >= nomina.FECHAINICIO)).OrderBy(Function(x) x.FECHAINICIO).ToList()
+                ' Declared outside both loops and reset for each leave and each accident.
                 Dim prorrateoDiasMes As Integer = 0
                 For Each itemEnfermedad As bdParlamento.ENFERMEDADES In ListaEnfermedades
                     With itemEnfermedad
+
+                        prorrateoDiasMes = 0
 
                         Dim diasdespues As Integer = 0
                         Dim FechaFinEnfermedad As Date? = .FECHAFIN
@@ -84,6 +85,7 @@ Namespace Calculos
                         ' Cumulative day count at the end of this period. It runs from the leave's
                         ' own start, not the payroll start, plus any chained days.
                         diasdespues += Math.Max(0, (FechaFinEnfermedad - .FECHAINICIO).Value.TotalDays + 1)
+                        BaseRegulador = 0
                         If per.BASEANTERIORALABAJA.HasValue Then BaseRegulador = per.BASEANTERIORALABAJA.Value
                         ' The leave's BASE takes precedence over the person's base before the
                         ' leave, and the monthly base is the last fallback. An empty BASE is
@@ -106,7 +108,7 @@ Namespace Calculos
                         ' Days of this period that fall in cumulative days 16 to 20, less the ones
                         ' the chain already used. For example, a cumulative 25 with 10 days in the
                         ' period gives 20 - 15 = 5.
-                        diasantes_60 = Math.Max(0, Math.Max(0, Math.Min(diasdespues, 20) - Math.Max(diasdespues - factorDiasMes, 15)) - enfermedadesPeriodos)
+                        diasantes_60 = Math.Max(0, Math.Max(0, Math.Min(diasdespues, 20) - Math.Max(diasdespues - factorDiasMes, 15)))
                         ' Days of this period beyond cumulative day 20. With the figures above
                         ' this gives min(10, 5) = 5.
                         diasantes_75 = Math.Min(factorDiasMes, Math.Max(0, diasdespues - 20)) - enfermedadesConsalarioPeriodos
@@ -230,12 +232,13 @@ Namespace Calculos
                 Next
 
                 'Si tiene Accidente de Trabajo durante el mes, no es concurrente
-                Dim ListaAccidentes = per.ENFERMEDADES.Where(Function(x) x.TIPOENFERMEDADESID = idTipoAccidente).OrderBy(Function(x) x.FECHAINICIO).ToList()
-                ' Accidents are not filtered by date. One outside the period still adds a row and
-                ' a period.
+                Dim ListaAccidentes = per.ENFERMEDADES.Where(Function(x) x.TIPOENFERMEDADESID = idTipoAccidente AndAlso x.FECHAINICIO <= nomina.FECHAFIN AndAlso (Not x.FECHAFIN.HasValue OrElse x.FECHAFIN >= nomina.FECHAINICIO)).OrderBy(Function(x) x.FECHAINICIO).ToList()
+                ' Only accidents that overlap the period are taken, open-ended ones
+                ' included.
                 For Each Accidentes As bdParlamento.ENFERMEDADES In ListaAccidentes
                     With Accidentes
 
+                        prorrateoDiasMes = 0
                         Dim FechaFinEnfermedad As Date? = .FECHAFIN
                         If .FECHAFIN Is Nothing Then
                             FechaFinEnfermedad = nomina.FECHAFIN
@@ -255,6 +258,7 @@ Namespace Calculos
                         FechaFinEnfermedad = FechaFinPuestoAgrupado.Minimo(nomina.FECHAFIN.Minimo(FechaFinEnfermedad))
                         ' Capped by the natural days passed in, not by 30.
                         diasaccidente = Math.Min(diasnaturales, Math.Max(0, (FechaFinEnfermedad - FechaInicioEnfermedad).Value.TotalDays + 1))
+                        cuantiaentera = 0
                         If per.BASEANTERIORALABAJA.HasValue Then cuantiaentera = per.BASEANTERIORALABAJA.Value
                         If .BASE.HasValue Then cuantiaentera = .BASE.Value Else .BASE = 0
                         If cuantiaentera = 0 Then
