@@ -18,7 +18,7 @@ Partial Public Class Nominas
         Dim baseRJOM As Double = 0
         Dim basePagada As Double = 0
         Dim periodos As New MaternidadesPeriodos
-        For Each maternidad As bdParlamento.MATERNIDADES In per.MATERNIDADES.Where(Function(x) x.FECHAINICIO <= nomina.FECHAFIN And norbeno.Extensiones.DateTimeExtensions.Maximo(x.FECHAFIN, nomina.FECHAFIN) >= nomina.FECHAINICIO).ToList
+        For Each maternidad As bdParlamento.MATERNIDADES In per.MATERNIDADES.Where(Function(x) x.FECHAINICIO <= nomina.FECHAFIN And If(x.FECHAFIN, nomina.FECHAFIN) >= nomina.FECHAINICIO).ToList
             Dim FechaIniTram As Date?
             Dim FechaFinTram As Date? = maternidad.FECHAFIN
             Dim diasSinAjuste As Integer
@@ -43,6 +43,7 @@ Partial Public Class Nominas
             If FechaIniTram > nomina.FECHAINICIO AndAlso (nomina.FECHAFIN.Value - nomina.FECHAINICIO.Value).TotalDays + 1 = 29 AndAlso nomina.MES = 2 Then dias += 1
             ' The maternity's own base wins over BASEANTERIORALABAJA. If both give zero, basemes
             ' is used.
+            basefinal = 0
             If per.BASEANTERIORALABAJA IsNot Nothing Then basefinal = Convert.ToDouble(per.BASEANTERIORALABAJA.Value)
             If maternidad.BASECOTIZACIONSEGURIDADSOCIAL IsNot Nothing Then basefinal = Convert.ToDouble(maternidad.BASECOTIZACIONSEGURIDADSOCIAL.Value)
             If basefinal = 0 Then basefinal = basemes
@@ -83,7 +84,7 @@ Partial Public Class Nominas
         Dim basePagar As Double = 0
 
         Dim PagoDirecto As New PagoDirectoSeguridadSocial
-        For Each pagoDelegado As DIFERENCIAPAGODELEGADO In per.DIFERENCIAPAGODELEGADO.Where(Function(x) x.FECHAINICIO <= nomina.FECHAFIN And norbeno.Extensiones.DateTimeExtensions.Maximo(x.FECHAFIN, nomina.FECHAFIN) >= nomina.FECHAINICIO).ToList
+        For Each pagoDelegado As DIFERENCIAPAGODELEGADO In per.DIFERENCIAPAGODELEGADO.Where(Function(x) x.FECHAINICIO <= nomina.FECHAFIN And If(x.FECHAFIN, nomina.FECHAFIN) >= nomina.FECHAINICIO).ToList
             Dim FechaIniTram As Date?
             Dim FechaFinTram As Date? = pagoDelegado.FECHAFIN
             If pagoDelegado.FECHAFIN Is Nothing Then FechaFinTram = nomina.FECHAFIN
@@ -91,7 +92,7 @@ Partial Public Class Nominas
             FechaIniTram = FechaInicioPuestoAgrupado.Maximo(nomina.FECHAINICIO.Maximo(pagoDelegado.FECHAINICIO))
             FechaFinTram = FechaFinPuestoAgrupado.Minimo(nomina.FECHAFIN.Minimo(FechaFinTram))
             'Compruebo si fue dado de baja, si se dio de baja se pondra que el periodo finalizo ese dia
-            If per.FECHABAJA >= nomina.FECHAINICIO And per.FECHABAJA <= nomina.FECHAFIN Then FechaFinTram = per.FECHABAJA
+            If per.FECHABAJA >= nomina.FECHAINICIO And per.FECHABAJA <= nomina.FECHAFIN Then FechaFinTram = FechaFinTram.Minimo(per.FECHABAJA)
 
             dias = Math.Max(0, (FechaFinTram.Value - FechaIniTram.Value).TotalDays + 1)
             BaseBonificada = pagoDelegado.BASEPAGODIRECTO
@@ -153,6 +154,7 @@ Partial Public Class Nominas
                     FechaIniTram = NominaOriginacion.FECHAINICIO.Maximo(PermisosSinRetribucion.FECHAINICIO)
                 End If
                 FechaFinTram = FechaFinPuestoAgrupado.Minimo(NominaOriginacion.FECHAFIN.Minimo(FechaFinTram))
+                basefinal = 0
                 dias = Math.Max(0, (FechaFinTram.Value - FechaIniTram.Value).TotalDays + 1)
                 ' VB And binds tighter than Or. The base becomes basemes for the current payroll,
                 ' or for a same-month leave flagged NOMINASEGURIDADSOCIAL, and only while
