@@ -72,9 +72,8 @@ Partial Public Class Nominas
                             End If
                         End If
                         If add And totalcon <> 0 Then
-                            ' Sums every line of the payslip with this concept, not only this
-                            ' group's lines.
-                            Dim suma = CDbl(nc.NOMINATRABAJADORLINEA.Where(Function(x) x.IDCONCEPTOGENERAL = ln.IDCONCEPTOGENERAL).Sum(Function(y) y.CANTIDAD * y.IMPORTE))
+                            ' Uses this group's own total.
+                            Dim suma = CDbl(totalcon)
                             suma = Math.Round(suma, 2, MidpointRounding.AwayFromZero)
                             ' If the detail already includes the concept name, it is used alone so
                             ' the name is not repeated.
