@@ -20,6 +20,7 @@ Namespace Calculos
         Public Shared Function GenerarLiquidaciones(ByVal Worker As BackgroundWorker, idNomina As Integer, Personas As List(Of Integer), bd As BBDD, GuardarEnBD As Boolean) As List(Of NOMINATRABAJADORCABECERA)
             Debug.WriteLine(Now)
             Dim DietasLiquidadasGenerada As New List(Of NOMINATRABAJADORCABECERA)
+            Dim sftp As SftpClient = Nothing
             Try
                 With bd
                     Dim bdp As parlamentoEntities = NuevaConexion(bd, NivelLogs.NINGUNO, "", "")
@@ -27,7 +28,6 @@ Namespace Calculos
                     ' First, so a missing code or name throws and ends the run.
                     Dim lstEnumeraciones As List(Of ENUMERACIONES) = (From n In bdp.ENUMERACIONES Select n).ToList
                     Dim lstConceptos As List(Of CONCEPTOSGENERALES) = (From n In bdp.CONCEPTOSGENERALES Select n).ToList
-                    Dim sftp As SftpClient
                     ' First throws when idNomina does not exist.
                     Dim nomina As bdParlamento.NOMINAS = (From n In bdp.NOMINAS Where n.IDNOMINAS = idNomina).First
                     ' Connects once before the loop, so a failed connection aborts before any
@@ -124,7 +124,7 @@ Namespace Calculos
                             DietasTotales.ESLIQUIDACIONDIPUTADO = True
                             Dim soloJP As Boolean = False
                             Dim uniotype As Integer = (From n In lstEnumeraciones Where n.CODIGO = "TIPSES.JP").First.IDENUMERACION
-                            soloJP = (From n In Persona.TIPOSSESIONES Where n.IDTIPOSSESIONES = uniotype).Count = 1 And Persona.PERTENECEAMESA = False
+                            soloJP = (From n In Persona.TIPOSSESIONES Where n.IDTIPOSESION = uniotype).Count = 1 And Persona.TIPOSSESIONES.Count = 1 And Persona.PERTENECEAMESA = False
 
                             ' Cancellation is checked only here, once per compensated member. The
                             ' marker message lets the Catch tell it apart from real errors.
@@ -154,6 +154,7 @@ Namespace Calculos
                                 ' start, so a session on the start date lands at Mes(3) and one
                                 ' six days later at Mes(9).
                                 i = FFAD(ASISTENCIA.SESIONES.FECHAHORAINICIO.Value) - FD0 + 1
+                                If i < 0 OrElse i > 41 Then Continue For
 
 
                                 'si es positivo lo reducimos en un día por el dia 0
@@ -244,7 +245,7 @@ Namespace Calculos
                             Dim PeajeOtren As String = ""
                             For da = Diasemanainicio To UltimoDia
                                 dKmsPorConcepto += Mes(da)
-                                If Not Persona.TIPOSSESIONES.Where(Function(x) x.ENUMERACIONES.CODIGO = "TIPSES.CA").Count Then
+                                If Not Persona.TIPOSSESIONES.Any(Function(x) x.ENUMERACIONES.CODIGO = "TIPSES.CA") Then
                                     If Persona.KILOMETROS <= 300 Then
                                         Dim iguales As Integer = 0
                                         ' Loops over the tags of the longer text and looks for
@@ -542,6 +543,8 @@ Namespace Calculos
                                 pp.Progreso = 100
                                 pp.FechaInicio = Now
                                 If GuardarEnBD Then Worker.ReportProgress(contador * 100 / cantidad, pp)
+                            ElseIf GuardarEnBD Then
+                                bdp.SaveChanges()
                             End If
                         End If
                     Next
@@ -562,6 +565,7 @@ Namespace Calculos
                 End If
                 Throw New Exception(ex.Message & "  " & ex.StackTrace, ex)
             Finally
+                If sftp IsNot Nothing Then sftp.Dispose()
                 Debug.WriteLine(DietasLiquidadasGenerada.Count)
             End Try
         End Function
