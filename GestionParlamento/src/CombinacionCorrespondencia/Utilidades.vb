@@ -24,7 +24,7 @@ Public Class Utilidades
             DevExpress.Xpf.Core.DXSplashScreen.SetState("Fusionando datos ...")
 
             'Descomprimimos/preparamos el paquete de modelos con el fichero que corresponda.
-            Dim re As New RichEditControl()
+            Using re As New RichEditControl()
             re.LoadDocument(New MemoryStream(Plantilla), DocumentFormat.OpenXml)
             Dim mfd As MailMergeOptions = re.CreateMailMergeOptions()
             mfd.DataSource = Datos
@@ -32,6 +32,7 @@ Public Class Utilidades
             Dim ReDocument As New MemoryStream
             re.MailMerge(mfd, ReDocument, DocumentFormat.OpenXml)
             Return ReDocument
+            End Using
 
 
         Catch ex As Exception
@@ -77,10 +78,11 @@ Public Class Utilidades
         Try
             Dim ReDocument As MemoryStream = FusionaPlantillaConDatos(Plantilla, Datos)
             ReDocument.Seek(0, SeekOrigin.Begin)
-            Dim re As New RichEditControl()
+            Using re As New RichEditControl()
             re.LoadDocument(ReDocument, DocumentFormat.OpenXml)
             If DevExpress.Xpf.Core.DXSplashScreen.IsActive = True Then DevExpress.Xpf.Core.DXSplashScreen.Close()
             re.ExportToPdf(FicheroPDFDestino)
+            End Using
 
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
@@ -109,7 +111,7 @@ Public Class Utilidades
             Comun.MuestraEspera()
             DevExpress.Xpf.Core.DXSplashScreen.SetState("Imprimiendo ...")
             ReDocument.Seek(0, SeekOrigin.Begin)
-            Dim re As New RichEditControl()
+            Using re As New RichEditControl()
             re.LoadDocument(ReDocument, DocumentFormat.OpenXml)
             ' The splash is closed before printing, so it is not shown while the print dialog is
             ' open.
@@ -121,6 +123,7 @@ Public Class Utilidades
             Else
                 re.ShowPrintDialog()
             End If
+            End Using
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         Finally
@@ -138,12 +141,13 @@ Public Class Utilidades
             Comun.MuestraEspera()
             DevExpress.Xpf.Core.DXSplashScreen.SetState("Generando PDF ...")
             ReDocument.Seek(0, SeekOrigin.Begin)
-            Dim re As New RichEditControl()
+            Using re As New RichEditControl()
             re.LoadDocument(ReDocument, DocumentFormat.OpenXml)
             DevExpress.Xpf.Core.DXSplashScreen.Close()
             Dim msPdf As New MemoryStream
             re.ExportToPdf(msPdf)
             Return msPdf.ToArray
+            End Using
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         Finally
@@ -214,15 +218,15 @@ Public Class Utilidades
                             ' More than one day in the block switches the wording to the plural
                             ' "días".
                             If ListSesionesPrimerasAsistencias.Count > 1 Then '"s" en sesiones.
-                                cb.Cuerpo = " a la sesión de Pleno  celebrada los días "
+                                cb.Cuerpo = cb.Cuerpo + " a la sesión de Pleno  celebrada los días "
                             Else
-                                cb.Cuerpo = " a la sesión de Pleno  celebrada el día "
+                                cb.Cuerpo = cb.Cuerpo + " a la sesión de Pleno  celebrada el día "
                             End If
 
                             Dim nDiaPri As Integer = 0
                             For Each dia As Integer In ListSesionesPrimerasAsistencias.ToList
                                 nDiaPri += 1
-                                If nDiaPri = ListSesionesPrimerasAsistencias.Count Then
+                                If nDiaPri = ListSesionesPrimerasAsistencias.Count AndAlso nDiaPri > 1 Then
                                     'Si este es el último elemento de la lista, en lugar de poner una coma ponemos " y " delante.
                                     cb.Cuerpo = cb.Cuerpo + " y " + dia.ToString
                                 Else
@@ -265,10 +269,10 @@ Public Class Utilidades
                                 End If
                             Next
 
-                            ' nSesIn already counts s, so this branch runs only while sessions
-                            ' remain after s. It resets the absentees and opens the next block
-                            ' with s's day and attendance.
-                            If nSesiones > nSesIn Then
+                            ' nSesIn already counts s. This branch resets the absentees and
+                            ' opens the next block with s's day and attendance, also when s is
+                            ' the last session.
+                            If nSesiones >= nSesIn Then
                                 ' The copy comes from the master list of active members, so each
                                 ' block starts with everyone absent. Removing attendees never
                                 ' alters arrCodigosDiputadosDeAlta.
@@ -317,7 +321,7 @@ Public Class Utilidades
                         Dim nDiaFin As Integer = 0
                         For Each dia As Integer In ListSesionesPrimerasAsistencias.ToList
                             nDiaFin += 1
-                            If nDiaFin = ListSesionesPrimerasAsistencias.Count Then
+                            If nDiaFin = ListSesionesPrimerasAsistencias.Count AndAlso nDiaFin > 1 Then
                                 'Si este es el último elemento de la lista, en lugar de poner una coma ponemos " y " delante.
                                 cb.Cuerpo = cb.Cuerpo + " y " + dia.ToString
                             Else

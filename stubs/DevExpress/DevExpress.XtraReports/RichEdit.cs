@@ -31,9 +31,11 @@ namespace DevExpress.XtraRichEdit
 {
     public enum DocumentFormat { Undefined = 0, PlainText = 1, Rtf = 2, Html = 3, OpenXml = 4 }
 
-    public class RichEditControl
+    public class RichEditControl : IDisposable
     {
         byte[] docx;
+
+        public void Dispose() => docx = null;
 
         public void LoadDocument(Stream stream, DocumentFormat documentFormat)
         {
