@@ -10,8 +10,7 @@ Partial Public Class Comun
 
             For Each reloj In relojes
                 Try
-                    Dim bdr As New bdReloj.controlhorarioEntities
-                    bdr = bdReloj.Utilidades.Conectar(reloj.IP, "controlhorario", reloj.USUARIO, reloj.CONTRASENNA, reloj.PUERTO.Value)
+                    Using bdr As bdReloj.controlhorarioEntities = bdReloj.Utilidades.Conectar(reloj.IP, "controlhorario", reloj.USUARIO, reloj.CONTRASENNA, reloj.PUERTO.Value)
 
                     ' A person is matched by staff number or by NIF, and only the first match is
                     ' updated.
@@ -27,6 +26,7 @@ Partial Public Class Comun
                         bdr.SaveChanges()
 
                     End If
+                    End Using
 
                 Catch ex As Exception
                     ' The error is reported for this clock only, and the loop carries on with the
@@ -48,17 +48,17 @@ Partial Public Class Comun
         Try
             ' Senior officials (TIPPER.ALTOCARGO) and people without a type are never sent to the
             ' clocks.
-            If Persona.IDTIPO.HasValue And Persona.ENUMERACIONES3.CODIGO <> "TIPPER.ALTOCARGO" Then
+            If Persona.IDTIPO.HasValue AndAlso Persona.ENUMERACIONES3.CODIGO <> "TIPPER.ALTOCARGO" Then
                 Dim Relojes As List(Of bdParlamento.RELOJES) = (From X In bd.RELOJES Where X.ACTIVO = True).ToList
 
                 For Each r In Relojes
                     Try
-                        Dim bdr As New bdReloj.controlhorarioEntities
-                        bdr = bdReloj.Utilidades.Conectar(r.IP, "controlhorario", r.USUARIO, r.CONTRASENNA, r.PUERTO.Value)
+                        Using bdr As bdReloj.controlhorarioEntities = bdReloj.Utilidades.Conectar(r.IP, "controlhorario", r.USUARIO, r.CONTRASENNA, r.PUERTO.Value)
 
                         ' The overload rethrows any error, so a failing clock is reported here and
                         ' the other clocks are still processed.
                         AlmacenaPersonasTarjetas(bd, Persona, bdr)
+                        End Using
 
                     Catch ex As Exception
                         MuestraAviso("Error Almacenando Personas/Tarjetas en el Reloj " & r.DESCRIPCION & ". Pongase en contacto con informática.", "Error")
@@ -150,10 +150,10 @@ Partial Public Class Comun
 
             ' There is no per-clock catch here, so the first clock that fails stops the rest.
             For Each r In Relojes
-                Dim bdr As New bdReloj.controlhorarioEntities
-                bdr = bdReloj.Utilidades.Conectar(r.IP, "controlhorario", r.USUARIO, r.CONTRASENNA, r.PUERTO.Value)
+                Using bdr As bdReloj.controlhorarioEntities = bdReloj.Utilidades.Conectar(r.IP, "controlhorario", r.USUARIO, r.CONTRASENNA, r.PUERTO.Value)
 
                 AlmacenaTarjetaMaestra(bd, Tarjeta, bdr)
+                End Using
 
             Next
 
