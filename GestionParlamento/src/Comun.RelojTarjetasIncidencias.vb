@@ -43,8 +43,7 @@ Partial Public Class Comun
     Public Shared Sub EliminaTarjeta(bd As parlamentoEntities, NumeroTarjeta As String)
         Dim l = bd.RELOJES.ToList
         For Each v In l
-            Dim bdr As New bdReloj.controlhorarioEntities
-            bdr = Utilidades.Conectar(v.IP, "controlhorario", v.USUARIO, v.CONTRASENNA, v.PUERTO)
+            Using bdr As bdReloj.controlhorarioEntities = Utilidades.Conectar(v.IP, "controlhorario", v.USUARIO, v.CONTRASENNA, v.PUERTO)
 
             If bdr.tarjetas.Any(Function(x) x.NumeroTarjeta = NumeroTarjeta) Then
                 Dim TarjetaR As bdReloj.tarjetas = bdr.tarjetas.First(Function(x) x.NumeroTarjeta = NumeroTarjeta)
@@ -59,6 +58,7 @@ Partial Public Class Comun
                 ' changed; there is no Try here, so the exception reaches the caller.
                 bdr.SaveChanges()
             End If
+            End Using
         Next
 
     End Sub
@@ -66,14 +66,14 @@ Partial Public Class Comun
     Public Shared Sub EliminaIncidencias(bd As parlamentoEntities, CodigoIncidencia As String)
         Dim l = bd.RELOJES.ToList
         For Each v In l
-            Dim bdr As New bdReloj.controlhorarioEntities
-            bdr = Utilidades.Conectar(v.IP, "controlhorario", v.USUARIO, v.CONTRASENNA, v.PUERTO)
+            Using bdr As bdReloj.controlhorarioEntities = Utilidades.Conectar(v.IP, "controlhorario", v.USUARIO, v.CONTRASENNA, v.PUERTO)
 
             If bdr.incidencias.Any(Function(x) x.Codigo = CodigoIncidencia) Then
                 Dim IncidenciaR As bdReloj.incidencias = bdr.incidencias.First(Function(x) x.Codigo = CodigoIncidencia)
                 bdr.incidencias.DeleteObject(IncidenciaR)
                 bdr.SaveChanges()
             End If
+            End Using
         Next
     End Sub
 
@@ -83,9 +83,9 @@ Partial Public Class Comun
         Try
             Dim l = bd.RELOJES.ToList
             For Each v In l
-                Dim bdr As New bdReloj.controlhorarioEntities
-                bdr = Utilidades.Conectar(v.IP, "controlhorario", v.USUARIO, v.CONTRASENNA, v.PUERTO)
+                Using bdr As bdReloj.controlhorarioEntities = Utilidades.Conectar(v.IP, "controlhorario", v.USUARIO, v.CONTRASENNA, v.PUERTO)
                 AlmacenaIncidencias(bd, Incidencia, bdr)
+                End Using
             Next
         Catch ex As Exception
             DXMessageBox.Show(ex.Message, "Error")
