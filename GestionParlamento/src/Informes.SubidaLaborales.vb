@@ -15,7 +15,7 @@ Partial Public Class Informes
 
         Try
 
-            Dim uEntidad = Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), NivelLogs.Debug, "", "")
+            Using uEntidad = Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), NivelLogs.Debug, "", "")
             Dim wd As New Workbook
 
             ' The template is the stored file with code "ATRSUBFUN". If it is missing, First
@@ -775,13 +775,13 @@ Partial Public Class Informes
 
                                 If RegTrienio.TIPO = "A" Then
 
-                                    ' DESCRIPCION is read positionally. Characters 1–2 pick
-                                    ' the first rate and characters 4–5, trimmed, pick the
+                                    ' DESCRIPCION is read positionally. Characters 1–2, trimmed,
+                                    ' pick the first rate and characters 4–5, trimmed, pick the
                                     ' second. A description shorter than 5 characters throws
                                     ' and aborts the whole report. TIPO "A" uses the monthly
                                     ' administration rates and "P" the monthly parliament
                                     ' rates.
-                                    Select Case RegTrienio.DESCRIPCION.Substring(0, 2)
+                                    Select Case RegTrienio.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             ImportePuestoTRienio = TRIENIOSA1
                                         Case "A2"
@@ -810,7 +810,7 @@ Partial Public Class Informes
 
                                 If RegTrienio.TIPO = "P" Then
 
-                                    Select Case RegTrienio.DESCRIPCION.Substring(0, 2)
+                                    Select Case RegTrienio.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             ImportePuestoTRienio = TOTALHORASTRIENIOSTOTALUNTIL6CATORCE_A1
                                         Case "A2"
@@ -879,7 +879,7 @@ Partial Public Class Informes
                                 If RegTrienio.TIPO = "A" Then
 
                                     'BUSCAR CATEGORIA
-                                    Select Case RegTrienio.DESCRIPCION.Substring(0, 2)
+                                    Select Case RegTrienio.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             ImportePuestoTRienio = MENSUALIDADESSINTRIENIOS_A1
                                         Case "A2"
@@ -909,7 +909,7 @@ Partial Public Class Informes
                                 If RegTrienio.TIPO = "P" Then
 
                                     'BUSCAR CATEGORIA
-                                    Select Case RegTrienio.DESCRIPCION.Substring(0, 2)
+                                    Select Case RegTrienio.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             ImportePuestoTRienio = TRIENIOSPROTOCOLOA1
                                         Case "A2"
@@ -1042,6 +1042,7 @@ Partial Public Class Informes
             File.WriteAllBytes("c:\tmp\ATRASOSLABORALES2018.xls", wd.SaveDocument(DocumentFormat.Xls))
 
             System.Windows.Forms.MessageBox.Show("Documento generado  'c:\tmp\ATRASOSLABORALES2018.xls'")
+            End Using
         Catch ex As Exception
             ' Any failure shows the message and stack trace. Nothing is written, because the
             ' save is the last step.
