@@ -12,7 +12,7 @@ Partial Public Class Informes
     ''' </summary>
     Public Shared Sub SubidaInterino()
         Try
-            Dim db = bdParlamento.Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), NivelLogs.Errores, "", "")
+            Using db = bdParlamento.Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), NivelLogs.Errores, "", "")
             Dim wb As Workbook = New Workbook()
             ' First throws if no template with that code exists, and the error ends in the Catch
             ' below.
@@ -585,7 +585,7 @@ Partial Public Class Informes
                                 ' parliament amounts. With any other TIPO, or an unlisted group,
                                 ' the amounts left by the previous record are reused.
                                 If dif.TIPO = "A" Then
-                                    Select Case dif.DESCRIPCION.Substring(0, 2)
+                                    Select Case dif.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             elImporte1068 = _0224
                                         Case "A2"
@@ -613,7 +613,7 @@ Partial Public Class Informes
                                 End If
 
                                 If dif.TIPO = "P" Then
-                                    Select Case dif.DESCRIPCION.Substring(0, 2)
+                                    Select Case dif.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             elImporte1068 = _0228
                                         Case "A2"
@@ -663,7 +663,7 @@ Partial Public Class Informes
                             Dim listaDiferencias = oNominaCabeceraMes.PERSONAS.DIFERENCIATRIENIOS.Where(Function(x) x.IDNOMINA = oNominaCabeceraMes.IDNOMINA).ToList
                             For Each dif In listaDiferencias
                                 If dif.TIPO = "A" Then
-                                    Select Case dif.DESCRIPCION.Substring(0, 2)
+                                    Select Case dif.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             elImporte1068 = _1228
                                         Case "A2"
@@ -689,7 +689,7 @@ Partial Public Class Informes
                                     End Select
                                 End If
                                 If dif.TIPO = "P" Then
-                                    Select Case dif.DESCRIPCION.Substring(0, 2)
+                                    Select Case dif.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             elImporte1068 = _0238
                                         Case "A2"
@@ -787,6 +787,7 @@ Partial Public Class Informes
             ' file. The folder must already exist, and an existing file is overwritten.
             File.WriteAllBytes("c:\tmp\ATRASOSINTERINOS2018.xls", wb.SaveDocument(DocumentFormat.Xls))
             System.Windows.Forms.MessageBox.Show("Documento generado  'c:\tmp\ATRASOSINTERINOS2018.xls'")
+            End Using
         Catch ex As Exception
             ' Any failure, including a missing lookup row, is only shown to the user and is not
             ' rethrown.
