@@ -26,7 +26,7 @@ Partial Public Class Informes
     ''' </summary>
     Public Shared Sub SubidaEventuales()
         Try
-            Dim entidades As bd.parlamentoEntities = bd.Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), bd.NivelLogs.Normal, "", "")
+            Using entidades As bd.parlamentoEntities = bd.Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), bd.NivelLogs.Normal, "", "")
             Dim libro As New Workbook
             ' First throws if the template code is missing, which ends the run in the Catch.
             Dim datosPlantilla As Byte() = entidades.PLANTILLAS.Where(Function(x) x.CODIGO = "ATRSUBFUN").First.FICHEROS.FICHERO
@@ -693,7 +693,7 @@ Partial Public Class Informes
                             Dim listaDiferencias As List(Of bd.DIFERENCIATRIENIOS) = nomina.PERSONAS.DIFERENCIATRIENIOS.Where(Function(x) x.IDPERSONA = nomina.IDPERSONA).ToList
                             For Each Grupo In listaDiferencias
                                 If Grupo.TIPO = "A" Then
-                                    Select Case Grupo.DESCRIPCION.Substring(0, 2)
+                                    Select Case Grupo.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             subiGrupo = trienioA1
                                         Case "A2"
@@ -705,7 +705,7 @@ Partial Public Class Informes
                                         Case "E"
                                             subiGrupo = trienioE
                                     End Select
-                                    Select Case "NOM.TRI" & Grupo.DESCRIPCION.Substring(3, 2).Trim
+                                    Select Case Grupo.DESCRIPCION.Substring(3, 2).Trim
                                         Case "A1"
                                             restaGrupo = trienioA1
                                         Case "A2"
@@ -719,7 +719,7 @@ Partial Public Class Informes
                                     End Select
                                 End If
                                 If Grupo.TIPO = "P" Then
-                                    Select Case Grupo.DESCRIPCION.Substring(0, 2)
+                                    Select Case Grupo.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             subiGrupo = complDestinoA1
                                         Case "A2"
@@ -846,7 +846,7 @@ Partial Public Class Informes
                             Dim importeTrienios As Double
                             For Each Grupo In listaDiferencias
                                 If Grupo.TIPO = "A" Then
-                                    Select Case Grupo.DESCRIPCION.Substring(0, 2)
+                                    Select Case Grupo.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             subiGrupo = complEspecificoA1
                                         Case "A2"
@@ -858,7 +858,7 @@ Partial Public Class Informes
                                         Case "E"
                                             subiGrupo = complEspecificoE
                                     End Select
-                                    Select Case "NOM.TRI" & Grupo.DESCRIPCION.Substring(3, 2).Trim
+                                    Select Case Grupo.DESCRIPCION.Substring(3, 2).Trim
                                         Case "A1"
                                             restaGrupo = complEspecificoA1
                                         Case "A2"
@@ -875,7 +875,7 @@ Partial Public Class Informes
                                     Dim fallobreak As String = ""
                                 End If
                                 If Grupo.TIPO = "P" Then
-                                    Select Case Grupo.DESCRIPCION.Substring(0, 2)
+                                    Select Case Grupo.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             subiGrupo = ComplDestinoTribunalesA1
                                         Case "A2"
@@ -990,6 +990,7 @@ Partial Public Class Informes
             ' The directory must already exist; an existing file with this name is overwritten.
             File.WriteAllBytes("c:\tmp\ATRASOSEVENTUALES2018.xls", libro.SaveDocument(DevExpress.Spreadsheet.DocumentFormat.Xls))
             MessageBox.Show("Documento generado  'c:\tmp\ATRASOSEVENTUALES2018.xls'")
+            End Using
         Catch ex As Exception
             ' On any failure the workbook built so far is discarded and only the message and stack
             ' trace are shown.
