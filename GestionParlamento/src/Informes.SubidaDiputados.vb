@@ -19,7 +19,7 @@ Partial Public Class Informes
         Try
             ' Every First or Last below throws when nothing matches. The Catch then shows the
             ' message, and no file is written.
-            Dim entidad As bdParlamento.parlamentoEntities = bdParlamento.Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), bdParlamento.NivelLogs.SOLO_ERRORES, "", "")
+            Using entidad As bdParlamento.parlamentoEntities = bdParlamento.Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), bdParlamento.NivelLogs.SOLO_ERRORES, "", "")
             Dim vdWorkBook As New Workbook
             Dim fichero() As Byte = (From x In entidad.PLANTILLAS Where x.CODIGO = "ATRSUBFUN" Select fic = x.FICHEROS.FICHERO).First
             vdWorkBook.LoadDocument(fichero, DocumentFormat.Xls)
@@ -465,7 +465,7 @@ Partial Public Class Informes
                                     ' DESCRIPCION must hold the first group in characters 1-2 and
                                     ' the second group in characters 4-5. A shorter text makes
                                     ' Substring throw and stops the whole report.
-                                    Select Case ta.DESCRIPCION.Substring(0, 2)
+                                    Select Case ta.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             tc0ax = tri1e
                                         Case "A2"
@@ -491,7 +491,7 @@ Partial Public Class Informes
                                     End Select
                                 End If
                                 If ta.TIPO = "P" Then
-                                    Select Case ta.DESCRIPCION.Substring(0, 2)
+                                    Select Case ta.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             tc0ax = tripade
                                         Case "A2"
@@ -541,7 +541,7 @@ Partial Public Class Informes
                             Dim trieniosAdmin = (From x In n.PERSONAS.DIFERENCIATRIENIOS Where x.IDDIFERENCIATRIENIOS > n.NOMINAS.AÑO And x.PAGAEXTRA = True).ToList
                             For Each ta In trieniosAdmin
                                 If ta.TIPO = "A" Then
-                                    Select Case ta.DESCRIPCION.Substring(0, 2)
+                                    Select Case ta.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             totcn1 = tri2e
                                         Case "A2"
@@ -567,7 +567,7 @@ Partial Public Class Informes
                                     End Select
                                 End If
                                 If ta.TIPO = "P" Then
-                                    Select Case ta.DESCRIPCION.Substring(0, 2)
+                                    Select Case ta.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             totcn1 = tripade2
                                         Case "A2"
@@ -682,6 +682,7 @@ Partial Public Class Informes
             ' replaced. A missing c:\tmp folder throws, and the Catch reports it.
             IO.File.WriteAllBytes("c:\tmp\ATRASOSDIUTADOS2018.xls", vdWorkBook.SaveDocument(DocumentFormat.Xls))
             System.Windows.Forms.MessageBox.Show("Documento generado  'c:\tmp\ATRASOSDIUTADOS2018.xls'")
+            End Using
         Catch ex As Exception
             ' Any exception ends the whole report. Nothing is written, because saving happens only
             ' at the end.
