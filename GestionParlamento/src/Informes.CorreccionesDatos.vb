@@ -51,8 +51,8 @@ Partial Public Class Informes
         Do Until Dias >= 0
             If Meses = 0 Then
                 ' DateSerial with day 0 gives the last day of the previous month, so this adds the
-                ' length of ldtfecha1's own month.
-                Dias = Dias + Day(DateSerial(Year(ldtfecha1), Month(ldtfecha1) + 1, 0))
+                ' length of the month before ldtfecha1's month.
+                Dias = Dias + Day(DateSerial(Year(ldtfecha1), Month(ldtfecha1), 0))
             Else
                 Dias = Dias + Day(DateSerial(Year(A), Month(A) + 1, 0))
             End If

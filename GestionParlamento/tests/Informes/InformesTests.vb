@@ -254,11 +254,11 @@ Public Class InformesTests
     End Sub
 
     ' Time in office (years, months, days) from the earlier date to the later one: missing days borrow the
-    ' month before the later date (February 2024 has 29), or the later date's own month when no month is left.
+    ' month before the later date (February 2024 has 29), also when no month is left.
     <Fact>
     Public Sub ElTiempoEntreDosFechasPideDiasAlMesAnterior()
         Assert.Equal({4, 1, 14}, CType(GestionParlamento.Informes.Calculatiempo(#3/5/2024#, #1/20/2020#), Integer()))
-        Assert.Equal({3, 11, 16}, CType(GestionParlamento.Informes.Calculatiempo(#3/5/2024#, #3/20/2020#), Integer()))
+        Assert.Equal({3, 11, 14}, CType(GestionParlamento.Informes.Calculatiempo(#3/5/2024#, #3/20/2020#), Integer()))
         Assert.Equal({0, 0, 0}, CType(GestionParlamento.Informes.Calculatiempo(#3/5/2024#, #3/5/2024#), Integer()))
     End Sub
 
