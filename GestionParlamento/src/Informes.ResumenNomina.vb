@@ -315,7 +315,7 @@ Partial Public Class Informes
                                             End If
                                         Else
                                             If Ok = 0 Then
-                                                T.Mutua = bd.ENUMERACIONES.First(Function(x) x.IDENUMERACION = C.PERSONAS.IDMUTUA).DESCRIPCION
+                                                If C.PERSONAS.IDMUTUA IsNot Nothing Then T.Mutua = bd.ENUMERACIONES.First(Function(x) x.IDENUMERACION = C.PERSONAS.IDMUTUA).DESCRIPCION
                                                 Ok = 1
                                                 MutDesc = Lin.APLICACIONPRESUPUESTARIA
                                             End If
@@ -370,7 +370,7 @@ Partial Public Class Informes
                                                 End If
                                                 If Lin.TIENEDESGLOSE Then
                                                     If Lin.NOMINATRABAJADORLINEADESGLOSE.Any(Function(x) x.TOTALDEDUCCIONES < 0) Then
-                                                        Dim DeduccionesACuenta As Double = Lin.NOMINATRABAJADORLINEADESGLOSE.Where(Function(x) x.TOTALDEDUCCIONES < 0).Sum(Function(x) x.TOTALRETRIBUCIONES)
+                                                        Dim DeduccionesACuenta As Double = Lin.NOMINATRABAJADORLINEADESGLOSE.Where(Function(x) x.TOTALDEDUCCIONES < 0).Sum(Function(x) x.TOTALDEDUCCIONES)
                                                         If RR.Totales.Any(Function(x) x.AplicacionPresupuestaria = Lin.APLICACIONPRESUPUESTARIA) Then
                                                             Dim RTA As TotalPorAplicacionPresupuestaria
                                                             RTA = RR.Totales.First(Function(x) x.AplicacionPresupuestaria = Lin.APLICACIONPRESUPUESTARIA)
@@ -435,7 +435,7 @@ Partial Public Class Informes
                                                 End If
                                                 If Lin.TIENEDESGLOSE Then
                                                     If Lin.NOMINATRABAJADORLINEADESGLOSE.Any(Function(x) x.TOTALDEDUCCIONES < 0) Then
-                                                        Dim DeduccionesACuenta As Double = Lin.NOMINATRABAJADORLINEADESGLOSE.Where(Function(x) x.TOTALDEDUCCIONES < 0).Sum(Function(x) x.TOTALRETRIBUCIONES)
+                                                        Dim DeduccionesACuenta As Double = Lin.NOMINATRABAJADORLINEADESGLOSE.Where(Function(x) x.TOTALDEDUCCIONES < 0).Sum(Function(x) x.TOTALDEDUCCIONES)
                                                         If RR.Totales.Any(Function(x) x.AplicacionPresupuestaria = Lin.APLICACIONPRESUPUESTARIA) Then
                                                             Dim RTA As TotalPorAplicacionPresupuestaria
                                                             RTA = RR.Totales.First(Function(x) x.AplicacionPresupuestaria = Lin.APLICACIONPRESUPUESTARIA)
