@@ -132,17 +132,21 @@ Partial Public Class Informes
                         If Diputado.First.IDMUTUA2 IsNot Nothing Then
                             If Diputado.First.MUTUA2.DESCRIPCION = "SEGURIDAD SOCIAL" Then
                                 Detalle.DedSegSoc = Diputado.First.TOTALSEGURIDADSOCIAL.ToString("N2")
+                                If Not Diputado.First.MUTUA.DESCRIPCION = "SEGURIDAD SOCIAL" Then
+                                    Detalle.DedMutDerPas = CDec(Diputado.First.NOMINATRABAJADORLINEA.Where(Function(x) (x.DESCRIPCIONCONCEPTO.Contains("MUTUALIDAD")) Or (x.DESCRIPCIONCONCEPTO.Contains("DERECHOS"))).Sum(Function(x) x.IMPORTE)).ToString("N2")
+                                    Detalle.DedSegSoc = (Double.Parse(Detalle.DedSegSoc) - Double.Parse(Detalle.DedMutDerPas)).ToString("N2")
+                                End If
                             End If
                         End If
                         If Diputado.First.IDMUTUA2 IsNot Nothing Then
-                            If Not Diputado.First.MUTUA2.DESCRIPCION = "SEGURIDAD SOCIAL" Then
-                                ' When the second mutual fund is not social security, only the
+                            If Not Diputado.First.MUTUA2.DESCRIPCION = "SEGURIDAD SOCIAL" AndAlso Diputado.First.MUTUA.DESCRIPCION = "SEGURIDAD SOCIAL" Then
+                                ' When the second mutual fund is not social security and the first one is, only the
                                 ' lines of the first header whose concept text contains
                                 ' "MUTUALIDAD" or "DERECHOS" count as mutual deductions. Their sum
                                 ' is taken out of DedSegSoc. For example, a total of 500,00 with
                                 ' 120,00 of such lines gives DedSegSoc 380,00 and DedMutDerPas
                                 ' 120,00.
-                                Detalle.DedMutDerPas = (Diputado.First.NOMINATRABAJADORLINEA.Where(Function(x) (x.DESCRIPCIONCONCEPTO.Contains("MUTUALIDAD")) Or (x.DESCRIPCIONCONCEPTO.Contains("DERECHOS"))).Sum(Function(x) x.IMPORTE)).ToString("N2")
+                                Detalle.DedMutDerPas = CDec(Diputado.First.NOMINATRABAJADORLINEA.Where(Function(x) (x.DESCRIPCIONCONCEPTO.Contains("MUTUALIDAD")) Or (x.DESCRIPCIONCONCEPTO.Contains("DERECHOS"))).Sum(Function(x) x.IMPORTE)).ToString("N2")
                                 ' DedSegSoc must already hold a value here, which happens only
                                 ' when one of the two mutual funds is "SEGURIDAD SOCIAL".
                                 ' Double.Parse throws on Nothing.
@@ -189,7 +193,9 @@ Partial Public Class Informes
                     Comun.MuestraEspera()
 
                     ' CONECTAR SERVIDOR SFTP
-                    Dim sftpClient As SftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
+                    Dim sftpClient As SftpClient = Nothing
+                    Try
+                    sftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
                     sftpClient.Connect()
 
                     ' BORRAR TODOS LOS DOC RELACIONADOS CON EL MES.
@@ -259,8 +265,17 @@ Partial Public Class Informes
                             sftpClient.UploadFile(file, "retribuciones_diputados/" & n.AÑO.ToString & "/" & MesPDF & "/" & Nombre)
                         End If
                     Next
-                    sftpClient.Disconnect()
-                    DevExpress.Xpf.Core.DXSplashScreen.Close()
+                    Finally
+                        If sftpClient IsNot Nothing Then
+                            If sftpClient.IsConnected Then
+                                sftpClient.Disconnect()
+                            End If
+                            sftpClient.Dispose()
+                        End If
+                        If DevExpress.Xpf.Core.DXSplashScreen.IsActive Then
+                            DevExpress.Xpf.Core.DXSplashScreen.Close()
+                        End If
+                    End Try
                 Else
                     MuestraTransparencia(bd, idPlantilla, Transparencia, GrupoDocumentos, dc)
                 End If
