@@ -9,7 +9,7 @@ Partial Public Class Informes
 
         Try
 
-            Dim db As parlamentoEntities = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0))
+            Using db As parlamentoEntities = bdParlamento.Utilidades.NuevaConexion(dcn.BasesDatos(0))
             Dim Fichero = From x In db.PLANTILLAS Where x.CODIGO = "LISCESAN"
             Dim b() As Byte = Fichero.First.FICHEROS.FICHERO
 
@@ -97,6 +97,7 @@ Partial Public Class Informes
 
             IO.File.WriteAllBytes("c:\tmp\CESANTIA2019.xls", xx.SaveDocument(DocumentFormat.Xls))
             Process.Start("c:\tmp\CESANTIA2019.xls")
+            End Using
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         End Try
