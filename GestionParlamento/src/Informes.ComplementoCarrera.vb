@@ -91,8 +91,8 @@ Partial Public Class Informes
                             ' facc's month six years earlier. For a step on the 15th of a 31-day
                             ' March: amount * 3 + amount / 31 * 17, rounded to 2 decimals, halves
                             ' away from zero.
-                            meses_complemento = Math.Round(importe_complemento * (6 - fechaultimo.Month) + (importe_complemento / fechaultimo.Day * (fechaultimo.Day - facc.Day + 1)), 2, MidpointRounding.AwayFromZero)
-                            importe_complemento_3 = Math.Round(importe_complemento_2 * (6 - fechaultimo.Month) + (importe_complemento_2 / fechaultimo.Day * (fechaultimo.Day - facc.Day + 1)), 2, MidpointRounding.AwayFromZero)
+                            meses_complemento = Math.Round(importe_complemento * Math.Max(0, 6 - fechaultimo.Month) + (importe_complemento / fechaultimo.Day * (fechaultimo.Day - facc.Day + 1)), 2, MidpointRounding.AwayFromZero)
+                            importe_complemento_3 = Math.Round(importe_complemento_2 * Math.Max(0, 6 - fechaultimo.Month) + (importe_complemento_2 / fechaultimo.Day * (fechaultimo.Day - facc.Day + 1)), 2, MidpointRounding.AwayFromZero)
                         End If
 
                     End If
