@@ -22,9 +22,10 @@ Partial Public Class Informes
 
     Public Shared Sub SubidaFuncionarios()
         Try
-            Dim dcn As parlamentoEntities = bdParlamento.Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), NivelLogs.Errores, "", "")
+            Using dcn As parlamentoEntities = bdParlamento.Utilidades.NuevaConexion(Comun.dcn.BasesDatos(0), NivelLogs.Errores, "", "")
             Dim wbx As DevExpress.Spreadsheet.Workbook
             wbx = New DevExpress.Spreadsheet.Workbook()
+            Using wbx
             ' The template is stored as bytes and must be in Xls format to load.
             Dim plantilla = dcn.PLANTILLAS.First(Function(x) x.CODIGO = "ATRSUBFUN").FICHEROS.FICHERO
             wbx.LoadDocument(plantilla, DevExpress.Spreadsheet.DocumentFormat.Xls)
@@ -569,9 +570,9 @@ Partial Public Class Informes
                             For Each trie In listado
                                 If trie.TIPO = "A" Then
                                     ' DESCRIPCION must have at least five characters, or Substring
-                                    ' throws. Characters 0-1 give the group that feeds difA, and
-                                    ' characters 3-4, trimmed, give the group that feeds difC.
-                                    Select Case trie.DESCRIPCION.Substring(0, 2)
+                                    ' throws. Characters 0-1, trimmed, give the group that feeds difA,
+                                    ' and characters 3-4, trimmed, give the group that feeds difC.
+                                    Select Case trie.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             difA = trieniosA1
                                         Case "A2"
@@ -597,7 +598,7 @@ Partial Public Class Informes
                                     End Select
                                 End If
                                 If trie.TIPO = "P" Then
-                                    Select Case trie.DESCRIPCION.Substring(0, 2)
+                                    Select Case trie.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             difA = trieniosParlamentoA1
                                         Case "A2"
@@ -644,7 +645,7 @@ Partial Public Class Informes
                             Dim listado = (From x In nom.PERSONAS.DIFERENCIATRIENIOS Where x.IDTIPO = 56).ToList
                             For Each trie In listado
                                 If trie.TIPO = "A" Then
-                                    Select Case trie.DESCRIPCION.Substring(0, 2)
+                                    Select Case trie.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             difA = trieniosParlamentoB1
                                         Case "A2"
@@ -670,7 +671,7 @@ Partial Public Class Informes
                                     End Select
                                 End If
                                 If trie.TIPO = "P" Then
-                                    Select Case trie.DESCRIPCION.Substring(0, 2)
+                                    Select Case trie.DESCRIPCION.Substring(0, 2).Trim
                                         Case "A1"
                                             difA = sueldoParlamentoA1
                                         Case "A2"
@@ -764,6 +765,8 @@ Partial Public Class Informes
             ' The folder must already exist. Any failure before this line means nothing is saved.
             File.WriteAllBytes("c:\tmp\SUBIDASFUNCIONARIOS.xls", wbx.SaveDocument(DevExpress.Spreadsheet.DocumentFormat.Xls))
             System.Windows.Forms.MessageBox.Show("Documento generado  'c:\tmp\SUBIDASFUNCIONARIOS.xls'")
+            End Using
+            End Using
 
         Catch ex As Exception
             ' Any exception, including a First that finds no match, stops the whole report and

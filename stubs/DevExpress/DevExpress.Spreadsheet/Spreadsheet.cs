@@ -22,12 +22,14 @@ namespace DevExpress.Spreadsheet
     public enum SpreadsheetHorizontalAlignment { General = 0, Left = 1, Center = 2, Right = 3 }
     public enum PasteSpecial { Formats = 2 }
 
-    public class Workbook
+    public class Workbook : IDisposable
     {
         internal IWorkbook Book;
         public WorksheetCollection Worksheets { get; }
 
         public Workbook() { Worksheets = new WorksheetCollection(this); CreateNewDocument(); }
+
+        public void Dispose() => Book.Close();
 
         /// <summary>An empty workbook with one sheet, "Sheet1".</summary>
         public void CreateNewDocument()
