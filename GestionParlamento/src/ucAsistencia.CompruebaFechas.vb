@@ -118,8 +118,8 @@ Partial Public Class ucAsistencia : Inherits System.Windows.Controls.UserControl
                     If TotalDias > 30 Then MaxOcurrencias += 1
                     Dim RealizadosAño As Integer = 0
                     ' No date filter is applied, so every entry of this incidence for the person
-                    ' counts. Holidays and weekends among them are left out.
-                    For Each w As ASISTENCIAS In (From x In bd.ASISTENCIAS Where x.IDPERSONA = itePersona.IDPERSONA And x.IDINCIDENCIACONTROLHORARIO = itdWorker.IDINCIDENCIACONTROLHORARIO)
+                    ' counts, except the entry being edited. Holidays and weekends among them are left out.
+                    For Each w As ASISTENCIAS In (From x In bd.ASISTENCIAS Where x.IDPERSONA = itePersona.IDPERSONA And x.IDINCIDENCIACONTROLHORARIO = itdWorker.IDINCIDENCIACONTROLHORARIO And x.IDASISTENCIA <> itdWorker.IDASISTENCIA)
                         'Calculamos los realizados en el año de la solicitud
                         Dim esFiesta As Boolean = bd.FIESTAS.Any(Function(x) x.FECHA = w.FECHAOCURRENCIA) Or w.FECHAOCURRENCIA.Value.DayOfWeek = DayOfWeek.Sunday Or w.FECHAOCURRENCIA.Value.DayOfWeek = DayOfWeek.Saturday
                         If Not esFiesta Then RealizadosAño += 1
@@ -139,7 +139,7 @@ Partial Public Class ucAsistencia : Inherits System.Windows.Controls.UserControl
                         If trienios > 5 Then MaxOcurrencias += 2
                         If trienios >= 8 Then MaxOcurrencias += (trienios - 7)
                         Dim RealizadosAño As Integer = 0
-                        For Each w As ASISTENCIAS In (From x In bd.ASISTENCIAS Where x.IDPERSONA = itePersona.IDPERSONA And x.IDINCIDENCIACONTROLHORARIO = itdWorker.IDINCIDENCIACONTROLHORARIO)
+                        For Each w As ASISTENCIAS In (From x In bd.ASISTENCIAS Where x.IDPERSONA = itePersona.IDPERSONA And x.IDINCIDENCIACONTROLHORARIO = itdWorker.IDINCIDENCIACONTROLHORARIO And x.IDASISTENCIA <> itdWorker.IDASISTENCIA)
                             'Calculamos los realizados en el año de la solicitud
                             Dim esFiesta As Boolean = bd.FIESTAS.Any(Function(x) x.FECHA = w.FECHAOCURRENCIA) Or w.FECHAOCURRENCIA.Value.DayOfWeek = DayOfWeek.Sunday Or w.FECHAOCURRENCIA.Value.DayOfWeek = DayOfWeek.Saturday
                             If Not esFiesta Then RealizadosAño += 1
@@ -148,7 +148,7 @@ Partial Public Class ucAsistencia : Inherits System.Windows.Controls.UserControl
 
                     Else
                         Dim RealizadosAño As Integer = 0
-                        For Each w As ASISTENCIAS In (From x In bd.ASISTENCIAS Where x.IDPERSONA = itePersona.IDPERSONA And x.IDINCIDENCIACONTROLHORARIO = itdWorker.IDINCIDENCIACONTROLHORARIO)
+                        For Each w As ASISTENCIAS In (From x In bd.ASISTENCIAS Where x.IDPERSONA = itePersona.IDPERSONA And x.IDINCIDENCIACONTROLHORARIO = itdWorker.IDINCIDENCIACONTROLHORARIO And x.IDASISTENCIA <> itdWorker.IDASISTENCIA)
                             'Calculamos los realizados en el año de la solicitud
                             Dim esFiesta As Boolean = bd.FIESTAS.Any(Function(x) x.FECHA = w.FECHAOCURRENCIA) Or w.FECHAOCURRENCIA.Value.DayOfWeek = DayOfWeek.Sunday Or w.FECHAOCURRENCIA.Value.DayOfWeek = DayOfWeek.Saturday
                             If Not esFiesta Then RealizadosAño += 1
@@ -169,8 +169,8 @@ Partial Public Class ucAsistencia : Inherits System.Windows.Controls.UserControl
                 Dim AñoVacaciones As String = "20" & IncidenciaDIA.CODIGO.Substring(0, 2)
                 Dim incidenciaVA As INCIDENCIASCONTROLHORARIO = (From x In bd.INCIDENCIASCONTROLHORARIO Where x.CODIGO = AñoVacaciones.Substring(2, 2) & "CONC").First
                 Dim incidenciaCF As INCIDENCIASCONTROLHORARIO = (From x In bd.INCIDENCIASCONTROLHORARIO Where x.CODIGO = AñoVacaciones.Substring(2, 2) & "CFAU").First
-                Dim HorasAsistencia As IEnumerable(Of ASISTENCIAS) = itePersona.ASISTENCIAS.Where(Function(x) x.IDINCIDENCIACONTROLHORARIO = incidenciaVA.IDINCIDENCIA)
-                Dim HorasAsistenciaVacaciones As IEnumerable(Of ASISTENCIAS) = itePersona.ASISTENCIAS.Where(Function(x) x.IDINCIDENCIACONTROLHORARIO = incidenciaCF.IDINCIDENCIA)
+                Dim HorasAsistencia As IEnumerable(Of ASISTENCIAS) = itePersona.ASISTENCIAS.Where(Function(x) x.IDINCIDENCIACONTROLHORARIO = incidenciaVA.IDINCIDENCIA And x.IDASISTENCIA <> itdWorker.IDASISTENCIA)
+                Dim HorasAsistenciaVacaciones As IEnumerable(Of ASISTENCIAS) = itePersona.ASISTENCIAS.Where(Function(x) x.IDINCIDENCIACONTROLHORARIO = incidenciaCF.IDINCIDENCIA And x.IDASISTENCIA <> itdWorker.IDASISTENCIA)
                 Dim ts1 As TimeSpan = incidenciaVA.NUMEROMAXOCURRENCIASHORAS
                 Dim rest As Integer = 0
                 If itePersona.FECHACUMPLIMIENTOTRIENIO IsNot Nothing Then rest = Math.Max(0, AñoVacaciones - (itePersona.FECHACUMPLIMIENTOTRIENIO.Value.Year - 3))
@@ -179,7 +179,7 @@ Partial Public Class ucAsistencia : Inherits System.Windows.Controls.UserControl
 
                 ' CONC and CFAU hours are added into one pool and compared against the CONC limit
                 ' only. Null values are skipped by Sum.
-                Dim ts4 As Decimal? = (From x In HorasAsistencia.ToList Select x.HORASTRABAJADASMAÑANA_D).Sum + (From x In HorasAsistencia.ToList Select x.HORASTRABAJADASTARDE_D).Sum + (From x In HorasAsistenciaVacaciones.ToList Select x.HORASTRABAJADASMAÑANA_D).Sum + (From x In HorasAsistenciaVacaciones.ToList Select x.HORASTRABAJADASTARDE_D).Sum
+                Dim ts4 As Decimal? = (From x In HorasAsistencia.ToList Select x.HORASTRABAJADASMAÑANA_D).Sum + (From x In HorasAsistencia.ToList Select x.HORASTRABAJADASTARDE_D).Sum + (From x In HorasAsistenciaVacaciones.ToList Select x.HORASTRABAJADASMAÑANA_D).Sum + (From x In HorasAsistenciaVacaciones.ToList Select x.HORASTRABAJADASTARDE_D).Sum + ts.Ticks
 
                 ' The decimal total is used directly as a tick count.
                 Dim ts2 As New TimeSpan(Convert.ToInt64(ts4.Value))
@@ -230,7 +230,7 @@ Partial Public Class ucAsistencia : Inherits System.Windows.Controls.UserControl
                             ts2 = ts5 + ts6
                         End If
                         If IncidenciaDIA.CODIGO.Substring(2).Trim = "DRECI" Then
-                            If incidenciaDR.NUMEROMAXOCURRENCIASDIAS < count Then
+                            If incidenciaDR.NUMEROMAXOCURRENCIASDIAS < count + If(itdWorker.IDASISTENCIA = 0, 1, 0) Then
                                 ContieneAsistencia = True
                                 RetornaMensaje = "Numero de Dias a introducir supera el maximo permitido de " & incidenciaDR.NUMEROMAXOCURRENCIASDIAS.ToString
                             Else
@@ -243,14 +243,14 @@ Partial Public Class ucAsistencia : Inherits System.Windows.Controls.UserControl
                                 ' entries. Those are the only entries that can fail this check.
                                 If ts5 < ts8 And itdWorker.IDASISTENCIA = 0 Then
                                     ContieneAsistencia = True
-                                    RetornaMensaje = "Numero de horas a introducir supera el maximo permitido de " & incidenciaDR.NUMEROMAXOCURRENCIASHORASSTRING
+                                    RetornaMensaje = "Numero de horas a introducir supera el maximo permitido de " & incidenciaHR.NUMEROMAXOCURRENCIASHORASSTRING
                                 End If
                             End If
                         Else
                             Dim ts5 As Double = ts1.Ticks
                             If ts5 < ts2 Then
                                 ContieneAsistencia = True
-                                RetornaMensaje = "Numero de horas a introducir supera el maximo permitido de " & incidenciaDR.NUMEROMAXOCURRENCIASHORASSTRING
+                                RetornaMensaje = "Numero de horas a introducir supera el maximo permitido de " & incidenciaHR.NUMEROMAXOCURRENCIASHORASSTRING
                             End If
                         End If
 
