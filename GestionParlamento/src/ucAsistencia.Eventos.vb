@@ -84,25 +84,27 @@ Partial Public Class ucAsistencia
         ' For record 42 this gives "produccion/control_horario/42.pdf".
         Dim sr As String = rClave.ToLower & "/control_horario/" & ra.IDASISTENCIA.ToString & ".pdf"
 
-        With bdParlamento.Utilidades.ConectaServidorSftp(bd)
+        Using cSftp = bdParlamento.Utilidades.ConectaServidorSftp(bd)
+        With cSftp
             .Connect()
             ' For the "dpruebas" account the remote path gets a leading "d".
             If .ConnectionInfo.Username.Trim = "dpruebas" Then
                 sr = "d" & sr
             End If
             If .Exists(sr) Then
-                Dim rFS As New FileStream(tMP, FileMode.Create)
-                .DownloadFile(sr, rFS)
+                Using rFS As New FileStream(tMP, FileMode.Create)
+                    .DownloadFile(sr, rFS)
+                End Using
                 .Disconnect()
                 ' The stream is closed before the viewer opens the file, so the download is
                 ' complete.
-                rFS.Close()
                 Process.Start(tMP)
             Else
                 .Disconnect()
                 DevExpress.Xpf.Core.DXMessageBox.Show("No existe el fichero en el servidor", "Atención")
             End If
         End With
+        End Using
 
     End Sub
 
