@@ -115,7 +115,7 @@ Partial Public Class ucAsistencia
     End Function
     Private Sub apCL_ImprimirPlantilla(ByVal sender As Object, ByVal e As DevExpress.Xpf.Bars.ItemClickEventArgs, ByVal idPlantilla As Integer) Handles apCL.ImprimirPlantilla
         Dim lp As New List(Of PERSONAS)
-        lp.Add(apCL.DataContext)
+        lp.Add(CType(apCL.DataContext, ASISTENCIAS).PERSONAS)
         Comun.MuestraImpresos(bd, idPlantilla, lp, apCL.GrupoDocumentos, zendaVex.Comun.dm.DockController, "", Nothing, False)
     End Sub
 
