@@ -783,13 +783,13 @@ Public Module AccionesNominas
             Dim NominaDestino As List(Of NOMINATRABAJADORCABECERA)
             NominaDestino = (From cab In bd.NOMINATRABAJADORCABECERA Where TiposPersonas.Contains(cab.IDTIPOPERSONA) And cab.IDNOMINA = idNominaDestino And cab.ESLIQUIDACIONDIPUTADO = esliquidacion).ToList
 
-            ' This indexes the first origin header. With no origin headers for the chosen types,
-            ' it throws, and the message reaches the user through the Catch in Comparar_ItemClick.
-            resultado.NominaOringen = NominaOrigen(0).NOMINAS.DESCRIPCION
+            ' Both descriptions are read from NOMINAS, so they are available even when a payroll
+            ' has no headers for the chosen types.
+            resultado.NominaOringen = (From cab In bd.NOMINAS Where cab.IDNOMINAS = idNominaOrigen).First.DESCRIPCION
             resultado.NominaDestino = (From cab In bd.NOMINAS Where cab.IDNOMINAS = idNominaDestino).First.DESCRIPCION
 
             'Recorro la nomina de origen buscando las diferencias con la DESTINO
-            If Not NominaOrigen(0).ESLIQUIDACIONDIPUTADO Then
+            If Not esliquidacion Then
 
                 resultado.TipoDeListado = "DIFERENCIAS ENTRE"
 
@@ -815,10 +815,9 @@ Public Module AccionesNominas
                         CabNomDes = (From cab In bd.NOMINATRABAJADORCABECERA Where cab.IDNOMINA = idNominaDestino And cab.IDPERSONA = CabNomOri.IDPERSONA And cab.ESLIQUIDACIONDIPUTADO = esliquidacion).First
                         'las dos cabeceras existen - compararlas
                         Dim difTotales As Boolean
-                        ' The subtraction converts to Boolean, so any nonzero gap in
-                        ' TOTALDEVENGADO counts as True and zero as False. When both totals match,
-                        ' no concept of this person is inspected.
-                        difTotales = CabNomDes.TOTALDEVENGADO - CabNomOri.TOTALDEVENGADO
+                        ' Concepts are always inspected, because matching TOTALDEVENGADO totals
+                        ' can hide concepts that changed by offsetting amounts.
+                        difTotales = True
 
                         'compruebo las retribuciones
                         If difTotales Then
