@@ -76,6 +76,7 @@ Public Class ucDeclaracionDevengos
                     Dim constr As String = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CONF.SICALWIN-CS").VALORALFABETICOLARGO
                     Dim tabla As String = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CONF.SICALWIN-NV").VALORALFABETICO1
                     Dim cn As New Oracle.ManagedDataAccess.Client.OracleConnection(constr)
+                    Using cn
                     cn.Open()
                     Dim ds As New DataSet
                     ' Reads every row of the table or view named in enumeration CONF.SICALWIN-NV,
@@ -146,6 +147,7 @@ Public Class ucDeclaracionDevengos
                     Next
                     bd.SaveChanges()
                     DXMessageBox.Show("Nº De perceptores incorporados: " & perPer.ToString & " Nº de devengos incorporados: " & linDev.ToString)
+                    End Using
                 Catch ex As Exception
                     DXMessageBox.Show(ex.Message & vbCrLf & ex.StackTrace, "Error")
                 End Try

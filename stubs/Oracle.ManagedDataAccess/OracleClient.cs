@@ -1,15 +1,16 @@
 // Stand-in for Oracle.ManagedDataAccess.Client (Oracle's managed ADO.NET client), written from its callers
-// (ucDevengos, ucPerceptores, ucDeclaracionDevengos: the Sicalwin imports): new OracleConnection(cs), Open(),
+// (ucDevengos, ucPerceptores, ucDeclaracionDevengos: the Sicalwin imports): new OracleConnection(cs), Open(), Dispose(),
 // new OracleDataAdapter(select, connection), Fill(DataSet, table). It hands on to MySql.Data: the database
 // that plays Sicalwin is a MariaDB one. The connection string is Oracle's form, its Data Source in the
 // easy-connect form host[:port]/database (e.g. "Data Source=127.0.0.1:3306/sicalwin;User Id=u;Password=p").
+using System;
 using System.Data;
 using System.Data.Common;
 using MySql.Data.MySqlClient;
 
 namespace Oracle.ManagedDataAccess.Client
 {
-    public sealed class OracleConnection
+    public sealed class OracleConnection : IDisposable
     {
         internal readonly MySqlConnection Conexion;
 
@@ -19,6 +20,8 @@ namespace Oracle.ManagedDataAccess.Client
         }
 
         public void Open() => Conexion.Open();
+
+        public void Dispose() => Conexion.Dispose();
 
         static string CadenaMySql(string cadenaOracle)
         {
