@@ -42,8 +42,8 @@ Public Module FirmadocCabecera
             Dim idConceptoGeneralSindic = (From x In bd.CONCEPTOSGENERALES Where x.DESCRIPCION.Trim = "CUOTA SINDICATO").First.IDCONCEPTOSGENERALES
             Dim lineas = From l In ns.SelectMany(Function(x) x.NOMINATRABAJADORLINEA) Where l.IDCONCEPTOSGENERALES = idConceptoGeneralSindic
             Dim lns = From l In lineas
-                      Order By l.NOMINATRABAJADORCABECERA.PERSONAS.IDSINDICATO1
-                      Group By pi = l.NOMINATRABAJADORCABECERA.PERSONAS.IDSINDICATO1 Into lineasagrupadas = Group, Count()
+                      Order By l.NOMINATRABAJADORCABECERA.IDSINDICATO1
+                      Group By pi = l.NOMINATRABAJADORCABECERA.IDSINDICATO1 Into lineasagrupadas = Group, Count()
                       Order By pi
             For Each s In lns.ToList()
                 Dim cr As New ConceptoRetencion
@@ -171,10 +171,9 @@ Public Module FirmadocCabecera
             Dim lsmu = (From y In ns Where y.IDMUTUA IsNot Nothing AndAlso y.MUTUA.DESCRIPCION = "MUFACE" OrElse
             (y.IDMUTUA2 IsNot Nothing AndAlso y.MUTUA2.DESCRIPCION = "MUFACE")).ToList()
             c.nsmuface = lsmu
-            ' AndAlso binds tighter than OrElse. A line qualifies when it has its own IDMUTUA and
-            ' its header's MUTUA is MUFACE, or when its header's IDMUTUA2 is MUFACE, whatever the
-            ' line's IDMUTUA is.
-            Dim lsmuface = From ln In ns.SelectMany(Function(x) x.NOMINATRABAJADORLINEA) Where ln.IDMUTUA.HasValue AndAlso ln.NOMINATRABAJADORCABECERA.MUTUA.DESCRIPCION = "MUFACE" OrElse (ln.NOMINATRABAJADORCABECERA.IDMUTUA2 IsNot Nothing AndAlso ln.NOMINATRABAJADORCABECERA.MUTUA2.DESCRIPCION = "MUFACE")
+            ' A line qualifies when it has its own IDMUTUA and either its header's MUTUA is
+            ' MUFACE or its header's IDMUTUA2 is MUFACE.
+            Dim lsmuface = From ln In ns.SelectMany(Function(x) x.NOMINATRABAJADORLINEA) Where ln.IDMUTUA.HasValue AndAlso (ln.NOMINATRABAJADORCABECERA.MUTUA.DESCRIPCION = "MUFACE" OrElse (ln.NOMINATRABAJADORCABECERA.IDMUTUA2 IsNot Nothing AndAlso ln.NOMINATRABAJADORCABECERA.MUTUA2.DESCRIPCION = "MUFACE"))
             ' This counts distinct IDPERSONA values, while PersonasServiciosEspeciales gets one
             ' entry per line. A person with two MUFACE lines appears twice in the list but once in
             ' this count.
@@ -334,12 +333,12 @@ Public Module FirmadocCabecera
             ' otherwise only non-ALTOCARGO accounts are kept. This replaces the grouping built
             ' from lnliq.
             If ns.Any(Function(x) x.TIPOPERSONA.DESCRIPCION = "DIPUTADOS") Then
-                listacuentaPagadoras = From l In ns.Where(Function(x) x.IDMUTUA IsNot Nothing AndAlso x.MUTUA.DESCRIPCION = "SEGURIDAD SOCIAL" And x.PERSONAS.CUENTASCOTIZACIONPATRONAL.ALTOCARGO)
+                listacuentaPagadoras = From l In ns.Where(Function(x) x.IDMUTUA IsNot Nothing AndAlso x.MUTUA.DESCRIPCION = "SEGURIDAD SOCIAL" AndAlso x.PERSONAS.CUENTASCOTIZACIONPATRONAL.ALTOCARGO)
                                        Order By l.PERSONAS.IDCUENTACOTIZACIONPATRONAL
                                        Group By pi = l.PERSONAS.IDCUENTACOTIZACIONPATRONAL Into lineasagrupadas = Group, Count()
                                        Order By pi
             Else
-                listacuentaPagadoras = From l In ns.Where(Function(x) x.IDMUTUA IsNot Nothing AndAlso x.MUTUA.DESCRIPCION = "SEGURIDAD SOCIAL" And Not x.PERSONAS.CUENTASCOTIZACIONPATRONAL.ALTOCARGO)
+                listacuentaPagadoras = From l In ns.Where(Function(x) x.IDMUTUA IsNot Nothing AndAlso x.MUTUA.DESCRIPCION = "SEGURIDAD SOCIAL" AndAlso Not x.PERSONAS.CUENTASCOTIZACIONPATRONAL.ALTOCARGO)
                                        Order By l.PERSONAS.IDCUENTACOTIZACIONPATRONAL
                                        Group By pi = l.PERSONAS.IDCUENTACOTIZACIONPATRONAL Into lineasagrupadas = Group, Count()
                                        Order By pi
