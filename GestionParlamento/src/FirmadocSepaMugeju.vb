@@ -34,19 +34,21 @@ Public Module FirmadocSepaMugeju
         Dim Beneficiario As SEPA3414.Beneficiario
         Dim Ordenante As New SEPA3414.Ordenante
 
+        Dim sPrefijo As String = bd.ENUMERACIONES.First(Function(x) x.IDENUMERACION = idCuenta).VALORALFABETICO1
+
         With Ordenante
-            ' The IBAN record is looked up by its id, but the other payer fields use codes built
-            ' from that id, e.g. idCuenta 12 gives "12.BIC". First throws if any of these records
+            ' The account record is looked up by its id and gives the prefix code; the payer fields
+            ' use codes built from that prefix, e.g. "<prefix>.BIC". First throws if any of these records
             ' is missing.
-            .IBAN = bd.ENUMERACIONES.First(Function(x) x.IDENUMERACION = idCuenta).VALORALFABETICO1
-            .BIC = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".BIC").VALORALFABETICO1
-            .CIF = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".CIF").VALORALFABETICO1
-            .DOMICILIO = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".DOMICILIO").VALORALFABETICO1
-            .CPO = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".CPO").VALORALFABETICO1
-            .NUMERO = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".NUMDOMICILIO").VALORALFABETICO1
-            .CIUDAD = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".CIUDAD").VALORALFABETICO1
+            .IBAN = bd.ENUMERACIONES.First(Function(X) X.CODIGO = sPrefijo & ".IBAN").VALORALFABETICO1
+            .BIC = bd.ENUMERACIONES.First(Function(X) X.CODIGO = sPrefijo & ".BIC").VALORALFABETICO1
+            .CIF = bd.ENUMERACIONES.First(Function(X) X.CODIGO = sPrefijo & ".CIF").VALORALFABETICO1
+            .DOMICILIO = bd.ENUMERACIONES.First(Function(X) X.CODIGO = sPrefijo & ".DOMICILIO").VALORALFABETICO1
+            .CPO = bd.ENUMERACIONES.First(Function(X) X.CODIGO = sPrefijo & ".CPO").VALORALFABETICO1
+            .NUMERO = bd.ENUMERACIONES.First(Function(X) X.CODIGO = sPrefijo & ".NUMDOMICILIO").VALORALFABETICO1
+            .CIUDAD = bd.ENUMERACIONES.First(Function(X) X.CODIGO = sPrefijo & ".CIUDAD").VALORALFABETICO1
             .PAIS = "ES"
-            .NOMBRE = bd.ENUMERACIONES.First(Function(X) X.CODIGO = idCuenta.ToString & ".RAZONSOCIAL").VALORALFABETICO1
+            .NOMBRE = bd.ENUMERACIONES.First(Function(X) X.CODIGO = sPrefijo & ".RAZONSOCIAL").VALORALFABETICO1
             ' SUFIJO is set only for this BIC. Other payer accounts leave it unassigned.
             If .BIC = "UCJAES2MXXX" Then .SUFIJO = "000"
         End With
