@@ -210,8 +210,8 @@ Partial Public Class ucEnvioCorreosSaldo
                     ' value stays.
                     If anio > 2019 Then
                         If (mes >= 1) And (mes <= 6) Then
-                            If itm.PERSONAS.HORASMES.Any(Function(x) x.MES = 1) Then
-                                Dim hm = itm.PERSONAS.HORASMES.First(Function(x) x.MES = 1)
+                            If itm.PERSONAS.HORASMES.Any(Function(x) x.MES = 1 And x.FECHAINICIO >= fechaInicioMesSemestre_1 And x.FECHAINICIO < fechaInicioMesSemestre_1.AddMonths(1)) Then
+                                Dim hm = itm.PERSONAS.HORASMES.First(Function(x) x.MES = 1 And x.FECHAINICIO >= fechaInicioMesSemestre_1 And x.FECHAINICIO < fechaInicioMesSemestre_1.AddMonths(1))
                                 If hm.SALDOSEMESTRE_D IsNot Nothing Then
                                     envioCorreoSaldo.SaldoSemestreAnterior = TimeSpan.FromTicks(Convert.ToInt64(hm.SALDOSEMESTRE_D.Value))
                                 Else
@@ -224,8 +224,8 @@ Partial Public Class ucEnvioCorreosSaldo
                                 End If
                             End If
                         Else
-                            If itm.PERSONAS.HORASMES.Any(Function(x) x.MES = 7) Then
-                                Dim hm = itm.PERSONAS.HORASMES.First(Function(x) x.MES = 7)
+                            If itm.PERSONAS.HORASMES.Any(Function(x) x.MES = 7 And x.FECHAINICIO >= fechaInicioMesSemestre_1 And x.FECHAINICIO < fechaInicioMesSemestre_1.AddMonths(1)) Then
+                                Dim hm = itm.PERSONAS.HORASMES.First(Function(x) x.MES = 7 And x.FECHAINICIO >= fechaInicioMesSemestre_1 And x.FECHAINICIO < fechaInicioMesSemestre_1.AddMonths(1))
                                 If hm.SALDOSEMESTRE_D IsNot Nothing Then
                                     envioCorreoSaldo.SaldoSemestreAnterior = TimeSpan.FromTicks(Convert.ToInt64(hm.SALDOSEMESTRE_D.Value))
                                 Else
@@ -348,7 +348,7 @@ Partial Public Class ucEnvioCorreosSaldo
                                     envioCorreoSaldo.SaldoSemestreFinal = TimeSpan.FromMilliseconds(0)
                                     envioCorreoSaldo.SaldoSemestreAdetraer = TimeSpan.FromMilliseconds(ssant_ms + ssactual_ms)
                                 End If
-                                envioCorreoSaldo.SaldoSemestreAdetraer = TimeSpan.FromMilliseconds(ssant_ms + ssactual_ms)
+                                If Not (anio = 2020 And cbMes.EditValue = 6) Then envioCorreoSaldo.SaldoSemestreAdetraer = TimeSpan.FromMilliseconds(ssant_ms + ssactual_ms)
                             End If
                             ' Previous -3h and current +5h: the deficit is absorbed and the final
                             ' balance is +2h.
