@@ -112,6 +112,7 @@ Public Class ucEnvioFondoProvisional
             Dim result = dlg.ShowDialog()
             If result = True Then
                 Dim diccionario As System.IO.TextReader = System.IO.File.OpenText(dlg.FileName)
+                diccionario.Close()
                 Dim casa As String = ""
                 Dim key As String = ""
                 Dim fileData As Byte() = System.IO.File.ReadAllBytes(dlg.FileName)
@@ -132,6 +133,7 @@ Public Class ucEnvioFondoProvisional
             Dim result = dlg.ShowDialog()
             If result = True Then
                 Dim diccionario As System.IO.TextReader = System.IO.File.OpenText(dlg.FileName)
+                diccionario.Close()
                 Dim casa As String = ""
                 Dim key As String = ""
                 Dim fileData As Byte() = System.IO.File.ReadAllBytes(dlg.FileName)
