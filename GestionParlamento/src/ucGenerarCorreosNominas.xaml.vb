@@ -86,6 +86,7 @@ Partial Public Class ucGenerarCorreosNominas
         tvNominas.AllowEditing = True
     End Sub
     Private Function ObtieneNominaTrabajadorCabecera() As List(Of NOMINATRABAJADORCABECERA)
+        Dim li As SftpClient = Nothing
         Try
             ' Setting cbTipoPersona.EditValue during setup raises EditValueChanged before this
             ' flag is set. The guard lets only the explicit call after it load the list.
@@ -119,7 +120,7 @@ Partial Public Class ucGenerarCorreosNominas
             htIncidencias = New Hashtable
 
             ' One SFTP connection is opened for all the file-existence checks in the loop.
-            Dim li As SftpClient = bdParlamento.Utilidades.ConectaServidorSftp(bd)
+            li = bdParlamento.Utilidades.ConectaServidorSftp(bd)
             li.Connect()
             Dim ficheroLocalNomina As String = ""
 
@@ -183,16 +184,19 @@ Partial Public Class ucGenerarCorreosNominas
         Catch ex As Exception
             DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
             Return Nothing
+        Finally
+            If li IsNot Nothing Then li.Dispose()
         End Try
     End Function
 
     Private Sub GenerarCorreos()
+        Dim bdDestino As parlamentoEntities = Nothing
         Try
 
 
             ' Emails go into a separate context, so the SaveChanges below writes only these
             ' new CORREOS rows.
-            Dim bdDestino As parlamentoEntities = bdParlamento.Utilidades.NuevaConexion(apLineas.dcn.BasesDatos(0), NivelLogs.Ninguno)
+            bdDestino = bdParlamento.Utilidades.NuevaConexion(apLineas.dcn.BasesDatos(0), NivelLogs.Ninguno)
 
 
             Dim NominasSeleccionadas As List(Of NOMINATRABAJADORCABECERA) = gcNominas.ElementosSeleccionados.Cast(Of NOMINATRABAJADORCABECERA).ToList
@@ -212,6 +216,8 @@ Partial Public Class ucGenerarCorreosNominas
 
         Catch ex As Exception
             DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Atención", MessageBoxButton.OK, MessageBoxImage.Exclamation)
+        Finally
+            If bdDestino IsNot Nothing Then bdDestino.Dispose()
         End Try
 
     End Sub
