@@ -36,6 +36,7 @@ Public Class ucGrupoEnumeraciones
             End If
         Catch ex As Exception
             Dim algo As String = ""
+            DXMessageBox.Show(ex.Message, "Error")
         End Try
     End Sub
 
@@ -77,7 +78,7 @@ Public Class ucGrupoEnumeraciones
             Case "codigo"
                 Dim gr As GRUPOSENUMERACIONES
                 gr = apCL.DataContext
-                If e.Value.ToString.Length > 0 And gr.GRUPO.Length > 0 Then
+                If e.Value IsNot Nothing AndAlso e.Value.ToString.Length > 0 AndAlso Not String.IsNullOrEmpty(gr.GRUPO) Then
                     ' Codes carry the group prefix. In group NOM, typing PIBE stores NOM.PIBE.
                     ' Nothing is changed if either part is empty.
                     If Not e.Value.ToString.StartsWith(gr.GRUPO & ".") Then
