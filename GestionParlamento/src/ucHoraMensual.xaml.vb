@@ -86,15 +86,16 @@ Public Class ucHoraMensual
     End Function
 
     Private Sub btRotar_Click(sender As Object, e As Windows.RoutedEventArgs)
-        Dim ph As bdParlamento.PERSONAS = apCL.DataContext
+        Dim ph As bdParlamento.PERSONAS = CType(apCL.DataContext, HORASMES).PERSONAS
         If ph.FICHEROS IsNot Nothing Then
             If ph.FICHEROS.FICHERO IsNot Nothing Then
                 Try
-                    Dim img As Drawing.Image = Drawing.Image.FromStream(New MemoryStream(ph.FICHEROS.FICHERO))
-                    img.RotateFlip(Drawing.RotateFlipType.Rotate90FlipNone)
-                    Dim stream As New MemoryStream
-                    img.Save(stream, Drawing.Imaging.ImageFormat.Png)
-                    ph.FICHEROS.FICHERO = stream.ToArray
+                    Using img As Drawing.Image = Drawing.Image.FromStream(New MemoryStream(ph.FICHEROS.FICHERO))
+                        img.RotateFlip(Drawing.RotateFlipType.Rotate90FlipNone)
+                        Dim stream As New MemoryStream
+                        img.Save(stream, Drawing.Imaging.ImageFormat.Png)
+                        ph.FICHEROS.FICHERO = stream.ToArray
+                    End Using
                 Catch ex As Exception
                     DXMessageBox.Show(ex.Message, "Error")
                 End Try
