@@ -59,8 +59,8 @@ Public Class ucHorarios
     End Function
 
     Private Sub ApLineas_Enlazar(Celda As DevExpress.Xpf.Grid.EditGridCellData, Defecto As Boolean) Handles ApLineas.Enlazar
-        ' Only the first selected row is opened; with no selection this index throws.
-        Dim id As Integer = gc.SelectedItems(0).idHorario
+        ' The row of the clicked cell is opened, whatever the selection.
+        Dim id As Integer = Celda.RowData.Row.idHorario
         Dim uc As New ucHorario
         Dim wd As dxwInicio = System.Windows.Window.GetWindow(Me)
         Comun.AbrirUcCL(uc, wd.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, id, True)
