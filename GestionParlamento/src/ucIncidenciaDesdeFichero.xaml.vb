@@ -47,7 +47,7 @@ Public Class ucIncidenciaDesdeFichero
             Dim openFileDlg = New OpenFileDialog()
             Dim result = openFileDlg.ShowDialog()
             If result = True Then
-                Dim reader As TextReader = File.OpenText(openFileDlg.FileName)
+                Using reader As TextReader = File.OpenText(openFileDlg.FileName)
                 Dim linea As String = ""
                 Dim linea2 As String = ""
                 Dim ion As Integer = Integer.Parse(cbNominaDestino.EditValue)
@@ -63,6 +63,7 @@ Public Class ucIncidenciaDesdeFichero
                 ' The grid lists only the entries that passed the non-zero check.
                 gcIncidencias.ItemsSource = incidenciasI
                 reader.Close()
+                End Using
                 ' Nothing is written until the whole file has been read, so an error on any line
                 ' saves none of the lines.
                 bd.SaveChanges()
