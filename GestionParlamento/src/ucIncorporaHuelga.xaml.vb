@@ -106,12 +106,13 @@ Public Class ucIncorporaHuelga
             ' Cancelling the dialog leaves everything unchanged.
             If OPFD.ShowDialog Then
 
-                Dim fichero As IO.TextReader = File.OpenText(OPFD.FileName)
+                Using fichero As IO.TextReader = File.OpenText(OPFD.FileName)
 
                 AccionesNominas.IncorporaHuelgas(bd1, idNomina, fichero, Sub(t) System.Windows.MessageBox.Show(t))
                 DevExpress.Xpf.Core.DXMessageBox.Show("Se han incorporado huelgas", 0)
 
                 fichero.Close()
+                End Using
 
                 ' All changes are saved together after the whole file is read. An exception on any
                 ' line discards the whole import.
