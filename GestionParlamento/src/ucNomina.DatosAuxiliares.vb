@@ -131,7 +131,7 @@ Partial Public Class ucNomina
             Me.apCL.ContenedorCL.cbPlantillaAImprimir.ItemsSource = lstPantillas
 
         Catch ex As Exception
-
+            System.Windows.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
