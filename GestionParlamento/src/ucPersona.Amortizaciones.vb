@@ -43,7 +43,7 @@ Partial Public Class ucPersona
                         ' below zero.
                         r.SALDORESTANTE = Math.Max(0, r.SALDORESTANTE + oldv - r.CANTIDADAMORTIZADA)
                         ' If no NOM.PIBE row exists, First throws and the catch below ends the
-                        ' recalculation with only a debug message.
+                        ' recalculation and shows the error to the user.
                         r.INTERESBANCOESPAÑA = (From x In bd.ENUMERACIONES Where x.CODIGO = "NOM.PIBE").First().VALORNUMERICO1
 
                         ' Monthly interest is on the balance before this payment, at the annual
@@ -85,6 +85,7 @@ Partial Public Class ucPersona
             End Select
         Catch ex As Exception
             System.Diagnostics.Debug.Write(ex.Message)
+            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Atención")
         End Try
 
     End Sub
