@@ -44,6 +44,7 @@ Partial Public Class ucPersona
             End If
 
         Catch ex As Exception
+            tsw.General.Aviso(ex.Message)
         Finally
         End Try
     End Sub
@@ -67,6 +68,7 @@ Partial Public Class ucPersona
             vj.Refresh(RefreshMode.ClientWins, vj.AmortizacionesPrestamos)
             If vj.HasChanges Then vj.SaveChanges()
         Catch ex As Exception
+            tsw.General.Aviso(ex.Message)
         End Try
 
     End Sub
