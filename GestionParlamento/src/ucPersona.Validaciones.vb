@@ -127,7 +127,7 @@ Partial Public Class ucPersona
 
                     'validamos que el codigo postal sea de cinco digitos
                     If CP.Length <> 5 Then
-                        ev = New ErrorValidacion("codigopostal", sender, "El código postal no es correcto.", Nothing, ErrorType.Critical)
+                        ev = New ErrorValidacion("codigopostalnotificaciones", sender, "El código postal no es correcto.", Nothing, ErrorType.Critical)
                         Throw New Exception("El código postal no es correcto")
                     End If
 
@@ -135,7 +135,7 @@ Partial Public Class ucPersona
                     Dim Provincia As String = CP.Substring(0, 2)
                     Dim prov = From x In bd.PROVINCIAS Where x.CODIGOPROVINCIA = Provincia
                     If prov.Any = False Then
-                        ev = New ErrorValidacion("codigopostal", sender, "El código postal no es correcto.", Nothing, ErrorType.Critical)
+                        ev = New ErrorValidacion("codigopostalnotificaciones", sender, "El código postal no es correcto.", Nothing, ErrorType.Critical)
                         Throw New Exception("El código postal no es correcto")
                     End If
 
@@ -151,7 +151,7 @@ Partial Public Class ucPersona
                                 Dim dc = (From x In bd.CODIGOSPOSTALES Where x.CODIGOPOSTAL = CP).First
                                 _dc.CODIGOMUNICIPIONOTIFICACION = dc.CODIGOMUNICIPIO
                             Else
-                                ev = New ErrorValidacion("codigopostal", sender, "El código postal no es correcto.", Nothing, ErrorType.Critical)
+                                ev = New ErrorValidacion("codigopostalnotificaciones", sender, "El código postal no es correcto.", Nothing, ErrorType.Critical)
                             End If
                         Case 1
                             Dim dc = (From x In bd.CODIGOSPOSTALES Where x.CODIGOPOSTAL = CP).First
