@@ -82,15 +82,18 @@ Partial Public Class ucPersona
             Dim FicheroNomina As String = norbeno.Utilidades.ObtieneFicheroAleatorio("pdf")
             Dim fs As New IO.FileStream(FicheroNomina, IO.FileMode.Create)
 
-            Servidor.DownloadFile(NombreArchivoOrigen, fs)
-
-            Servidor.Disconnect()
-            ' Close the stream before opening the file so the viewer gets the whole downloaded
-            ' PDF.
-            fs.Close()
+            Try
+                Servidor.DownloadFile(NombreArchivoOrigen, fs)
+            Finally
+                Servidor.Disconnect()
+                ' Close the stream before opening the file so the viewer gets the whole downloaded
+                ' PDF.
+                fs.Close()
+            End Try
 
             Process.Start(FicheroNomina)
         Else
+            Servidor.Disconnect()
             ' Tell a payslip that has not been generated yet apart from a payroll type that never
             ' produces one.
             If Nomina.NOMINAS.GENERANOMINILLA Then
