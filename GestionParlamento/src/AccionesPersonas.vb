@@ -522,6 +522,7 @@ Public Module AccionesPersonas
                 tPa.IMPORTETRABAJADOR = gTrabTraRG + gTrabTraH + gTrabTraAT
                 ' The grand total is the sum of the three group rows.
                 tPa.IMPORTEGLOBAL = tPa.IMPORTEEMPRESA + tPa.IMPORTETRABAJADOR
+                totSegSoc = totSegSoc + gTrabTraRG + gTrabTraH + gTrabTraAT
             End If
         Next
         ' Deduction lines are only recalculated when the number of copied periods differs from the
