@@ -203,11 +203,11 @@ Partial Public Class ucPersonaControlHorario
                 ' Rotates 90° clockwise and always re-encodes as PNG, whatever the stored format
                 ' was. A byte array that is not a readable image shows the error and leaves the
                 ' data unchanged.
-                Dim foto = System.Drawing.Image.FromStream(New MemoryStream(persona.FICHEROS.FICHERO))
-                foto.RotateFlip(RotateFlipType.Rotate90FlipNone)
-                Dim ms As New MemoryStream
-                foto.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
-                persona.FICHEROS.FICHERO = ms.ToArray
+                Using msOrigen As New MemoryStream(persona.FICHEROS.FICHERO), foto As System.Drawing.Image = System.Drawing.Image.FromStream(msOrigen), ms As New MemoryStream
+                    foto.RotateFlip(RotateFlipType.Rotate90FlipNone)
+                    foto.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
+                    persona.FICHEROS.FICHERO = ms.ToArray
+                End Using
             Catch ex As Exception
                 DXMessageBox.Show(ex.Message, "Error")
             End Try
