@@ -20,9 +20,9 @@ Public Class ucPersonaDatosTarjeta
     Private Sub apCL_AntesGuardar(sender As Object, e As ItemClickEventArgs, ByRef Cancelar As Boolean, ByRef Errores As Hashtable) Handles apCL.AntesGuardar
 
         Dim p As PERSONAS = apCL.DataContext
-        ' Shrinking happens only when the person has IDFICHEROFOTO set and the file holds at least
+        ' Shrinking happens only when the person has FICHEROS set and the file holds at least
         ' one byte.
-        If p.IDFICHEROFOTO.HasValue Then
+        If p.FICHEROS IsNot Nothing Then
             If p.FICHEROS.FICHERO IsNot Nothing Then
                 If p.FICHEROS.FICHERO.Length > 0 Then
                     'obtengo la imagen de byte[]
@@ -35,8 +35,10 @@ Public Class ucPersonaDatosTarjeta
                         Dim ms As New System.IO.MemoryStream
                         iFotoReducida.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
                         p.FICHEROS.FICHERO = ms.ToArray 'obtenemos la imagen redimensionada
+                        iFotoReducida.Dispose()
 
                     End If
+                    iFoto.Dispose()
                 End If
             End If
         End If
@@ -143,6 +145,7 @@ Public Class ucPersonaDatosTarjeta
                     ' 600×600 limit is applied only when saving.
                     iFoto.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
                     p.FICHEROS.FICHERO = ms.ToArray
+                    iFoto.Dispose()
                 Catch ex As Exception
                     ' If the bytes cannot be decoded, the message is shown and the stored photo is
                     ' left unchanged.
