@@ -98,6 +98,8 @@ Public Class ucPicadas : Implements IApLineas
             End If
             gcPicadas.DataContext = l
             gcPicadas.ItemsSource = l
+        Catch ex As Exception
+            MsgBox(ex.Message)
         Finally
             ' Closes any splash still open, whichever path ran.
             If DevExpress.Xpf.Core.DXSplashScreen.IsActive Then DevExpress.Xpf.Core.DXSplashScreen.Close()
