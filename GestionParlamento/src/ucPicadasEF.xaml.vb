@@ -95,15 +95,15 @@ Public Class ucPicadasEF
                     Dim FechaFinal As Date? = CType(teFechaFinal.EditValue, Date?)
                     Dim ActualizarMes As Boolean = CType(Me.liActualizoMes.EditValue, Boolean)
 
+                    If Not FechaInicial.HasValue Or Not FechaFinal.HasValue Then
+                        Throw New Exception("Las fechas de inicio y fin son obligatorias")
+                    End If
+
                     ' First day of the start date's month. Day 0 of the following month is the
                     ' last day of the start month, e.g. a start on 15 February gives 1 to 28 or 29
                     ' February. December rolls over correctly into January.
                     Dim PeriodoMes As Date = DateSerial(Year(FechaInicial), Month(FechaInicial), 1)
                     Dim PeriodoMesSiguiente As Date = DateSerial(Year(FechaInicial), Month(FechaInicial) + 1, 0)
-
-                    If Not FechaInicial.HasValue Or Not FechaFinal.HasValue Then
-                        Throw New Exception("Las fechas de inicio y fin son obligatorias")
-                    End If
 
                     If FechaFinal < FechaInicial Then
                         Throw New Exception("La fecha de inicio no puede ser posterior a la de fin")
