@@ -213,7 +213,9 @@ Public Class ucReloj
         Try
             ' The database name is always "controlhorario". A null port throws, and that is
             ' reported below like any other connection failure.
+            Dim anterior As bdReloj.controlhorarioEntities = bdr
             bdr = bdReloj.Utilidades.Conectar(re.IP, "controlhorario", re.USUARIO, re.CONTRASENNA, re.PUERTO.Value)
+            If anterior IsNot Nothing Then anterior.Dispose()
             bdr.Connection.Open()
             gcAcciones.ItemsSource = bdr.acciones
             gcIncidencias.ItemsSource = bdr.incidencias
@@ -221,9 +223,9 @@ Public Class ucReloj
             gcEnumeraciones.ItemsSource = bdr.enumeraciones
             gcPersonas.ItemsSource = bdr.personas
             gcTarjetas.ItemsSource = bdr.tarjetas
-            ' On first use this fills the default dates, and their change handlers load the
-            ' punches grid.
-            ObtienePicadas()
+            ' On first use this fills the default dates; the punches grid is reloaded from the
+            ' current context.
+            gcPicadas.ItemsSource = ObtienePicadas()
             ConexionbdRelojEstablecida = True
         Catch ex As Exception
             If DXSplashScreen.IsActive Then DXSplashScreen.Close()
