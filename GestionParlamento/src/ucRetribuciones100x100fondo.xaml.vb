@@ -171,7 +171,6 @@ Partial Public Class ucRetribuciones100x100fondo
             If DXSplashScreen.IsActive Then
                 DXSplashScreen.Close()
             End If
-            DXMessageBox.Show(ex.Message, "Error")
             Throw New Exception(ex.Message, ex)
         Finally
             ' This also runs on success, and after the catch has already closed the splash, so
