@@ -16,9 +16,9 @@ Public Class ucSesion
             Case 1 ' ** AGREGAR DIPUTADOS **
                 Dim oSesion As SESIONES = apCL.DataContext
 
-                ' The dialog is given the session date, so without a start date the action stops
-                ' with a message.
-                If oSesion.FECHAHORAINICIO.HasValue Then
+                ' The dialog is given the session date and type, so without a start date or a
+                ' session type the action stops with a message.
+                If oSesion.FECHAHORAINICIO.HasValue AndAlso oSesion.IDTIPO.HasValue Then
 
                     Dim diputadosssesion As New dxwAgregarDiputados(apCL.dcn)
                     diputadosssesion.FechaSesion = oSesion.FECHAHORAINICIO.Value
@@ -31,7 +31,7 @@ Public Class ucSesion
                     End If
 
                 Else
-                    DXMessageBox.Show("Introduzca primero la fecha", "Atención")
+                    DXMessageBox.Show("Introduzca primero la fecha y el tipo de sesión", "Atención")
                 End If
 
         End Select
