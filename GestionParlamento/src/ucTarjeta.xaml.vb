@@ -116,18 +116,22 @@ Public Class ucTarjeta
     End Function
 
     Private Sub btRotar_Click(sender As Object, e As RoutedEventArgs)
-        Dim per As PERSONAS = apCL.DataContext
+        Dim per As PERSONAS = CType(apCL.DataContext, TARJETAS).PERSONAS
 
-        If per.FICHEROS IsNot Nothing AndAlso per.FICHEROS.FICHERO IsNot Nothing Then
+        If per IsNot Nothing AndAlso per.FICHEROS IsNot Nothing AndAlso per.FICHEROS.FICHERO IsNot Nothing Then
             Try
                 ' This rotates 90 degrees clockwise and stores the result as PNG, whatever format
                 ' the bytes had before. FICHERO is assigned last, so on any error the stored bytes
                 ' stay as they were.
-                Dim objImage = CType(System.Drawing.Image.FromStream(New System.IO.MemoryStream(per.FICHEROS.FICHERO)), Drawing.Image)
-                objImage.RotateFlip(Drawing.RotateFlipType.Rotate90FlipNone)
-                Dim ms = New IO.MemoryStream
-                objImage.Save(ms, Drawing.Imaging.ImageFormat.Png)
-                per.FICHEROS.FICHERO = ms.ToArray
+                Using msOrigen As New System.IO.MemoryStream(per.FICHEROS.FICHERO)
+                    Using objImage = CType(System.Drawing.Image.FromStream(msOrigen), Drawing.Image)
+                        objImage.RotateFlip(Drawing.RotateFlipType.Rotate90FlipNone)
+                        Using ms = New IO.MemoryStream
+                            objImage.Save(ms, Drawing.Imaging.ImageFormat.Png)
+                            per.FICHEROS.FICHERO = ms.ToArray
+                        End Using
+                    End Using
+                End Using
             Catch ex As Exception
                 DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
             End Try
@@ -136,7 +140,7 @@ Public Class ucTarjeta
 
     Private Sub apCL_ImprimirPlantilla(sender As Object, e As ItemClickEventArgs, idPlantilla As Integer) Handles apCL.ImprimirPlantilla
         Dim ld As New List(Of PERSONAS)
-        ld.Add(CType(apCL.DataContext, PERSONAS))
+        ld.Add(CType(apCL.DataContext, TARJETAS).PERSONAS)
 
         MuestraImpresos(bd, idPlantilla, ld, apCL.GrupoDocumentos, dm.DockController, "", Nothing, False)
     End Sub
