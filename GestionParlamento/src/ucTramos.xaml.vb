@@ -13,6 +13,8 @@ Partial Public Class ucTramos
 
     Private WithEvents bl As System.ComponentModel.BindingList(Of bdParlamento.TIPOSTRAMOS)
 
+    Private nuevo As bdParlamento.TIPOSTRAMOS
+
     Public ReadOnly Property CampoIndice As String Implements IApCabLin.CampoIndice
         Get
             Return ""
@@ -79,7 +81,7 @@ Partial Public Class ucTramos
             Dim lENUMRegimenAplicacion As List(Of bdParlamento.ENUMERACIONES) = qENUM.Where(Function(enumeracion) enumeracion.GRUPOSENUMERACIONES.GRUPO = "REGAPL").ToList
             cbRegimenAplicacion.ItemsSource = lENUMRegimenAplicacion
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -109,7 +111,14 @@ Partial Public Class ucTramos
     ''' </summary>
     Private Sub bl_ListChanged(sender As Object, e As System.ComponentModel.ListChangedEventArgs) Handles bl.ListChanged
         If e.ListChangedType = System.ComponentModel.ListChangedType.ItemAdded Then
-            bd.TIPOSTRAMOS.AddObject(bl(e.NewIndex))
+            nuevo = bl(e.NewIndex)
+            bd.TIPOSTRAMOS.AddObject(nuevo)
+        ElseIf e.ListChangedType = System.ComponentModel.ListChangedType.ItemDeleted AndAlso nuevo IsNot Nothing AndAlso Not bl.Contains(nuevo) Then
+            Dim entrada As System.Data.Entity.Core.Objects.ObjectStateEntry = Nothing
+            If bd.ObjectStateManager.TryGetObjectStateEntry(nuevo, entrada) AndAlso entrada.State = System.Data.Entity.EntityState.Added Then
+                bd.TIPOSTRAMOS.Detach(nuevo)
+            End If
+            nuevo = Nothing
         End If
     End Sub
 
