@@ -111,18 +111,19 @@ Public Class ucHorarioPersona
 
     Private Sub btRotar_Click(sender As Object, e As Windows.RoutedEventArgs)
         Dim dato As PERSONAS
-        dato = apCL.DataContext
+        Dim horario As HORARIOSPERSONAS = TryCast(apCL.DataContext, HORARIOSPERSONAS)
+        dato = If(horario Is Nothing, apCL.DataContext, horario.PERSONAS)
         If Not dato.FICHEROS Is Nothing Then
             If Not dato.FICHEROS.FICHERO Is Nothing Then
                 Try
-                    Dim Imagen As Image
                     ' The photo is re-encoded as PNG whatever format it was stored in; if decoding
                     ' fails, the stored bytes are left as they were.
-                    Imagen = Image.FromStream(New MemoryStream(dato.FICHEROS.FICHERO))
-                    Imagen.RotateFlip(RotateFlipType.Rotate90FlipNone)
-                    Dim ms As New MemoryStream
-                    Imagen.Save(ms, Imaging.ImageFormat.Png)
-                    dato.FICHEROS.FICHERO = ms.ToArray
+                    Using Imagen As Image = Image.FromStream(New MemoryStream(dato.FICHEROS.FICHERO))
+                        Imagen.RotateFlip(RotateFlipType.Rotate90FlipNone)
+                        Dim ms As New MemoryStream
+                        Imagen.Save(ms, Imaging.ImageFormat.Png)
+                        dato.FICHEROS.FICHERO = ms.ToArray
+                    End Using
                 Catch ex As Exception
                     DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
                 End Try
