@@ -552,7 +552,7 @@ Partial Class xrpNominilla
         '
         'SIESCEROLASDeducciones
         '
-        Me.SIESCEROLASDeducciones.Condition = "[nominaTrabajadorLinea_nominaTrabajadorCabecera.TotaDeducciones]=0"
+        Me.SIESCEROLASDeducciones.Condition = "[nominaTrabajadorLinea_nominaTrabajadorCabecera.TotalDeducciones]=0"
         Me.SIESCEROLASDeducciones.Formatting.Visible = DevExpress.Utils.DefaultBoolean.[False]
         Me.SIESCEROLASDeducciones.Name = "SIESCEROLASDeducciones"
         '
