@@ -66,8 +66,8 @@ Public Class ucAsistencias
 
     Public Sub EstableceDataContext(ByRef DataContext As Object, Optional BackGround As Boolean = False) Implements IApLineas.EstableceDataContext
         Try
-            ' Because ObtieneRegistrosAsync is Async Sub, this Try only catches exceptions thrown
-            ' before its first Await.
+            ' ObtieneRegistrosAsync is Async Sub, so its exceptions do not reach this Try; it shows
+            ' them itself.
             ObtieneRegistrosAsync(BackGround)
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -223,6 +223,8 @@ Public Class ucAsistencias
 
             Me.DataContext = registros
             gcAsistencias.ItemsSource = registros
+        Catch ex As Exception
+            MsgBox(ex.Message)
         Finally
             If DXSplashScreen.IsActive Then DXSplashScreen.Close()
             ApLineas.ContenedorL.IsEnabled = True
