@@ -244,7 +244,7 @@ Partial Public Class GeneraXHTMLPicadasEF
                                     Horatrat += Horatra
                                     Htrat += Htra
                                     Htratat += Htratar
-                                    Horabont += Horabongua
+                                    Horabont += Horabon
                                     Horabonguat += Horabongua
                                     Horainct += Horainc
                                     Dift += Dif
@@ -391,7 +391,7 @@ Partial Public Class GeneraXHTMLPicadasEF
                                                     Htratat += Htratar
                                                     Htratact += Htratarc
                                                     Htratacto += Htratarco
-                                                    Horabont += Horabongua
+                                                    Horabont += Horabon
                                                     Horabonguat += Horabongua
                                                     Horainct += Horainc
                                                     Dift += Dif
@@ -508,7 +508,7 @@ Partial Public Class GeneraXHTMLPicadasEF
                                     Htratat += Htratar
                                     Htratact += Htratarc
                                     Htratacto += Htratarco
-                                    Horabont += Horabongua
+                                    Horabont += Horabon
                                     Horabonguat += Horabongua
                                     Dift += Dif
                                     Htra = HoraCero
@@ -623,7 +623,7 @@ Partial Public Class GeneraXHTMLPicadasEF
                                         End If
                                         Horatrat += Horatra
                                         Htrat += Htra
-                                        Horabont += Horabongua
+                                        Horabont += Horabon
                                         Horabonguat += Horabongua
                                         Horainct += Horainc
                                         Dift += Dif
