@@ -73,6 +73,7 @@ Partial Public Class Comun
     ''' this works from handlers that have no context. ex must not be Nothing.
     ''' </summary>
     Public Shared Sub GeneraRegistroCorreoExcepcion(bd As parlamentoEntities, ex As Exception, Rutina As String)
+        Dim ConexionPropia As Boolean = bd Is Nothing
         Try
 
             Dim body As String
@@ -100,6 +101,8 @@ Partial Public Class Comun
             ' The error is shown and not rethrown, so a failure to queue the report never reaches
             ' the caller's unhandled-error handler.
             MuestraErrorCorreoExcepcion(ex2)
+        Finally
+            If ConexionPropia AndAlso bd IsNot Nothing Then bd.Dispose()
         End Try
     End Sub
     ''' <summary>
