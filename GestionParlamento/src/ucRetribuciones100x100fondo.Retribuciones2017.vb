@@ -21,11 +21,9 @@ Partial Public Class ucRetribuciones100x100fondo
             RetribucionesFondo.RetribucionesTotales2017(bd, año)
             Process.Start("c:\tmp\RETRIBUCIONESPARAELFONDO2017.xls")
         Catch ex As Exception
-            ' The splash screen is closed before the message box so the message is not hidden
-            ' behind it. The exception is then wrapped and rethrown, so the caller still sees the
-            ' failure.
+            ' The splash screen is closed so the caller's message is not hidden behind it. The
+            ' exception is then wrapped and rethrown, and the action handler shows it.
             If DevExpress.Xpf.Core.DXSplashScreen.IsActive Then DevExpress.Xpf.Core.DXSplashScreen.Close()
-            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
             Throw New Exception(ex.Message, ex)
         Finally
             ' Also runs on success, so the splash screen is closed on every path.
