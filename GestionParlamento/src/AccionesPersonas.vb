@@ -20,7 +20,7 @@ Public Module AccionesPersonas
 
     ''' <summary>Case 3: each line "NIF;amount" sets PERSONAS.SEGUROACCIDENTE; an unknown NIF goes to NoEncontrada.</summary>
     Public Sub ImportaSegurosAccidente(bd As parlamentoEntities, Fichero As String, NoEncontrada As Action(Of String))
-        Dim stream As TextReader = File.OpenText(Fichero)
+        Using stream As TextReader = File.OpenText(Fichero)
         Dim str As String = ""
         Dim Val = ""
         Do
@@ -41,12 +41,13 @@ Public Module AccionesPersonas
             End If
         Loop Until str Is Nothing
         stream.Close()
+        End Using
         bd.SaveChanges()
     End Sub
 
     ''' <summary>Case 4: each line "NIF;year;month;total" adds or updates the person's PRODUCTIVIDAD of that month.</summary>
     Public Sub ImportaProductividades(bd As parlamentoEntities, Fichero As String, NoEncontrada As Action(Of String))
-        Dim stream As TextReader = File.OpenText(Fichero)
+        Using stream As TextReader = File.OpenText(Fichero)
         Dim str As String = ""
         Dim Val = ""
         Do
@@ -92,6 +93,7 @@ Public Module AccionesPersonas
             End If
         Loop Until str Is Nothing
         stream.Close()
+        End Using
         bd.SaveChanges()
     End Sub
 
