@@ -298,6 +298,7 @@ Public Module AccionesPersonas
                 imn.Save(ms, Drawing.Imaging.ImageFormat.Jpeg)
                 jnt.FICHEROS.FICHERO = ms.ToArray()
                 ms.Dispose()
+                imn.Dispose()
             End If
             img.Dispose()
         End If
