@@ -71,7 +71,7 @@ Partial Public Class ucPersona
 
     Private Sub btGenerarAmortizacion_Click(sender As Object, e As Windows.RoutedEventArgs)
         ' Any exception, including a missing NOM.PIBE value or starting payroll, ends the
-        ' recalculation with no message.
+        ' recalculation and shows the error to the user.
         Try
             If DXMessageBox.Show("¿Está seguro de querer eliminar las amortizaciones existentes y recalcularlas de nuevo?", "Atención", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
                 Dim PR As PRESTAMOS
@@ -87,7 +87,7 @@ Partial Public Class ucPersona
                 AccionesPersonas.GeneraAmortizaciones(bd, PR)
             End If
         Catch ex As Exception
-
+            DXMessageBox.Show(ex.Message, "Atención")
         End Try
     End Sub
 
