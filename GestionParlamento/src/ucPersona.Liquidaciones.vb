@@ -58,9 +58,12 @@ Partial Public Class ucPersona
             Dim vRuta As String = norbeno.Utilidades.ObtieneFicheroAleatorio("pdf")
             ' The stream is closed before Process.Start, so the viewer opens a complete file.
             Dim vTemp As New FileStream(vRuta, FileMode.Create)
-            cFTP.DownloadFile(carpetaOrigen, vTemp, Nothing)
-            cFTP.Disconnect()
-            vTemp.Close()
+            Try
+                cFTP.DownloadFile(carpetaOrigen, vTemp, Nothing)
+            Finally
+                cFTP.Disconnect()
+                vTemp.Close()
+            End Try
             Process.Start(vRuta)
         Else
             cFTP.Disconnect()
