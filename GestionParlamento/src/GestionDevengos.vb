@@ -40,11 +40,13 @@ Public Module GestionDevengos
         Dim vConfCS = (From x In bd.ENUMERACIONES Where x.CODIGO = "CONF.SICALWIN-CS").First.VALORALFABETICOLARGO
         Dim vConfNV = (From x In bd.ENUMERACIONES Where x.CODIGO = "CONF.SICALWIN-NV").First.VALORALFABETICO1
         Dim con = New OracleConnection(vConfCS)
-        con.Open()
         Dim ds As New DataSet()
+        Using con
+        con.Open()
         Dim da As New OracleDataAdapter("Select * FROM " & vConfNV, con)
 
         da.Fill(ds, "Datos190")
+        End Using
         BuscaClaves(bd, ds.Tables(0).Rows)
 
         For Each dr In ds.Tables(0).Rows
@@ -110,13 +112,15 @@ Public Module GestionDevengos
         tabla = (From x In bd.ENUMERACIONES Where x.CODIGO = "CONF.SICALWIN-NV").First.VALORALFABETICO1
         'conexion
         Dim cn As OracleConnection = New OracleConnection(OraConsexion)
+        Dim dsCore As DataSet = New DataSet
+        Using cn
         cn.Open()
 
-        Dim dsCore As DataSet = New DataSet
         Dim adpCargo As OracleDataAdapter
         ' The table name comes from the setting as stored.
         adpCargo = New OracleDataAdapter("Select * FROM " & tabla, cn)
         adpCargo.Fill(dsCore, "Datos190")
+        End Using
         BuscaClaves(bd, dsCore.Tables(0).Rows)
         For Each fila In dsCore.Tables(0).Rows
             ' Direct casts from the row, so a DBNull in any of these columns throws
