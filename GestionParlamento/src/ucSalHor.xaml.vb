@@ -117,7 +117,7 @@ Public Class ucSalHor
             Dim Minutos As String = "0000"
             If HoraDecimal.Contains(".") Then
                 Horas = HoraDecimal.Split(".")(0).PadLeft(2, "0")
-                Minutos = Math.Truncate(Math.Round(((Double.Parse(HoraDecimal.Replace(".", ",")) - Math.Truncate(Double.Parse(HoraDecimal.Replace(".", ",")))) * 60) / 100, 2, MidpointRounding.AwayFromZero) * 100).ToString.PadLeft(2, "0") & "00"
+                Minutos = Math.Round(Math.Round(((Double.Parse(HoraDecimal.Replace(".", ",")) - Math.Truncate(Double.Parse(HoraDecimal.Replace(".", ",")))) * 60) / 100, 2, MidpointRounding.AwayFromZero) * 100).ToString.PadLeft(2, "0") & "00"
                 ' Rounding can reach 60 minutes, e.g. "7.999" gives 59.94, which rounds to 60;
                 ' that is carried into the hour as "08:00:00".
                 If Minutos = "6000" Then
