@@ -132,6 +132,75 @@ Public Class CalculosTests
         End Using
     End Sub
 
+    ' Only the leaves, accidents, maternities and reductions that reach into the month count: those that
+    ' ended in an earlier month add no days and no SILTRA period, and a sick leave still open is paid.
+    <Fact>
+    Public Sub SoloCuentanLasBajasYReduccionesQueLleganAlMes()
+        Dim idPersona, idNomina As Integer
+        Using bd = Conexion()
+            For Each codigo In {"TIPPERTRAM.ACTI", "TIPPERTRAM.ENF", "TIPPERTRAM.ACC", "TIPPERTRAM.MAT", "TIPPERTRAM.RJOR", "TIPENF.EC", "TIPENF.AT", "TIPONOM.N"}
+                Enumeracion(bd, codigo)
+            Next
+            Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
+            TiposTramoBase(bd)
+            Dim nomina As New bdParlamento.NOMINAS With {.AÑO = 2026, .MES = 7, .FECHAINICIO = #7/1/2026#, .FECHAFIN = #7/31/2026#, .DESCRIPCION = "JULIO " & Sufijo,
+                                            .IDTIPO = Enumeracion(bd, "TIPONOM.N").IDENUMERACION}
+            bd.NOMINAS.AddObject(nomina)
+            Dim p = Persona(bd, "PASADAS", 1500D, 0D)
+            p.MATERNIDADES.Add(New bdParlamento.MATERNIDADES With {.FECHAINICIO = #1/1/2026#, .FECHAFIN = #3/31/2026#, .PORCENTAJEREDUCCIONJORNADA = 100D})
+            p.ENFERMEDADES.Add(New bdParlamento.ENFERMEDADES With {.FECHAINICIO = #1/1/2026#, .FECHAFIN = #1/31/2026#, .TIPOENFERMEDADESID = Enumeracion(bd, "TIPENF.AT").IDENUMERACION})
+            p.ENFERMEDADES.Add(New bdParlamento.ENFERMEDADES With {.FECHAINICIO = #7/22/2026#, .TIPOENFERMEDADESID = Enumeracion(bd, "TIPENF.EC").IDENUMERACION})
+            p.REDUCCIONDEJORNADA.Add(New REDUCCIONDEJORNADA With {.FECHAINICIO = #1/1/2026#, .FECHAFIN = #3/31/2026#, .PORCENTAJEDEREDUCCION = 50D, .CENTROCOSTES = New CENTROCOSTES With {.IMPUTACION = "S"}})
+            bd.SaveChanges()
+            idPersona = p.IDPERSONA : idNomina = nomina.IDNOMINAS
+        End Using
+
+        Assert.Single(GestionParlamento.Calculos.Nominas.GenerarNominas(Nothing, idNomina, New List(Of Integer) From {idPersona}, bdParlamento.Utilidades.ObtieneCBD(), True, True, False))
+
+        Using bd = Conexion()
+            Dim nc = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
+            Assert.Equal(0D, nc.DIASMATERNIDAD.Value)
+            Assert.Equal(0D, nc.DIASACCIDENTES.Value)
+            Assert.Equal(10D, nc.DIASENFERMOS.Value)
+            ' At work from the 1st to the 21st, on sick leave from the 22nd.
+            Dim periodos = nc.PERIODOSSILTRA.OrderBy(Function(x) x.FECHAINICIO).ToList
+            Assert.Equal({"TIPPERTRAM.ACTI", "TIPPERTRAM.ENF"}, periodos.Select(Function(x) x.TIPOPERIODOSTRAMOS.CODIGO))
+            Assert.Equal({#7/1/2026#, #7/22/2026#}, periodos.Select(Function(x) x.FECHAINICIO.Value))
+        End Using
+    End Sub
+
+    ' A concept paid under two budget applications is summed per application: each group's summary line
+    ' carries only its own lines, so nothing is paid twice.
+    <Fact>
+    Public Sub UnConceptoEnDosAplicacionesSeSumaPorAplicacion()
+        Dim idPersona, idNomina As Integer
+        Using bd = Conexion()
+            For Each codigo In {"TIPPERTRAM.ACTI", "TIPONOM.N"}
+                Enumeracion(bd, codigo)
+            Next
+            Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
+            TiposTramoBase(bd)
+            Dim nomina As New bdParlamento.NOMINAS With {.AÑO = 2026, .MES = 6, .FECHAINICIO = #6/1/2026#, .FECHAFIN = #6/30/2026#, .DESCRIPCION = "AGRUPA " & Sufijo,
+                                            .IDTIPO = Enumeracion(bd, "TIPONOM.N").IDENUMERACION}
+            bd.NOMINAS.AddObject(nomina)
+            Dim p = Persona(bd, "AGRUPA", 1000D, 0D)
+            Dim sueldo = Concepto(bd, "SUELDO " & Sufijo)
+            Dim puesto = p.PUESTOSTRABAJO.First
+            puesto.CONCEPTOSPUESTOSDETRABAJO.Add(New CONCEPTOSPUESTOSDETRABAJO With {.IDCONCEPTOGENERAL = sueldo.IDCONCEPTOSGENERALES, .DESCRIPCION = "COMPLEMENTO", .IMPORTE = 500D})
+            puesto.CONCEPTOSPUESTOSDETRABAJO.Add(New CONCEPTOSPUESTOSDETRABAJO With {.IDCONCEPTOGENERAL = sueldo.IDCONCEPTOSGENERALES, .DESCRIPCION = "OTRA APLICACION", .IMPORTE = 300D,
+                                                                                    .CONCEPTOAPLPRES = "01", .APLICACIONPRESUPUESTARIA = "99999"})
+            bd.SaveChanges()
+            idPersona = p.IDPERSONA : idNomina = nomina.IDNOMINAS
+        End Using
+
+        Assert.Single(GestionParlamento.Calculos.Nominas.GenerarNominas(Nothing, idNomina, New List(Of Integer) From {idPersona}, bdParlamento.Utilidades.ObtieneCBD(), True, True, False))
+
+        Using bd = Conexion()
+            Dim nc = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
+            Assert.Equal(1800D, nc.TOTALDEVENGADO)
+        End Using
+    End Sub
+
     ' The economic-management file of a payroll the engine computed: the contribution and IRPF lines carry the
     ' budget applications of the seeded CSS and IRPF concepts (kept by the staff) into their deduction records.
     <Fact>
