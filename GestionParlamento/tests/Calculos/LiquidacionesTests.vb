@@ -35,7 +35,7 @@ Public Class LiquidacionesTests
 
     <Fact>
     Public Sub LaLiquidacionDeUnDiputadoPagaEstanciaKilometrosPeajesEIncidencias()
-        Dim idNomina, idCompensa, idRenuncia As Integer
+        Dim idNomina, idCompensa, idRenuncia, idComision As Integer
         ' Rates: KMS1 per km (and stay up to 100 km), KMS2 stay from 100 to 200 km (the deputy's own 150 prevails).
         Dim tarifas As New Dictionary(Of String, Decimal?)
         Using bd = Conexion()
@@ -49,23 +49,25 @@ Public Class LiquidacionesTests
             Dim p = Diputado(bd, "COMPENSA", nomina, dieta)
             Dim renuncia = Diputado(bd, "RENUNCIA", nomina, dieta)
             renuncia.RENUNCIADIETA = True
+            Dim comision = Diputado(bd, "ZCOMISION", nomina, dieta)
+            comision.TIPOSSESIONES.Add(New TIPOSSESIONES With {.IDTIPOSESION = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPSES.CA").IDENUMERACION})
             Dim pleno = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPSES.PL").IDENUMERACION
             For Each dia In {#6/2/2026 10:00#, #6/3/2026 10:00#, #6/16/2026 10:00#}
-                For Each persona In {p, renuncia}
+                For Each persona In {p, renuncia, comision}
                     persona.ASISTENCIASSESIONES.Add(New ASISTENCIASSESIONES With {.IDTIPOSESION = pleno, .SESIONES = New SESIONES With {.FECHAHORAINICIO = dia, .DESCRIPCION = "PLENO " & Sufijo}})
                 Next
             Next
             bd.SaveChanges()
-            idNomina = nomina.IDNOMINAS : idCompensa = p.IDPERSONA : idRenuncia = renuncia.IDPERSONA
+            idNomina = nomina.IDNOMINAS : idCompensa = p.IDPERSONA : idRenuncia = renuncia.IDPERSONA : idComision = comision.IDPERSONA
         End Using
 
         Try
             ' Generated twice, as the screen does it (progress reported): the second run replaces the first.
             For i = 1 To 2
-                Dim liq As New GestionParlamento.Calculos.liquidaciones(idNomina, New List(Of Integer) From {idCompensa, idRenuncia}, bdParlamento.Utilidades.ObtieneCBD(), True)
+                Dim liq As New GestionParlamento.Calculos.liquidaciones(idNomina, New List(Of Integer) From {idCompensa, idRenuncia, idComision}, bdParlamento.Utilidades.ObtieneCBD(), True)
                 liq.IniciarTareas(New ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True})
                 Assert.Null(CType(liq, zendaVex.IVentanaProgreso).ex)
-                Assert.Equal(2, liq.ResultadoCalculo.Count)
+                Assert.Equal(3, liq.ResultadoCalculo.Count)
             Next
         Finally
             Using bd = Conexion()
@@ -98,6 +100,10 @@ Public Class LiquidacionesTests
             Assert.True(r.ESLIQUIDACIONDIPUTADO)
             Assert.Equal("DIETA " & Sufijo, r.NOMINATRABAJADORLINEA.Single.DESCRIPCIONCONCEPTO)
             Assert.Equal(50D, r.TOTALLIQUIDO.Value)
+
+            ' A deputy with the CA session type is paid no mileage and no tolls.
+            Dim ca = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idComision AndAlso x.IDNOMINA = idNomina)
+            Assert.Equal({"ESTANCIA", "DIETA"}, ca.NOMINATRABAJADORLINEA.OrderBy(Function(x) x.ORDEN).Select(Function(x) x.DESCRIPCIONCONCEPTO.Split(" "c)(0)))
         End Using
     End Sub
 
