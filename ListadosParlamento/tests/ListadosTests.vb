@@ -63,6 +63,7 @@ Public Class ListadosTests
         Dim fichero = Path.GetTempFileName()
         Using bd = Conexion()
             Dim p = PersonaConPicadas(bd)
+            p.ENUMERACIONES6.DESCRIPCION = "ÁREA " & p.NOMBRE
             id = p.IDPERSONA
             Dim r = New GeneraXHTMLPicadasEF(PlantillaXhtml()).Generar(bd, #3/3/2031#, #3/4/2031#, True, New List(Of PERSONAS) From {p}, fichero)
             Assert.Equal(Hora("14:00").Ticks, r(0))
@@ -70,6 +71,8 @@ Public Class ListadosTests
         Dim html = File.ReadAllText(fichero)
         File.Delete(fichero)
         Assert.Contains("<h3>LISTADOS, P", html)
+        ' Accented capitals are written as complete XHTML entities.
+        Assert.Contains("<h2>&Aacute;REA P", html)
         Assert.Contains("<tr><td>03/03/2031</td><td>15:00</td><td>07:00</td><td>07:00</td><td></td>", html)
         Assert.Contains("<tr><td>04/03/2031</td><td>14:30</td><td>07:00</td><td>06:00</td><td>-01:00</td>", html)
         Assert.Contains("<tr><td>TOTAL 14:00</td><td>13:00</td><td>SALDO -1:00</td></tr>", html)
