@@ -106,6 +106,40 @@ Namespace PersonaPantallas
             End Using
         End Sub
 
+        ' In January only the ACTI period is copied (the untyped one is skipped), so the counts differ: the "parate"
+        ' deduction line (not concept 1070) and TOTALSEGURIDADSOCIAL become the worker's contribution of that period
+        ' (4.7% of 666.67), not 0.
+        <Fact>
+        Public Sub ComplementariaConMenosPeriodosRecalculaLaDeduccionDeSeguridadSocial()
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim tipo = Function(c As String)
+                               Dim t = bd.TIPOSTRAMOS.FirstOrDefault(Function(x) x.CODIGO = c)
+                               If t Is Nothing Then t = New TIPOSTRAMOS With {.CODIGO = c, .DESCRIPCION = c} : bd.TIPOSTRAMOS.AddObject(t) : bd.SaveChanges()
+                               Return t
+                           End Function
+                Dim t500 = tipo("500")
+                tipo("598") : tipo("698") : tipo("798") : tipo("998")
+                Dim p = Persona(bd)
+                Dim complementaria = NominasTests.Nomina(bd, "TIPONOM.N", 1), ss = NominasTests.Nomina(bd, "TIPONOM.S", 1)
+                complementaria.DESCRIPCION = "NOMINA COMPLEMENTARIA" : ss.DESCRIPCION = "NOMINA SEGURIDAD SOCIAL"
+                Dim nom = Cabecera(complementaria, p), nomFS = Cabecera(ss, p)
+                nom.TOTALDEVENGADO = 1000D
+                Dim linea As New NOMINATRABAJADORLINEA With {.PERCEPCIONDEDUCCION = "parate", .IDENUMERACIONCONCEPTONOMINA = 0, .CANTIDAD = 1D, .IMPORTE = 99D, .TOTALDEDUCCIONES = 99D}
+                nom.NOMINATRABAJADORLINEA.Add(linea)
+                Dim p20 As New PERIODOSSILTRA With {.DIAS = 20, .IDTIPOPERIODOTRAMO = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPERTRAM.ACTI").IDENUMERACION}
+                p20.TRAMOSSILTRA.Add(New TRAMOSSILTRA With {.IDTIPOTRAMO = t500.IDTIPOTRAMOS, .TIPOSTRAMOS = t500, .IMPORTE = 2000D, .PORCENTAJEEMPRESA = 23.6D, .PORCENTAJETRABAJADOR = 4.7D})
+                nomFS.PERIODOSSILTRA.Add(p20)
+                nomFS.PERIODOSSILTRA.Add(New PERIODOSSILTRA With {.DIAS = 10})
+                bd.DetectChanges() : bd.SaveChanges()
+
+                AccionesPersonas.GeneraPeriodosComplementaria(bd, nom)
+
+                Assert.Equal(20D, bd.PERIODOSSILTRA.Single(Function(x) x.IDNOMINATRABAJADORCABECERA = nom.IDNOMINATRABAJADOR).DIAS.Value)
+                Assert.Equal({31.33D, 31.33D, 31.33D}, {linea.IMPORTE.Value, linea.TOTALDEDUCCIONES.Value, nom.TOTALSEGURIDADSOCIAL})
+                tx.Rollback()
+            End Using
+        End Sub
+
         ' "Retribuciones Puesto Básico": c:\tmp\<categoria>_<fecha>.xlsx lists the post's concepts (12 payments, 2 for
         ' an extra) and the employer's contributions on the monthly base 2000 + 1200/6 capped at NOM.TMXSS (2100), summed.
         <Fact>
