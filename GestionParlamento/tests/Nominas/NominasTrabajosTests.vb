@@ -119,6 +119,28 @@ Namespace PantallasNominas
             End Using
         End Sub
 
+        ' With equal totals (150 both) a concept replaced by another of the same amount is still compared: the origin's
+        ' PLUS is reported as new and the destination's OTRO as missing from the origin.
+        <Fact>
+        Public Sub ComparacionConTotalesIgualesDaLosConceptosCambiados()
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim sueldo = Concepto(bd, "SUELDO PRUEBA"), plus = Concepto(bd, "PLUS PRUEBA"), otro = Concepto(bd, "OTRO PRUEBA")
+                Dim tipo = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.LABORAL")
+                Dim a = NominasTests.Nomina(bd, "TIPONOM.N", 10), b = NominasTests.Nomina(bd, "TIPONOM.N", 11)
+                Dim p = Persona(bd, "IGUALES")
+                Cabecera(a, p, 150D, Linea(sueldo, 100D), Linea(plus, 50D)).IDTIPOPERSONA = tipo.IDENUMERACION
+                Cabecera(b, p, 150D, Linea(sueldo, 100D), Linea(otro, 50D)).IDTIPOPERSONA = tipo.IDENUMERACION
+                bd.DetectChanges() : bd.SaveChanges()
+
+                Dim r = AccionesNominas.ObtieneDiferencias(a.IDNOMINAS, b.IDNOMINAS, {tipo.IDENUMERACION}, bd, False)
+
+                Dim d = r.Cabeceras.Single.Conceptos
+                Assert.Equal({"PLUS PRUEBA", "OTRO PRUEBA"}, d.Select(Function(x) x.NombreConcepto))
+                Assert.Equal({50.0, -50.0}, d.Select(Function(x) x.DiferenciaConcepto))
+                tx.Rollback()
+            End Using
+        End Sub
+
         ' The sheet's row (NIF in J, productivity in AP, yearly amount in AR) becomes the person's PRODUCTIVIDAD of the
         ' month (monthly = yearly / 12) and an incidence of that amount in the month's ordinary payroll.
         <Fact>
