@@ -141,6 +141,25 @@ Namespace PantallasNominas
             End Using
         End Sub
 
+        ' An origin payroll with no headers of the chosen type does not stop the comparison: the destination's person
+        ' is listed with her concepts as missing from the origin.
+        <Fact>
+        Public Sub ComparacionConOrigenVacioListaLasPersonasDelDestino()
+            Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
+                Dim sueldo = Concepto(bd, "SUELDO PRUEBA")
+                Dim tipo = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.LABORAL")
+                Dim a = NominasTests.Nomina(bd, "TIPONOM.N", 10), b = NominasTests.Nomina(bd, "TIPONOM.N", 11)
+                Cabecera(b, Persona(bd, "SOLO DESTINO"), 100D, Linea(sueldo, 100D)).IDTIPOPERSONA = tipo.IDENUMERACION
+                bd.DetectChanges() : bd.SaveChanges()
+
+                Dim r = AccionesNominas.ObtieneDiferencias(a.IDNOMINAS, b.IDNOMINAS, {tipo.IDENUMERACION}, bd, False)
+
+                Assert.Equal(a.DESCRIPCION, r.NominaOringen)
+                Assert.Equal(-100.0, r.Cabeceras.Single.Conceptos.Single(Function(x) x.NombreConcepto = "SUELDO PRUEBA").DiferenciaConcepto)
+                tx.Rollback()
+            End Using
+        End Sub
+
         ' The sheet's row (NIF in J, productivity in AP, yearly amount in AR) becomes the person's PRODUCTIVIDAD of the
         ' month (monthly = yearly / 12) and an incidence of that amount in the month's ordinary payroll.
         <Fact>
