@@ -83,6 +83,50 @@ Namespace Ficheros
             End Using
         End Sub
 
+        ' The MUGEJU file of the Firmadoc pack is paid from the chosen account: the payer's IBAN and data come from the
+        ' account's prefix codes ("<prefix>.IBAN", "<prefix>.BIC"...), as in the other Firmadoc SEPA files.
+        <Fact>
+        Public Sub ElFicheroMugejuSePagaDesdeLaCuentaElegida()
+            Dim n = New Random().Next(100000000, 999999999).ToString
+            Dim clave = "M" & n
+            Using bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)
+                bd.Connection.Open()
+                Using tx = bd.Connection.BeginTransaction()
+                    For Each c In {({"RTJU", "RETENCION JUDICIAL"}), ({"CUAPFOPO", "CUOTA APORTACION FORMACION POLITICA"}), ({"COTMUTMUF", "COTIZACION MUTUALIDAD MUFACE"}),
+                                   ({"COTMUTMUG", "COTIZACION MUGEJU"}), ({"COTPHU", "COTIZACION PHU"}), ({"COTDERPAS", "COTIZACION DERECHOS PASIVOS"}), ({"CUOSIN", "CUOTA SINDICATO"})}
+                        Concepto(bd, c(0), c(1))
+                    Next
+                    Dim grupo = bd.GRUPOSENUMERACIONES.First(Function(g) g.GRUPO = "TIPCUEN")
+                    Dim cuenta As New ENUMERACIONES With {.CODIGO = "TIPCUEN." & n, .DESCRIPCION = "CUENTA " & n, .VALORALFABETICO1 = clave, .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}
+                    bd.ENUMERACIONES.AddObject(cuenta)
+                    For Each d In {({"IBAN", "ES9121000418450200051332"}), ({"BIC", "CAIXESBBXXX"}), ({"CIF", "S3000000A"}), ({"DOMICILIO", "PASEO"}),
+                                   ({"CPO", "30203"}), ({"NUMDOMICILIO", "53"}), ({"CIUDAD", "CARTAGENA"}), ({"RAZONSOCIAL", "ASAMBLEA"})}
+                        bd.ENUMERACIONES.AddObject(New ENUMERACIONES With {.CODIGO = clave & "." & d(0), .DESCRIPCION = d(0), .VALORALFABETICO1 = d(1), .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION})
+                    Next
+                    bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CUEBAN.MUGEJU").VALORALFABETICO1 = "ES6000491500051234567892"
+                    Dim nomina As New NOMINAS With {.DESCRIPCION = "NOMINA " & n, .AÑO = 2024, .MES = 3, .FECHAINICIO = New Date(2024, 3, 1)}
+                    Dim cab As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2024, .MESNOMINA = 3, .ENUMERACIONES3 = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO"),
+                        .PERSONAS = New PERSONAS With {.NIF = "J" & n, .NOMBRE = "EVA", .APELLIDOS = "JUEZ"}}
+                    cab.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.IDCONCEPTOSGENERALES = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "COTMUTMUG").IDCONCEPTOSGENERALES, .TOTALDEDUCCIONES = 30.25D, .IMPORTE = 30.25D})
+                    bd.NOMINATRABAJADORCABECERA.AddObject(cab)
+                    bd.SaveChanges()
+
+                    Dim dir = Path.Combine(Path.GetTempPath(), "firmadoc_" & n)
+                    Directory.CreateDirectory(dir)
+                    Dim documentos = bd.ENUMERACIONES.Where(Function(x) x.CODIGO = "FIRMADOC.MUGEJU").ToList
+                    Dim f = Assert.Single(GestionParlamento.FirmadocFicheros.GeneraFicherosFirmadoc(bd, nomina.IDNOMINAS, New List(Of Integer), documentos, cuenta.IDENUMERACION, "1",
+                                                                                                    New Date(2024, 3, 25), New Date(2024, 3, 28), dir))
+                    Dim xml = XDocument.Load(f)
+                    Dim valor = Function(nombre As String) xml.Descendants().First(Function(e) e.Name.LocalName = nombre).Value
+                    Assert.Equal("ES9121000418450200051332", xml.Descendants().First(Function(e) e.Name.LocalName = "DbtrAcct").Value)
+                    Assert.Equal("CAIXESBBXXX", valor("BIC"))
+                    Assert.Equal("ES6000491500051234567892", xml.Descendants().First(Function(e) e.Name.LocalName = "CdtrAcct").Value)
+                    Assert.Equal(30.25D, Decimal.Parse(valor("CtrlSum"), Globalization.CultureInfo.InvariantCulture))
+                    tx.Rollback()
+                End Using
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
