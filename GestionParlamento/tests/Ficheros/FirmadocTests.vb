@@ -41,17 +41,18 @@ Namespace Ficheros
                 bd.SaveChanges()
                 Dim funcionario = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO")
                 Dim nomina As New NOMINAS With {.DESCRIPCION = "NOMINA " & n, .AÑO = 2024, .MES = 3, .FECHAINICIO = New Date(2024, 3, 1)}
-                ' Every person has an employer account (the Social Security part reads it for all payslips).
+                ' The union members have an employer account; the party contributors have none (no Social Security mutual).
                 Dim ccc As New CUENTASCOTIZACIONPATRONAL With {.CODIGO = "30" & n}
+                ' The second member has left the union since: both fees go to the payslip's union in one transfer.
                 For Each importe In {10D, 12.5D}
                     Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2024, .MESNOMINA = 3, .ENUMERACIONES3 = funcionario, .IDSINDICATO1 = union.IDENUMERACION,
-                        .PERSONAS = New PERSONAS With {.NIF = "N" & importe.ToString("0") & n, .NOMBRE = "ANA", .APELLIDOS = "SOCIA", .IDSINDICATO1 = union.IDENUMERACION, .CUENTASCOTIZACIONPATRONAL = ccc}}
+                        .PERSONAS = New PERSONAS With {.NIF = "N" & importe.ToString("0") & n, .NOMBRE = "ANA", .APELLIDOS = "SOCIA", .IDSINDICATO1 = If(importe = 10D, union.IDENUMERACION, CType(Nothing, Integer?)), .CUENTASCOTIZACIONPATRONAL = ccc}}
                     c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.IDCONCEPTOSGENERALES = sindicato.IDCONCEPTOSGENERALES, .TOTALDEDUCCIONES = importe, .IMPORTE = importe})
                     bd.NOMINATRABAJADORCABECERA.AddObject(c)
                 Next
                 Dim cuapfopo = bd.CONCEPTOSGENERALES.First(Function(x) x.NOMBRE = "CUAPFOPO").IDCONCEPTOSGENERALES
                 For Each p In {({"P", "ES1000000000000000000001", "25.5"}), ({"Z", "ES2000000000000000000002", "10"})}
-                    Dim persona As New PERSONAS With {.NIF = p(0) & "D" & n, .NOMBRE = "LUIS", .APELLIDOS = "APORTANTE " & p(0), .CUENTASCOTIZACIONPATRONAL = ccc}
+                    Dim persona As New PERSONAS With {.NIF = p(0) & "D" & n, .NOMBRE = "LUIS", .APELLIDOS = "APORTANTE " & p(0)}
                     persona.PERSONASLEGISLATURAS.Add(New PERSONASLEGISLATURAS With {.FECHAINICIO = #1/1/2023#,
                         .PARTIDOSPOLITICOS = New PARTIDOSPOLITICOS With {.NOMBRE = "PARTIDO " & p(0) & n, .[ALIAS] = p(0) & n, .IBAN = p(1), .DIRECCION = "CALLE MAYOR 1", .POBLACION = "30001 MURCIA"}})
                     Dim c As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2024, .MESNOMINA = 3, .ENUMERACIONES3 = funcionario, .PERSONAS = persona}
