@@ -70,4 +70,22 @@ Public Class GeneraXMLTests
         Assert.False(File.Exists(Fichero))
     End Sub
 
+    ' A same-day file gives every transfer the SEPA service level and the SDCL instrument, also one with no purpose.
+    <Fact>
+    Public Sub EnElMismoDiaMarcaTambienLaTransferenciaSinProposito()
+        Dim Fichero = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".xml")
+        Dim Ordenante = Pagador()
+        Ordenante.EnElMismoDia = True
+        Dim Sin = Beneficiario("ANA LOPEZ", "ES1720852066623456789011", 10D, "1")
+        Sin.Proposito = Nothing
+
+        Utilidades.GeneraXML(Ordenante, New List(Of Beneficiario) From {Sin}, Fichero, Now, Today)
+
+        Dim Tipo = XDocument.Load(Fichero).Descendants(ns + "CdtTrfTxInf").Single().Element(ns + "PmtTpInf")
+        Assert.NotNull(Tipo)
+        Assert.Equal("SEPA", Tipo.Element(ns + "SvcLvl").Element(ns + "Cd").Value)
+        Assert.Equal("SDCL", Tipo.Element(ns + "LclInstrm").Element(ns + "Cd").Value)
+        File.Delete(Fichero)
+    End Sub
+
 End Class
