@@ -77,6 +77,14 @@ Namespace InformesCombinacion
                                                           .ENUMERACIONES3 = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.ALTOCARGO")}
                 c.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.CONCEPTOSGENERALES = sueldo, .IDCONCEPTOGENERAL = sueldo.IDCONCEPTOSGENERALES, .TOTALRETRIBUCIONES = 3000})
                 bd.NOMINATRABAJADORCABECERA.AddObject(c)
+                ' An official whose two mutual funds are neither Social Security still gets his file (gross and net).
+                Dim mutualista As New PERSONAS With {.NOMBRE = "CARGO", .APELLIDOS = "MUTUALISTA", .NIF = "T" & Guid.NewGuid.ToString("N").Substring(0, 8)}
+                Dim m As New NOMINATRABAJADORCABECERA With {.NOMINAS = n, .PERSONAS = mutualista, .ESLIQUIDACIONDIPUTADO = True, .TOTALDEVENGADO = 2500, .TOTALSEGURIDADSOCIAL = 80, .TOTALIRPF = 420,
+                                                          .MUTUA = New ENUMERACIONES With {.CODIGO = "T40.MUFACE", .DESCRIPCION = "MUFACE"},
+                                                          .MUTUA2 = New ENUMERACIONES With {.CODIGO = "T40.MUGEJU", .DESCRIPCION = "MUGEJU"},
+                                                          .ENUMERACIONES3 = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.ALTOCARGO")}
+                m.NOMINATRABAJADORLINEA.Add(New NOMINATRABAJADORLINEA With {.CONCEPTOSGENERALES = sueldo, .IDCONCEPTOGENERAL = sueldo.IDCONCEPTOSGENERALES, .DESCRIPCIONCONCEPTO = "SUELDO", .TOTALRETRIBUCIONES = 2500})
+                bd.NOMINATRABAJADORCABECERA.AddObject(m)
                 bd.PERSONAS.AddObject(miembro)
                 bd.SaveChanges()
                 bd.PERSONASLEGISLATURAS.AddObject(New PERSONASLEGISLATURAS With {.IDLEGISLATURA = l.IDLEGISLATURA, .IDPERSONA = miembro.IDPERSONA})
@@ -86,11 +94,13 @@ Namespace InformesCombinacion
                 sftp.Connect()
                 Dim ficheros = sftp.ListDirectory("retribuciones_diputados/2099/04").Where(Function(x) x.Name.EndsWith(".rtf")).ToDictionary(Function(x) x.Name, Function(x) sftp.ReadAllText(x.FullName))
                 For Each f In ficheros.Keys : sftp.DeleteFile("retribuciones_diputados/2099/04/" & f) : Next
-                Assert.Equal(2, ficheros.Count)
+                Assert.Equal(3, ficheros.Count)
                 Dim cargoRtf = ficheros("ALTO_CARGO_" & cargo.NIF & ".rtf"), miembroRtf = ficheros("TERMINO_MIEMBRO_" & miembro.NIF & ".rtf")
                 Assert.Contains("ALTO, CARGO", cargoRtf) : Assert.Contains(3000D.ToString("N2"), cargoRtf) : Assert.Contains((3000D - 700D).ToString("N2"), cargoRtf)
                 Assert.Equal(2, Text.RegularExpressions.Regex.Matches(miembroRtf, "No percibe").Count)   ' TRAWEB: extra pay column too
                 Assert.Equal(0, Text.RegularExpressions.Regex.Matches(cargoRtf, "No percibe").Count)
+                Dim mutualistaRtf = ficheros("MUTUALISTA_CARGO_" & mutualista.NIF & ".rtf")
+                Assert.Contains(2500D.ToString("N2"), mutualistaRtf) : Assert.Contains((2500D - 500D).ToString("N2"), mutualistaRtf)
                 tx.Rollback()
             End Using
         End Sub
