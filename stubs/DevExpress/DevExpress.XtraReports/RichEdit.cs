@@ -1,5 +1,5 @@
 // Stand-in for the headless DevExpress.XtraRichEdit.RichEditControl (and
-// DevExpress.XtraRichEdit.API.Native.MailMergeOptions/MergeMode) as 005
+// DevExpress.XtraRichEdit.API.Native.MailMergeOptions/MergeMode) as GestionParlamento's
 // CombinacionCorrespondencia/Utilidades.vb calls it: load a .docx, mail-merge it with a list of
 // records (MERGEFIELD fields, one section per record) through DocumentFormat.OpenXml, and export
 // the document's text to PDF with PDFsharp (paragraphs word-wrapped on pages of the document's size,
