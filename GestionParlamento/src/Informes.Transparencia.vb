@@ -132,15 +132,11 @@ Partial Public Class Informes
                         If Diputado.First.IDMUTUA2 IsNot Nothing Then
                             If Diputado.First.MUTUA2.DESCRIPCION = "SEGURIDAD SOCIAL" Then
                                 Detalle.DedSegSoc = Diputado.First.TOTALSEGURIDADSOCIAL.ToString("N2")
-                                If Not Diputado.First.MUTUA.DESCRIPCION = "SEGURIDAD SOCIAL" Then
-                                    Detalle.DedMutDerPas = CDec(Diputado.First.NOMINATRABAJADORLINEA.Where(Function(x) (x.DESCRIPCIONCONCEPTO.Contains("MUTUALIDAD")) Or (x.DESCRIPCIONCONCEPTO.Contains("DERECHOS"))).Sum(Function(x) x.IMPORTE)).ToString("N2")
-                                    Detalle.DedSegSoc = (Double.Parse(Detalle.DedSegSoc) - Double.Parse(Detalle.DedMutDerPas)).ToString("N2")
-                                End If
                             End If
                         End If
                         If Diputado.First.IDMUTUA2 IsNot Nothing Then
-                            If Not Diputado.First.MUTUA2.DESCRIPCION = "SEGURIDAD SOCIAL" AndAlso Diputado.First.MUTUA.DESCRIPCION = "SEGURIDAD SOCIAL" Then
-                                ' When the second mutual fund is not social security and the first one is, only the
+                            If (Diputado.First.MUTUA.DESCRIPCION = "SEGURIDAD SOCIAL") Xor (Diputado.First.MUTUA2.DESCRIPCION = "SEGURIDAD SOCIAL") Then
+                                ' When exactly one of the two mutual funds is social security, only the
                                 ' lines of the first header whose concept text contains
                                 ' "MUTUALIDAD" or "DERECHOS" count as mutual deductions. Their sum
                                 ' is taken out of DedSegSoc. For example, a total of 500,00 with
