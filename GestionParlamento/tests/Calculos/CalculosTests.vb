@@ -155,7 +155,7 @@ Public Class CalculosTests
             idPersona = p.IDPERSONA : idNomina = nomina.IDNOMINAS
         End Using
 
-        Assert.Single(GestionParlamento.Calculos.Nominas.GenerarNominas(Nothing, idNomina, New List(Of Integer) From {idPersona}, bdParlamento.Utilidades.ObtieneCBD(), True, True, False))
+        Assert.Single(AltasEIncidenciasTests.Genera(idNomina, idPersona))
 
         Using bd = Conexion()
             Dim nc = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
@@ -175,9 +175,7 @@ Public Class CalculosTests
     Public Sub UnConceptoEnDosAplicacionesSeSumaPorAplicacion()
         Dim idPersona, idNomina As Integer
         Using bd = Conexion()
-            For Each codigo In {"TIPPERTRAM.ACTI", "TIPONOM.N"}
-                Enumeracion(bd, codigo)
-            Next
+            Enumeracion(bd, "TIPPERTRAM.ACTI")
             Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
             TiposTramoBase(bd)
             Dim nomina As New bdParlamento.NOMINAS With {.AÑO = 2026, .MES = 6, .FECHAINICIO = #6/1/2026#, .FECHAFIN = #6/30/2026#, .DESCRIPCION = "AGRUPA " & Sufijo,
@@ -193,7 +191,7 @@ Public Class CalculosTests
             idPersona = p.IDPERSONA : idNomina = nomina.IDNOMINAS
         End Using
 
-        Assert.Single(GestionParlamento.Calculos.Nominas.GenerarNominas(Nothing, idNomina, New List(Of Integer) From {idPersona}, bdParlamento.Utilidades.ObtieneCBD(), True, True, False))
+        Assert.Single(AltasEIncidenciasTests.Genera(idNomina, idPersona))
 
         Using bd = Conexion()
             Dim nc = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
