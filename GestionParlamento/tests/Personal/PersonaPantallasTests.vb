@@ -21,6 +21,13 @@ Namespace PersonaPantallas
             Return c
         End Function
 
+        ''' <summary>The band type with this code, added when missing.</summary>
+        Private Shared Function TipoTramo(bd As parlamentoEntities, codigo As String) As TIPOSTRAMOS
+            Dim t = bd.TIPOSTRAMOS.FirstOrDefault(Function(x) x.CODIGO = codigo)
+            If t Is Nothing Then t = New TIPOSTRAMOS With {.CODIGO = codigo, .DESCRIPCION = codigo} : bd.TIPOSTRAMOS.AddObject(t) : bd.SaveChanges()
+            Return t
+        End Function
+
         ' On save a 1200x900 photo is stored as a 600x450 JPEG; after a leave on 15/03, the April payslip without
         ' incidences goes with its PDF on the SFTP server (first question; the name the payslip run uploads,
         ' YYYYMM-IDPERSONA.pdf), the April allowance stays (second question: No).
@@ -73,13 +80,8 @@ Namespace PersonaPantallas
         <Fact>
         Public Sub PeriodosDeLaComplementariaProrrateanSuBasePorDias()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
-                Dim tipo = Function(c As String)
-                               Dim t = bd.TIPOSTRAMOS.FirstOrDefault(Function(x) x.CODIGO = c)
-                               If t Is Nothing Then t = New TIPOSTRAMOS With {.CODIGO = c, .DESCRIPCION = c} : bd.TIPOSTRAMOS.AddObject(t) : bd.SaveChanges()
-                               Return t
-                           End Function
-                Dim t500 = tipo("500"), t598 = tipo("598"), t998 = tipo("998")
-                tipo("698") : tipo("798")
+                Dim t500 = TipoTramo(bd, "500"), t598 = TipoTramo(bd, "598"), t998 = TipoTramo(bd, "998")
+                TipoTramo(bd, "698") : TipoTramo(bd, "798")
                 Dim p = Persona(bd)
                 Dim complementaria = NominasTests.Nomina(bd, "TIPONOM.N", 5), ss = NominasTests.Nomina(bd, "TIPONOM.S", 5)
                 complementaria.DESCRIPCION = "NOMINA COMPLEMENTARIA" : ss.DESCRIPCION = "NOMINA SEGURIDAD SOCIAL"
@@ -112,13 +114,8 @@ Namespace PersonaPantallas
         <Fact>
         Public Sub ComplementariaConMenosPeriodosRecalculaLaDeduccionDeSeguridadSocial()
             Using bd = NominasTests.Conexion(), tx = bd.Connection.BeginTransaction()
-                Dim tipo = Function(c As String)
-                               Dim t = bd.TIPOSTRAMOS.FirstOrDefault(Function(x) x.CODIGO = c)
-                               If t Is Nothing Then t = New TIPOSTRAMOS With {.CODIGO = c, .DESCRIPCION = c} : bd.TIPOSTRAMOS.AddObject(t) : bd.SaveChanges()
-                               Return t
-                           End Function
-                Dim t500 = tipo("500")
-                tipo("598") : tipo("698") : tipo("798") : tipo("998")
+                Dim t500 = TipoTramo(bd, "500")
+                TipoTramo(bd, "598") : TipoTramo(bd, "698") : TipoTramo(bd, "798") : TipoTramo(bd, "998")
                 Dim p = Persona(bd)
                 Dim complementaria = NominasTests.Nomina(bd, "TIPONOM.N", 1), ss = NominasTests.Nomina(bd, "TIPONOM.S", 1)
                 complementaria.DESCRIPCION = "NOMINA COMPLEMENTARIA" : ss.DESCRIPCION = "NOMINA SEGURIDAD SOCIAL"
