@@ -16,6 +16,22 @@ Namespace Ficheros
             End If
         End Sub
 
+        ''' <summary>The pack's concepts, and a new paying account (group TIPCUEN) whose prefix clave names its payer codes.</summary>
+        Private Shared Function CuentaPagadora(bd As parlamentoEntities, n As String, clave As String) As ENUMERACIONES
+            For Each c In {({"RTJU", "RETENCION JUDICIAL"}), ({"CUAPFOPO", "CUOTA APORTACION FORMACION POLITICA"}), ({"COTMUTMUF", "COTIZACION MUTUALIDAD MUFACE"}),
+                           ({"COTMUTMUG", "COTIZACION MUGEJU"}), ({"COTPHU", "COTIZACION PHU"}), ({"COTDERPAS", "COTIZACION DERECHOS PASIVOS"}), ({"CUOSIN", "CUOTA SINDICATO"})}
+                Concepto(bd, c(0), c(1))
+            Next
+            Dim grupo = bd.GRUPOSENUMERACIONES.First(Function(g) g.GRUPO = "TIPCUEN")
+            Dim cuenta As New ENUMERACIONES With {.CODIGO = "TIPCUEN." & n, .DESCRIPCION = "CUENTA " & n, .VALORALFABETICO1 = clave, .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}
+            bd.ENUMERACIONES.AddObject(cuenta)
+            For Each d In {({"IBAN", "ES9121000418450200051332"}), ({"BIC", "CAIXESBBXXX"}), ({"CIF", "S3000000A"}), ({"DOMICILIO", "PASEO"}),
+                           ({"CPO", "30203"}), ({"NUMDOMICILIO", "53"}), ({"CIUDAD", "CARTAGENA"}), ({"RAZONSOCIAL", "ASAMBLEA"})}
+                bd.ENUMERACIONES.AddObject(New ENUMERACIONES With {.CODIGO = clave & "." & d(0), .DESCRIPCION = d(0), .VALORALFABETICO1 = d(1), .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION})
+            Next
+            Return cuenta
+        End Function
+
         ' The Firmadoc pack of a payroll: the withholdings document writes one SEPA transfer per union and per party,
         ' and each party's PDF (template APOFORPOL) with that party's contributors only.
         <Fact>
@@ -23,20 +39,9 @@ Namespace Ficheros
             Dim n = New Random().Next(100000000, 999999999).ToString
             Dim clave = "F" & n
             Using bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)
-                For Each c In {({"RTJU", "RETENCION JUDICIAL"}), ({"CUAPFOPO", "CUOTA APORTACION FORMACION POLITICA"}), ({"COTMUTMUF", "COTIZACION MUTUALIDAD MUFACE"}),
-                               ({"COTMUTMUG", "COTIZACION MUGEJU"}), ({"COTPHU", "COTIZACION PHU"}), ({"COTDERPAS", "COTIZACION DERECHOS PASIVOS"}), ({"CUOSIN", "CUOTA SINDICATO"})}
-                    Concepto(bd, c(0), c(1))
-                Next
-                bd.SaveChanges()
+                Dim cuenta = CuentaPagadora(bd, n, clave)
                 Dim sindicato = bd.CONCEPTOSGENERALES.First(Function(x) x.DESCRIPCION = "CUOTA SINDICATO")
-                Dim grupo = bd.GRUPOSENUMERACIONES.First(Function(g) g.GRUPO = "TIPCUEN")
-                Dim cuenta As New ENUMERACIONES With {.CODIGO = "TIPCUEN." & n, .DESCRIPCION = "CUENTA " & n, .VALORALFABETICO1 = clave, .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}
-                bd.ENUMERACIONES.AddObject(cuenta)
-                For Each d In {({"IBAN", "ES9121000418450200051332"}), ({"BIC", "CAIXESBBXXX"}), ({"CIF", "S3000000A"}), ({"DOMICILIO", "PASEO"}),
-                               ({"CPO", "30203"}), ({"NUMDOMICILIO", "53"}), ({"CIUDAD", "CARTAGENA"}), ({"RAZONSOCIAL", "ASAMBLEA"})}
-                    bd.ENUMERACIONES.AddObject(New ENUMERACIONES With {.CODIGO = clave & "." & d(0), .DESCRIPCION = d(0), .VALORALFABETICO1 = d(1), .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION})
-                Next
-                Dim union As New ENUMERACIONES With {.CODIGO = "SIND." & n, .DESCRIPCION = "SINDICATO " & n, .VALORALFABETICOLARGO = "SINDICATO " & n, .VALORALFABETICO1 = "ES7921000813610123456789", .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}
+                Dim union As New ENUMERACIONES With {.CODIGO = "SIND." & n, .DESCRIPCION = "SINDICATO " & n, .VALORALFABETICOLARGO = "SINDICATO " & n, .VALORALFABETICO1 = "ES7921000813610123456789", .IDGRUPOENUMERACION = cuenta.IDGRUPOENUMERACION}
                 bd.ENUMERACIONES.AddObject(union)
                 bd.SaveChanges()
                 Dim funcionario = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO")
@@ -93,17 +98,7 @@ Namespace Ficheros
             Using bd = Utilidades.NuevaConexion(Utilidades.ObtieneCBD(), NivelLogs.Normal)
                 bd.Connection.Open()
                 Using tx = bd.Connection.BeginTransaction()
-                    For Each c In {({"RTJU", "RETENCION JUDICIAL"}), ({"CUAPFOPO", "CUOTA APORTACION FORMACION POLITICA"}), ({"COTMUTMUF", "COTIZACION MUTUALIDAD MUFACE"}),
-                                   ({"COTMUTMUG", "COTIZACION MUGEJU"}), ({"COTPHU", "COTIZACION PHU"}), ({"COTDERPAS", "COTIZACION DERECHOS PASIVOS"}), ({"CUOSIN", "CUOTA SINDICATO"})}
-                        Concepto(bd, c(0), c(1))
-                    Next
-                    Dim grupo = bd.GRUPOSENUMERACIONES.First(Function(g) g.GRUPO = "TIPCUEN")
-                    Dim cuenta As New ENUMERACIONES With {.CODIGO = "TIPCUEN." & n, .DESCRIPCION = "CUENTA " & n, .VALORALFABETICO1 = clave, .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION}
-                    bd.ENUMERACIONES.AddObject(cuenta)
-                    For Each d In {({"IBAN", "ES9121000418450200051332"}), ({"BIC", "CAIXESBBXXX"}), ({"CIF", "S3000000A"}), ({"DOMICILIO", "PASEO"}),
-                                   ({"CPO", "30203"}), ({"NUMDOMICILIO", "53"}), ({"CIUDAD", "CARTAGENA"}), ({"RAZONSOCIAL", "ASAMBLEA"})}
-                        bd.ENUMERACIONES.AddObject(New ENUMERACIONES With {.CODIGO = clave & "." & d(0), .DESCRIPCION = d(0), .VALORALFABETICO1 = d(1), .IDGRUPOENUMERACION = grupo.IDGRUPOENUMERACION})
-                    Next
+                    Dim cuenta = CuentaPagadora(bd, n, clave)
                     bd.ENUMERACIONES.First(Function(x) x.CODIGO = "CUEBAN.MUGEJU").VALORALFABETICO1 = "ES6000491500051234567892"
                     Dim nomina As New NOMINAS With {.DESCRIPCION = "NOMINA " & n, .AÑO = 2024, .MES = 3, .FECHAINICIO = New Date(2024, 3, 1)}
                     Dim cab As New NOMINATRABAJADORCABECERA With {.NOMINAS = nomina, .AÑONOMINA = 2024, .MESNOMINA = 3, .ENUMERACIONES3 = bd.ENUMERACIONES.First(Function(x) x.CODIGO = "TIPPER.FUNCIONARIO"),
@@ -119,9 +114,9 @@ Namespace Ficheros
                                                                                                     New Date(2024, 3, 25), New Date(2024, 3, 28), dir))
                     Dim xml = XDocument.Load(f)
                     Dim valor = Function(nombre As String) xml.Descendants().First(Function(e) e.Name.LocalName = nombre).Value
-                    Assert.Equal("ES9121000418450200051332", xml.Descendants().First(Function(e) e.Name.LocalName = "DbtrAcct").Value)
+                    Assert.Equal("ES9121000418450200051332", valor("DbtrAcct"))
                     Assert.Equal("CAIXESBBXXX", valor("BIC"))
-                    Assert.Equal("ES6000491500051234567892", xml.Descendants().First(Function(e) e.Name.LocalName = "CdtrAcct").Value)
+                    Assert.Equal("ES6000491500051234567892", valor("CdtrAcct"))
                     Assert.Equal(30.25D, Decimal.Parse(valor("CtrlSum"), Globalization.CultureInfo.InvariantCulture))
                     tx.Rollback()
                 End Using
