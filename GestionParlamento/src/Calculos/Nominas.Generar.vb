@@ -10,7 +10,7 @@ Partial Public Class Nominas
 #Region "Generar Nóminas"
 
     ''' <summary>
-    ''' Concepts whose lines RehacerNominaIt may prorate or remove: the two IT concepts
+    ''' Concepts whose lines RehacerNominaIt may prorate or remove: all but the two IT concepts
     ''' (PREECOITACOM, PREPORDIRREENIT). Filled at the start of each run. Kept in EstadoCalculoNominas:
     ''' a Shared field here would make Mono lay out this class, whose interface names WPF types.
     ''' </summary>
@@ -46,7 +46,7 @@ Partial Public Class Nominas
             Dim idAccidente As Integer = IdEnumeracion(lstEnumeraciones, "TIPENF.AT")
             Dim idAccidenteNoLaboral As Integer = IdEnumeracion(lstEnumeraciones, "TIPENF.ANL")
             EstadoCalculoNominas.IdTipoEnfermedadComun = idEnfermedad
-            EstadoCalculoNominas.IDsNoIt = conceptos.Where(Function(x) x.NOMBRE = "PREECOITACOM" OrElse x.NOMBRE = "PREPORDIRREENIT").Select(Function(x) CType(x.IDCONCEPTOSGENERALES, Integer?)).ToList
+            EstadoCalculoNominas.IDsNoIt = conceptos.Where(Function(x) x.NOMBRE <> "PREECOITACOM" AndAlso x.NOMBRE <> "PREPORDIRREENIT").Select(Function(x) CType(x.IDCONCEPTOSGENERALES, Integer?)).ToList
             Dim diasNaturales As Integer = CInt((nomina.FECHAFIN.Value - nomina.FECHAINICIO.Value).TotalDays + 1)
 
             Dim contador As Integer = 0
@@ -93,8 +93,9 @@ Partial Public Class Nominas
                         Dim cantidad As Double = dias
                         Dim importe As Double = CDbl(If(cps.IMPORTE, 0)) / 30 * dias
                         If cps.EXTRA Then
-                            ' Extra-pay concepts are paid only in extra-pay payrolls, once, by the factor.
-                            If Not nomina.PAGAEXTRA Then Continue For
+                            ' Extra-pay concepts are paid only in extra-pay payrolls, once a post (on its first
+                            ' stretch), by the factor, which already weighs the semester's reductions.
+                            If Not nomina.PAGAEXTRA OrElse tramo IsNot puestosMes.puestos.First(Function(t) t.idPuesto = tramo.idPuesto) Then Continue For
                             cantidad = 1
                             importe = CDbl(If(cps.IMPORTE, 0)) * factorExtra
                         End If
@@ -102,7 +103,7 @@ Partial Public Class Nominas
                         Dim descripcion As String = If(String.IsNullOrWhiteSpace(cps.DESCRIPCION), cg.DESCRIPCION, cps.DESCRIPCION)
                         AñadeLineaNominaTrabajadorNew(nc, per, descripcion, AplicacionPresupuestaria(cg, per, grupo, cps.CONCEPTOAPLPRES, cps.APLICACIONPRESUPUESTARIA), cantidad, importe,
                                                       cg.RETRIBUCIONES, cg.COTIZAIRPF, cg.COTIZASEGURIDADSOCIAL, puesto.IDPUESTOSTRABAJO, cps.IDCONCEPTOSPUESTOSDETRABAJO, tramo.idTipoPersona,
-                                                      cg, If(cg.ORDEN, 0), True, irpf, tramo.PorRedJor, tramo.PorRedTra, False, False, tramo.FechaInicio, tramo.FechaFin)
+                                                      cg, If(cg.ORDEN, 0), True, irpf, If(cps.EXTRA, 1, tramo.PorRedJor), tramo.PorRedTra, False, False, tramo.FechaInicio, tramo.FechaFin)
                     Next
                 Next
 

@@ -27,7 +27,7 @@ Partial Public Class Nominas
             ' Strikes are taken in start order because ImporteSM depends on which strike is
             ' processed first.
             Dim ListaHuelgas As New PeriodosHuelgas
-            For Each HuelgaActual As bdParlamento.HUELGAS In (From x As bdParlamento.HUELGAS In per.HUELGAS Where x.IDNOMINAORIGENDATOS = 0 _
+            For Each HuelgaActual As bdParlamento.HUELGAS In (From x As bdParlamento.HUELGAS In per.HUELGAS Where x.IDNOMINAAPLICACION = nomina.IDNOMINAS _
                                                  And x.PERSONAS.PERSONAS_IDMODALIDADRETRIBUTIVA.Any(Function(y) y.FECHAALTA <= x.FECHAFIN And y.FECHABAJA >= x.FECHAINICIO) _
                                                  Order By x.FECHAINICIO)
 

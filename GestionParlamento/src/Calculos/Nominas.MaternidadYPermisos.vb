@@ -127,7 +127,7 @@ Partial Public Class Nominas
             Dim permisosinretribuir As New PermisosSinRetribuirPeriodos
 
             '‘Si tiene permisos sin retribuir los tiene que añadir para luego imprimirlos en el documento
-            For Each PermisosSinRetribucion As bdParlamento.PERMISOSSINRETRIBUCION In per.PERMISOSSINRETRIBUCION.Where(Function(x) x.FECHAINICIO <= nomina.FECHAFIN And norbeno.Extensiones.DateTimeExtensions.Maximo(x.FECHAFIN, nomina.FECHAFIN) >= nomina.FECHAINICIO).OrderBy(Function(x) x.FECHAINICIO)
+            For Each PermisosSinRetribucion As bdParlamento.PERMISOSSINRETRIBUCION In per.PERMISOSSINRETRIBUCION.Where(Function(x) x.FECHAINICIO <= nomina.FECHAFIN And If(x.FECHAFIN, nomina.FECHAFIN) >= nomina.FECHAINICIO).OrderBy(Function(x) x.FECHAINICIO)
                 Dim FechaIniTram As Date?
                 Dim FechaFinTram As Date? = PermisosSinRetribucion.FECHAFIN
                 Dim IdnominaOriginacion As NOMINATRABAJADORCABECERA

@@ -31,7 +31,7 @@ Partial Public Class Nominas
 			Dim NoEsJoven As Boolean? = Not If(listaDeEnfermedadesEnUnMes.enfermedad.Any(AddressOf SoloMayores), True, nc.DIASBASEPAGODIRECTO >= 0)
 
 			If nc.DIASBASEPAGODIRECTO + nc.DIASEFECTIVOS < 30 Then
-				For Each liNomina In nc.NOMINATRABAJADORLINEA.Where(Function(x) If(IDsNoIt.Contains(x.IDCONCEPTOSGENERALES) AndAlso x.IDCONCEPTOSGENERALES = IDITNoEnfermedad, True, False)).ToList
+				For Each liNomina In nc.NOMINATRABAJADORLINEA.Where(Function(x) If(IDsNoIt.Contains(x.IDCONCEPTOSGENERALES) AndAlso x.IDCONCEPTOSGENERALES <> IDITNoEnfermedad, True, False)).ToList
 
 					If liNomina.CONCEPTOSGENERALES.DESCRIPCION.Contains("PRODUC") Or liNomina.CONCEPTOSGENERALES.DESCRIPCION.Contains("SOCIA") Then
 

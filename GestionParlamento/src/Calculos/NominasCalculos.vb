@@ -92,7 +92,7 @@ Partial Public Class Nominas
                 ' Integer And Boolean is bitwise. True converts to -1, so this is nonzero exactly
                 ' when there are reductions and either flag is set.
                 If NumReducciones And (nom.PAGAEXTRA Or PersonalEnBaja) Then
-                    Dim ReduccionesJornada As List(Of REDUCCIONDEJORNADA) = per.REDUCCIONDEJORNADA.Where(Function(x) x.FECHAFIN > FechaInicioPaga).ToList
+                    Dim ReduccionesJornada As List(Of REDUCCIONDEJORNADA) = per.REDUCCIONDEJORNADA.Where(Function(x) x.FECHAFIN > FechaInicioPaga AndAlso x.FECHAINICIO <= FechaFinPaga).ToList
                     For Each reduccion As REDUCCIONDEJORNADA In ReduccionesJornada
                         Dim fechaRedIni As Date = reduccion.FECHAINICIO.Value
                         Dim fechaRedFin As Date = reduccion.FECHAFIN.Value
@@ -174,7 +174,7 @@ Partial Public Class Nominas
             If NumReducciones And (nom.PAGAEXTRA Or PersonalEnBaja) Then
                 ' Each reduction is clipped to the pay period so its totals cover only days inside
                 ' it.
-                Dim ReduccionesJornada As List(Of REDUCCIONDEJORNADA) = per.REDUCCIONDEJORNADA.Where(Function(x) x.FECHAFIN > FechaInicioPaga).ToList
+                Dim ReduccionesJornada As List(Of REDUCCIONDEJORNADA) = per.REDUCCIONDEJORNADA.Where(Function(x) x.FECHAFIN > FechaInicioPaga AndAlso x.FECHAINICIO <= FechaFinPaga).ToList
                 For Each reduccion As REDUCCIONDEJORNADA In ReduccionesJornada
                     Dim fechaRedIni As Date = reduccion.FECHAINICIO.Value
                     Dim fechaRedFin As Date = reduccion.FECHAFIN.Value
@@ -223,7 +223,7 @@ Partial Public Class Nominas
             End If
 
             If DiasPermisosSR And (nom.PAGAEXTRA Or PersonalEnBaja) Then
-                Dim PermisosSR As List(Of PERMISOSSINRETRIBUCION) = per.PERMISOSSINRETRIBUCION.Where(Function(x) x.FECHAFIN > FechaInicioPaga).ToList
+                Dim PermisosSR As List(Of PERMISOSSINRETRIBUCION) = per.PERMISOSSINRETRIBUCION.Where(Function(x) x.FECHAFIN > FechaInicioPaga AndAlso x.FECHAINICIO <= FechaFinPaga).ToList
                 For Each permiso As PERMISOSSINRETRIBUCION In PermisosSR.OrderBy(Function(x) x.FECHAINICIO)
                     If bd.NOMINAS.Count(Function(x) x.IDNOMINAS = permiso.IDNOMINAAPLICACION And x.IDTIPO = IDNominaDIasPP) > 0 Then
                         Dim fechaPPSRinic As Date = permiso.FECHAINICIO
@@ -270,7 +270,7 @@ Partial Public Class Nominas
 
 
             If MaternidadPaternidad And (nom.PAGAEXTRA Or PersonalEnBaja) Then
-                Dim Maternidad As IEnumerable(Of bdParlamento.MATERNIDADES) = per.MATERNIDADES.Where(Function(x) x.FECHAFIN > FechaInicioPaga)
+                Dim Maternidad As IEnumerable(Of bdParlamento.MATERNIDADES) = per.MATERNIDADES.Where(Function(x) x.FECHAFIN > FechaInicioPaga AndAlso x.FECHAINICIO <= FechaFinPaga)
                 Dim tipo As String = "Maternidad"
                 ' The note label depends on SEXO.DESCRIPCION being exactly "HOMBRE".
                 If per.SEXO.DESCRIPCION = "HOMBRE" Then

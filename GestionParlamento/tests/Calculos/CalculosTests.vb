@@ -112,7 +112,9 @@ Public Class CalculosTests
         Using bd = Conexion()
             Dim nc = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
             Dim lineas = nc.NOMINATRABAJADORLINEA.OrderBy(Function(x) x.DESCRIPCIONCONCEPTO).Select(Function(x) x.DESCRIPCIONCONCEPTO.Trim & "=" & (x.TOTALRETRIBUCIONES - x.TOTALDEDUCCIONES).Value.ToString("0.00", Globalization.CultureInfo.InvariantCulture)).ToList
-            Assert.Equal({"COTIZACION SEGURIDAD SOCIAL=-79.90", "GRATIFICACION " & Sufijo & "=200.00", "IRPF 15%=-255.00", "SUELDO BASE=1500.00"}, lineas)
+            ' The 20 days at work keep 1000 of salary and 133.33 of incidence; the 10 sick days go to the IT
+            ' complement (566.67, with no subsidy base in the leave's first days).
+            Assert.Equal({"COTIZACION SEGURIDAD SOCIAL=-79.90", "GRATIFICACION " & Sufijo & "=133.33", "IRPF 15%=-255.00", "PRESTACIONES ECONÓMICAS POR IT A COMPENSAR=566.67", "SUELDO BASE=1000.00"}, lineas)
             ' 1500 of salary + 200 of incidence; 4.70% of 1700 and 15% IRPF of 1700 withheld.
             Assert.Equal(1700D, nc.TOTALDEVENGADO)
             Assert.Equal(79.9D, nc.TOTALSEGURIDADSOCIAL)
@@ -132,7 +134,7 @@ Public Class CalculosTests
         End Using
     End Sub
 
-    ' Only the leaves, accidents, maternities and reductions that reach into the month count: those that
+    ' Only the leaves, accidents, maternities, unpaid permits and reductions that reach into the month count: those that
     ' ended in an earlier month add no days and no SILTRA period, and a sick leave still open is paid.
     <Fact>
     Public Sub SoloCuentanLasBajasYReduccionesQueLleganAlMes()
@@ -151,6 +153,10 @@ Public Class CalculosTests
             p.ENFERMEDADES.Add(New bdParlamento.ENFERMEDADES With {.FECHAINICIO = #1/1/2026#, .FECHAFIN = #1/31/2026#, .TIPOENFERMEDADESID = Enumeracion(bd, "TIPENF.AT").IDENUMERACION})
             p.ENFERMEDADES.Add(New bdParlamento.ENFERMEDADES With {.FECHAINICIO = #7/22/2026#, .TIPOENFERMEDADESID = Enumeracion(bd, "TIPENF.EC").IDENUMERACION})
             p.REDUCCIONDEJORNADA.Add(New REDUCCIONDEJORNADA With {.FECHAINICIO = #1/1/2026#, .FECHAFIN = #3/31/2026#, .PORCENTAJEDEREDUCCION = 50D, .CENTROCOSTES = New CENTROCOSTES With {.IMPUTACION = "S"}})
+            Dim enero As New bdParlamento.NOMINAS With {.AÑO = 2026, .MES = 1, .FECHAINICIO = #1/1/2026#, .FECHAFIN = #1/31/2026#, .DESCRIPCION = "ENERO " & Sufijo, .IDTIPO = nomina.IDTIPO}
+            bd.NOMINAS.AddObject(enero)
+            bd.SaveChanges()
+            p.PERMISOSSINRETRIBUCION.Add(New PERMISOSSINRETRIBUCION With {.FECHAINICIO = #1/12/2026#, .FECHAFIN = #1/16/2026#, .IDNOMINAAPLICACION = enero.IDNOMINAS, .IDNOMINAORIGENDEDATOS = enero.IDNOMINAS})
             bd.SaveChanges()
             idPersona = p.IDPERSONA : idNomina = nomina.IDNOMINAS
         End Using
@@ -161,11 +167,47 @@ Public Class CalculosTests
             Dim nc = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
             Assert.Equal(0D, nc.DIASMATERNIDAD.Value)
             Assert.Equal(0D, nc.DIASACCIDENTES.Value)
+            Assert.Equal(0D, nc.DIASPERMISOSSINRETRIBUIR.Value)
             Assert.Equal(10D, nc.DIASENFERMOS.Value)
             ' At work from the 1st to the 21st, on sick leave from the 22nd.
             Dim periodos = nc.PERIODOSSILTRA.OrderBy(Function(x) x.FECHAINICIO).ToList
             Assert.Equal({"TIPPERTRAM.ACTI", "TIPPERTRAM.ENF"}, periodos.Select(Function(x) x.TIPOPERIODOSTRAMOS.CODIGO))
             Assert.Equal({#7/1/2026#, #7/22/2026#}, periodos.Select(Function(x) x.FECHAINICIO.Value))
+        End Using
+    End Sub
+
+    ' The June extra pay counts only the reductions and unpaid permits of December to May: a reduction from
+    ' 16 June and a permit in July take nothing off, and it is paid once though June has two stretches. Half
+    ' time from January to March and 5 permit days at that half leave (90 × 50 + 92 × 100 - 5 × 50) / 182 / 100
+    ' of the 1000.
+    <Fact>
+    Public Sub LaPagaExtraSoloCuentaReduccionesYPermisosDelSemestre()
+        Dim idPersona, idNomina As Integer
+        Using bd = Conexion()
+            Enumeracion(bd, "TIPPERTRAM.ACTI")
+            TiposTramoBase(bd)
+            Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
+            Dim nominas = {2, 6, 7}.Select(Function(m) New bdParlamento.NOMINAS With {.AÑO = 2026, .MES = m, .FECHAINICIO = New Date(2026, m, 1), .FECHAFIN = New Date(2026, m + 1, 1).AddDays(-1),
+                                                .DESCRIPCION = "EXTRA " & m & " " & Sufijo, .IDTIPO = Enumeracion(bd, "TIPONOM.N").IDENUMERACION, .PAGAEXTRA = (m = 6)}).ToList
+            nominas.ForEach(Sub(n) bd.NOMINAS.AddObject(n))
+            Dim p = Persona(bd, "PAGA EXTRA", 1500D, 1000D)
+            bd.SaveChanges()
+            For Each r In {(#1/1/2026#, #3/31/2026#), (#6/16/2026#, #8/31/2026#)}
+                p.REDUCCIONDEJORNADA.Add(New REDUCCIONDEJORNADA With {.FECHAINICIO = r.Item1, .FECHAFIN = r.Item2, .PORCENTAJEDEREDUCCION = 0.5D, .CENTROCOSTES = New CENTROCOSTES With {.IMPUTACION = "S"}})
+            Next
+            For Each r In {(#2/2/2026#, #2/6/2026#, nominas(0)), (#7/6/2026#, #7/10/2026#, nominas(2))}
+                p.PERMISOSSINRETRIBUCION.Add(New PERMISOSSINRETRIBUCION With {.FECHAINICIO = r.Item1, .FECHAFIN = r.Item2, .IDNOMINAAPLICACION = r.Item3.IDNOMINAS, .IDNOMINAORIGENDEDATOS = r.Item3.IDNOMINAS})
+            Next
+            bd.SaveChanges()
+            idPersona = p.IDPERSONA : idNomina = nominas(1).IDNOMINAS
+        End Using
+
+        Assert.Single(AltasEIncidenciasTests.Genera(idNomina, idPersona))
+
+        Using bd = Conexion()
+            Dim nc = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
+            ' June's 750 + 375 (half time from the 16th) and the extra pay.
+            Assert.Equal(1125D + 739.01D, nc.TOTALDEVENGADO)
         End Using
     End Sub
 
