@@ -80,7 +80,7 @@ Public Class ucAsistencias
     End Property
 
     Public Sub Nuevo() Implements IApLineas.Nuevo
-        Dim uc As New GestionParlamento.ucAsistencia
+        Dim uc As New GestionParlamento.ucAsistencia With {.IDPERSONA = CType(gcAsistencias.CurrentItem, bdParlamento.ASISTENCIAS)?.IDPERSONA}
         Comun.AbrirUcCL(uc, DirectCast(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
     End Sub
 

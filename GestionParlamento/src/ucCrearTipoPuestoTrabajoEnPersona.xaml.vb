@@ -90,7 +90,9 @@ Public Class ucCrearTipoPuestoTrabajoEnPersona
 
             End Select
         Catch ex As Exception
-
+            ' A failed run's half-made positions go with its context, so a later run does not save them.
+            ObtieneBD() : EstableceDCPrincipal()
+            DevExpress.Xpf.Core.DXMessageBox.Show(ex.Message, "Error")
         End Try
 
     End Sub

@@ -51,7 +51,7 @@ Public Class ucHorasMensuales
     End Property
 
     Public Sub Nuevo() Implements IApLineas.Nuevo
-        Comun.AbrirUcCL(New ucHoraMensual, CType(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing,
+        Comun.AbrirUcCL(New ucHoraMensual With {.IDPERSONA = CType(gcHorasMes.CurrentItem, HORASMES)?.IDPERSONA}, CType(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing,
                                     ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros,
                         Nothing, True)
     End Sub

@@ -23,6 +23,8 @@ Partial Public Class ucPersona
             apCL.ErroresValidacion.AgregaError(err, Nothing)
         End If
         AccionesPersonas.ReduceFoto(jnt, Cancelar)
+        ' A cancelled save asks nothing and queues no mail.
+        If Cancelar Then Exit Sub
         If Me.apCL.Estado = zendaVex.EstadosCablin.Modificando Then
             ' With a null on either side, the <> on Nullable(Of Date) yields Nothing, which If
             ' treats as False; the two extra clauses catch changes to or from no leave date.

@@ -39,8 +39,10 @@ Partial Public Class ucPersona
                 Dim lIdNomina As Integer = CInt(e.Value)
                 Dim ic As INCIDENCIAS = CType(e.Row, INCIDENCIAS)
                 ' Both lookups run for every edited column before the field is known, so a missing
-                ' payroll or person aborts the handler for either column.
-                Dim n As NOMINAS = (From x In bd.NOMINAS Where x.IDNOMINAS = lIdNomina).First
+                ' payroll or person aborts the handler for either column. The payroll is the edited
+                ' value in the payroll column and the row's payroll in any other.
+                Dim idNominaFila As Integer? = If(e.Column.FieldName.ToLower = "idnomina", lIdNomina, ic.IDNOMINA)
+                Dim n As NOMINAS = (From x In bd.NOMINAS Where x.IDNOMINAS = idNominaFila).First
                 Dim p As PERSONAS = (From x In bd.PERSONAS Where x.IDPERSONA = ic.IDPERSONA).First
                 ' Lowercased so the match does not depend on the casing of the column's FieldName.
                 Select Case e.Column.FieldName.ToLower

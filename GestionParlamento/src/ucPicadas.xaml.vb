@@ -115,9 +115,10 @@ Public Class ucPicadas : Implements IApLineas
 
     Sub Nuevo() Implements IApLineas.Nuevo
 
-        Dim newuc = New ucPicada
+        Dim newuc = New ucPicada With {.IDPERSONA = CType(gcPicadas.CurrentItem, PICADAS)?.IDPERSONA}
         Dim win As dxwInicio = System.Windows.Window.GetWindow(Me)
-        ' Passing Nothing instead of an id opens the entry tab empty, for a new entry.
+        ' Passing Nothing instead of an id opens the entry tab empty, for a new entry of the
+        ' focused row's person.
         AbrirUcCL(newuc, win.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True)
 
     End Sub
