@@ -61,7 +61,7 @@ Public Module CertificadosFormacion
                 Dim calificacion As Integer = 0
                 Dim valorcalificacion As String = ""
 
-                If strDoc.IndexOf("calificación del") <> 0 Then
+                If strDoc.IndexOf("calificación del") <> -1 Then
                     calificacion = strDoc.IndexOf("calificación del") + 16
                     ' The substring starts at the space after the 16-character phrase, so
                     ' Split gives an empty first element and (1) is the first word after it.

@@ -144,6 +144,7 @@ Partial Public Class Informes
                             ca_pornomina = hor
                         End If
                     End If
+                    coef_jornada_nom_ex = ca_pornomina
                     'coeficiente jornada
                     Dim cj As Double = (ca - n.DIASPERMISOSSINRETRIBUIR) / ca * inc1
                     fila += 1
@@ -404,8 +405,8 @@ Partial Public Class Informes
                             Else
                                 cant = Math.Round(Double.Parse(n.PERSONAS.IMPORTETRIENIOADMINISTRACIONPAGAEXTRA) * 1.015, 2, MidpointRounding.AwayFromZero)
                             End If
-                            ' coef_jornada_nom_ex stays 1 throughout. Extra-pay amounts are
-                            ' therefore scaled only by REDUCCIONJORNADA, not by cj or total.
+                            ' coef_jornada_nom_ex is the June strike factor (1 in other months).
+                            ' Extra-pay amounts are scaled by REDUCCIONJORNADA and it, not by cj or total.
                             cant = Math.Round(cant * Convert.ToDouble(p.REDUCCIONJORNADA) * coef_jornada_nom_ex, 2, MidpointRounding.AwayFromZero)
                             If p.TIENEDESGLOSE And (Not n.NOMINAS.MES = 3) Then
                                 cant = Math.Round(p.TOTALRETRIBUCIONES * 1.015, 2, MidpointRounding.AwayFromZero)
