@@ -66,6 +66,12 @@ Public Class CalculosTests
         Next
     End Sub
 
+    ''' <summary>The person's payslip of the payroll, generated (one) and read back through bd.</summary>
+    Private Shared Function Generada(bd As parlamentoEntities, idNomina As Integer, idPersona As Integer) As NOMINATRABAJADORCABECERA
+        Assert.Single(AltasEIncidenciasTests.Genera(idNomina, idPersona))
+        Return bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
+    End Function
+
     ''' <summary>A civil servant with a job post paying the given monthly and extra-pay amounts.</summary>
     Friend Shared Function Persona(bd As parlamentoEntities, nombre As String, mensual As Decimal, extra As Decimal) As PERSONAS
         Dim sueldo = Concepto(bd, "SUELDO " & Sufijo)
@@ -161,10 +167,8 @@ Public Class CalculosTests
             idPersona = p.IDPERSONA : idNomina = nomina.IDNOMINAS
         End Using
 
-        Assert.Single(AltasEIncidenciasTests.Genera(idNomina, idPersona))
-
         Using bd = Conexion()
-            Dim nc = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
+            Dim nc = Generada(bd, idNomina, idPersona)
             Assert.Equal(0D, nc.DIASMATERNIDAD.Value)
             Assert.Equal(0D, nc.DIASACCIDENTES.Value)
             Assert.Equal(0D, nc.DIASPERMISOSSINRETRIBUIR.Value)
@@ -202,10 +206,8 @@ Public Class CalculosTests
             idPersona = p.IDPERSONA : idNomina = nominas(1).IDNOMINAS
         End Using
 
-        Assert.Single(AltasEIncidenciasTests.Genera(idNomina, idPersona))
-
         Using bd = Conexion()
-            Dim nc = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
+            Dim nc = Generada(bd, idNomina, idPersona)
             ' June's 750 + 375 (half time from the 16th) and the extra pay.
             Assert.Equal(1125D + 739.01D, nc.TOTALDEVENGADO)
         End Using
@@ -233,10 +235,8 @@ Public Class CalculosTests
             idPersona = p.IDPERSONA : idNomina = nomina.IDNOMINAS
         End Using
 
-        Assert.Single(AltasEIncidenciasTests.Genera(idNomina, idPersona))
-
         Using bd = Conexion()
-            Dim nc = bd.NOMINATRABAJADORCABECERA.Single(Function(x) x.IDPERSONA = idPersona AndAlso x.IDNOMINA = idNomina)
+            Dim nc = Generada(bd, idNomina, idPersona)
             Assert.Equal(1800D, nc.TOTALDEVENGADO)
         End Using
     End Sub
