@@ -78,12 +78,12 @@ Partial Public Class Nominas
             Dim PorciRJSinConfirmar As Double = 0
 
             ' This runs after the December check, so a departure from a parliamentary post
-            ' overrides the DiasaRertar and DiasFechaInicio2 set above. Last takes the final match
-            ' in collection order.
-            If per.PUESTOSTRABAJO.Any(Function(x) x.CARGOSPARLAMENTARIOS IsNot Nothing AndAlso x.CARGOSPARLAMENTARIOS.FECHABAJA <= FechaFinPaga) Then
+            ' inside the pay period overrides the DiasaRertar and DiasFechaInicio2 set above.
+            ' Last takes the final match in collection order.
+            If per.PUESTOSTRABAJO.Any(Function(x) x.CARGOSPARLAMENTARIOS IsNot Nothing AndAlso x.CARGOSPARLAMENTARIOS.FECHABAJA <= FechaFinPaga AndAlso x.CARGOSPARLAMENTARIOS.FECHABAJA >= FechaInicioPaga) Then
 
                 Dim puestoSalida As PUESTOSTRABAJO = per.PUESTOSTRABAJO.Last(Function(x) x.CARGOSPARLAMENTARIOS IsNot Nothing AndAlso
-                                                                    x.CARGOSPARLAMENTARIOS.FECHABAJA <= FechaFinPaga)
+                                                                    x.CARGOSPARLAMENTARIOS.FECHABAJA <= FechaFinPaga AndAlso x.CARGOSPARLAMENTARIOS.FECHABAJA >= FechaInicioPaga)
 
 
                 DiasFechaInicio2 = (puestoSalida.FECHAFIN.Value - FechaInicioPaga).TotalDays + 1
@@ -114,14 +114,16 @@ Partial Public Class Nominas
             Dim DiasHuelgas As Integer = 0
             Dim PorctHJornada As Double = 1
             If NumHuelgas Then
-
-                If per.HUELGAS.Any(Function(x) x.HORAS IsNot Nothing) Then
-                    DiasDiferencia += per.HUELGAS.Count(Function(x) x.HORAS IsNot Nothing)
+                ' Only the strikes inside the pay period count. A recorded strike of 0 hours
+                ' counts a day, and one with hours counts only through its hours below.
+                Dim HuelgasPaga As IEnumerable(Of HUELGAS) = per.HUELGAS.Where(Function(x) x.FECHAINICIO <= FechaFinPaga AndAlso x.FECHAFIN >= FechaInicioPaga)
+                If HuelgasPaga.Any(Function(x) x.HORAS IsNot Nothing AndAlso x.HORAS = 0) Then
+                    DiasDiferencia += HuelgasPaga.Count(Function(x) x.HORAS IsNot Nothing AndAlso x.HORAS = 0)
                 End If
-                If per.HUELGAS.Any(Function(x) x.HORAS Is Nothing) Then
-                    DiasFechaInicio1 = per.HUELGAS.Count(Function(x) x.HORAS Is Nothing)
+                If HuelgasPaga.Any(Function(x) x.HORAS Is Nothing) Then
+                    DiasFechaInicio1 = HuelgasPaga.Count(Function(x) x.HORAS Is Nothing)
                     ' Assigning the summed hours to an Integer rounds them.
-                    DiasHuelgas = per.HUELGAS.Where(Function(x) x.HORAS IsNot Nothing).Sum(Function(x) x.HORAS)
+                    DiasHuelgas = HuelgasPaga.Where(Function(x) x.HORAS IsNot Nothing).Sum(Function(x) x.HORAS)
                     ' Hours from strikes with HORAS are divided by a 7-hour day times the number
                     ' of strikes without HORAS. 14 hours and 2 such strikes give 1 day. The Any
                     ' check above keeps the divisor nonzero.

@@ -180,12 +180,13 @@ Public Class CalculosTests
         End Using
     End Sub
 
-    ' The June extra pay counts only the reductions and unpaid permits of December to May: a reduction from
-    ' 16 June and a permit in July take nothing off, and it is paid once though June has two stretches. Half
-    ' time from January to March and 5 permit days at that half leave (90 × 50 + 92 × 100 - 5 × 50) / 182 / 100
-    ' of the 1000.
+    ' The June extra pay counts only the reductions, unpaid permits, departures and strikes of December to May:
+    ' a reduction from 16 June, a permit in July, a parliamentary post left in 2019 and a 2024 strike take
+    ' nothing off, and it is paid once though June has two stretches. Half time from January to March and 5
+    ' permit days at that half leave (90 × 50 + 92 × 100 - 5 × 50) / 182 / 100 of the 1000, less the 7 hours
+    ' (one day, 1 / 182) of the March strike.
     <Fact>
-    Public Sub LaPagaExtraSoloCuentaReduccionesYPermisosDelSemestre()
+    Public Sub LaPagaExtraSoloCuentaReduccionesPermisosSalidasYHuelgasDelSemestre()
         Dim idPersona, idNomina As Integer
         Using bd = Conexion()
             Enumeracion(bd, "TIPPERTRAM.ACTI")
@@ -202,6 +203,10 @@ Public Class CalculosTests
             For Each r In {(#2/2/2026#, #2/6/2026#, nominas(0)), (#7/6/2026#, #7/10/2026#, nominas(2))}
                 p.PERMISOSSINRETRIBUCION.Add(New PERMISOSSINRETRIBUCION With {.FECHAINICIO = r.Item1, .FECHAFIN = r.Item2, .IDNOMINAAPLICACION = r.Item3.IDNOMINAS, .IDNOMINAORIGENDEDATOS = r.Item3.IDNOMINAS})
             Next
+            p.PUESTOSTRABAJO.Add(New PUESTOSTRABAJO With {.FECHAINICIO = #1/1/2018#, .FECHAFIN = #6/30/2019#, .CENTROCOSTES = New CENTROCOSTES With {.IMPUTACION = "S"}, .CARGOSPARLAMENTARIOS = New CARGOSPARLAMENTARIOS With {.FECHABAJA = #6/30/2019#}})
+            For Each h In {(#12/1/2025#, #5/31/2026#, CType(Nothing, Decimal?)), (#3/10/2024#, #3/10/2024#, 2D), (#3/10/2026#, #3/10/2026#, 7D)}
+                p.HUELGAS.Add(New HUELGAS With {.FECHAINICIO = h.Item1, .FECHAFIN = h.Item2, .HORAS = h.Item3})
+            Next
             bd.SaveChanges()
             idPersona = p.IDPERSONA : idNomina = nominas(1).IDNOMINAS
         End Using
@@ -209,7 +214,7 @@ Public Class CalculosTests
         Using bd = Conexion()
             Dim nc = Generada(bd, idNomina, idPersona)
             ' June's 750 + 375 (half time from the 16th) and the extra pay.
-            Assert.Equal(1125D + 739.01D, nc.TOTALDEVENGADO)
+            Assert.Equal(1125D + 733.52D, nc.TOTALDEVENGADO)
         End Using
     End Sub
 
