@@ -250,10 +250,10 @@ Partial Public Class GeneraXHTMLPicadasEF
                 Contador = Contador + 1
 
                 If Turno.Contains("TARDE") Then Horatra = HorarioFecha.HORASTRABAJOTARDE
-                ' Without punches, the scheduled morning hours are used and the entry and exit
-                ' values are cleared.
+                ' Without punches, the scheduled hours of the shift are used and the entry and
+                ' exit values are cleared.
                 If Not Haypicadas Then
-                    Horatra = HorarioFecha.HORASTRABAJOMAÑANA
+                    Horatra = If(Turno.Contains("TARDE"), HorarioFecha.HORASTRABAJOTARDE, HorarioFecha.HORASTRABAJOMAÑANA)
                     Hora = HoraCero
                     HOR = HoraCero
                 Else
@@ -261,7 +261,7 @@ Partial Public Class GeneraXHTMLPicadasEF
                     If Contador > 1 Or Pfinma And Turno = "MAÑANA" Or Pfinta And Turno = "TARDE" Then
                         Horatra = HoraCero
                     Else
-                        Horatra = HorarioFecha.HORASTRABAJOMAÑANA
+                        Horatra = If(Turno.Contains("TARDE"), HorarioFecha.HORASTRABAJOTARDE, HorarioFecha.HORASTRABAJOMAÑANA)
                         Hora = HoraCero
                         HOR = HoraCero
                         Maota = "" 'Para evitar poner las coletillas de mañana tarde se inicializa maota al principio de la jornada

@@ -141,11 +141,9 @@ Partial Public Class GeneraXHTMLPicadasEF
                     Dim HayHorario As Boolean
                     ' A schedule whose closed range covers the day is looked up first, and if none
                     ' does, an open-ended one is used. When a closed range covers the day, an
-                    ' open-ended schedule started on or before it wins, then one ending strictly
-                    ' after the day. A schedule ending exactly on the day therefore matches here
-                    ' but not below, and with no open-ended schedule HayHorario ends False and the
-                    ' day produces no rows. Horario is not local, so when nothing is found it
-                    ' keeps its value from an earlier day or person.
+                    ' open-ended schedule started on or before it wins, then the closed one that
+                    ' ends latest. Horario is not local, so when nothing is found it keeps its
+                    ' value from an earlier day or person.
                     HayHorario = p.HORARIOSPERSONAS.Any(Function(x) x.FECHAINICIO.Date <= Fecha.Date AndAlso x.FECHAFIN.HasValue AndAlso x.FECHAFIN.Value.Date >= Fecha.Date)
                     If Not HayHorario Then
                         HayHorario = p.HORARIOSPERSONAS.Any(Function(x) Not x.FECHAFIN.HasValue)
@@ -155,9 +153,9 @@ Partial Public Class GeneraXHTMLPicadasEF
                         If HayHorario Then
                             Horario = p.HORARIOSPERSONAS.Where(Function(x) x.FECHAINICIO.Date <= Fecha.Date And Not (x.FECHAFIN.HasValue)).OrderByDescending(Function(x) x.FECHAFIN).First
                         Else
-                            HayHorario = p.HORARIOSPERSONAS.Any(Function(x) x.FECHAINICIO.Date <= Fecha.Date AndAlso x.FECHAFIN.Value.Date > Fecha.Date)
+                            HayHorario = p.HORARIOSPERSONAS.Any(Function(x) x.FECHAINICIO.Date <= Fecha.Date AndAlso x.FECHAFIN.Value.Date >= Fecha.Date)
                             If HayHorario Then
-                                Horario = p.HORARIOSPERSONAS.Where(Function(x) x.FECHAINICIO.Date <= Fecha.Date AndAlso x.FECHAFIN.Value.Date > Fecha.Date).OrderByDescending(Function(x) x.FECHAFIN).First
+                                Horario = p.HORARIOSPERSONAS.Where(Function(x) x.FECHAINICIO.Date <= Fecha.Date AndAlso x.FECHAFIN.Value.Date >= Fecha.Date).OrderByDescending(Function(x) x.FECHAFIN).First
                             End If
                         End If
                     End If
@@ -458,14 +456,15 @@ Partial Public Class GeneraXHTMLPicadasEF
                                                     Hsext2finp = horDia.TRAMO2FIN
                                                     Hsext2fac = horDia.TRAMO2FACTOR
                                                 End If
-                                                ' Extra time runs from the schedule's band start to
-                                                ' the earlier of band end and real exit, times the
-                                                ' factor: a band from 18:00 to 20:00 at factor 1.5
-                                                ' with exit at 19:30 gives 1:30 x 1.5 = 2:15. With
+                                                ' Extra time runs from the band start to the earlier
+                                                ' of band end and real exit, times the factor: a
+                                                ' band from 18:00 to 20:00 at factor 1.5 with exit
+                                                ' at 19:30 gives 1:30 x 1.5 = 2:15. With
                                                 ' HORAEXTRACOMPENSAMES the result goes to
-                                                ' Horasextracom, otherwise to Horasextragua.
+                                                ' Horasextracom, otherwise to Horasextragua, where
+                                                ' band 2 adds to band 1.
                                                 If Hsext1iniciop > HoraCero And Hsext1finp > HoraCero And Hsext1fac > 0 And Horario.APLICAFACTPERSONHAB Then
-                                                    Horasext = MaxHora(HoraCero, MinHora(Hsext1finp, Horafintar) - Horario.HORAINICIOEXTRA1)
+                                                    Horasext = MaxHora(HoraCero, MinHora(Hsext1finp, Horafintar) - Hsext1iniciop)
                                                     If Horario.HORAEXTRACOMPENSAMES Then
                                                         Horasextracom = TimeSpan.FromMilliseconds(Horasext.TotalMilliseconds * Hsext1fac)
                                                     Else
@@ -473,11 +472,11 @@ Partial Public Class GeneraXHTMLPicadasEF
                                                     End If
                                                 End If
                                                 If Hsext2iniciop > HoraCero And Hsext2finp > HoraCero And Hsext2fac > 0 And Horafintar > Hsext2iniciop And Horario.APLICAFACTPERSONHAB Then
-                                                    Horasext = MaxHora(HoraCero, MinHora(Hsext2finp, Horafintar) - Horario.HORAINICIOEXTRA2)
+                                                    Horasext = MaxHora(HoraCero, MinHora(Hsext2finp, Horafintar) - Hsext2iniciop)
                                                     If Horario.HORAEXTRACOMPENSAMES Then
-                                                        Horasextracom = TimeSpan.FromMilliseconds(Horasext.TotalMilliseconds * Hsext2fac)
+                                                        Horasextracom += TimeSpan.FromMilliseconds(Horasext.TotalMilliseconds * Hsext2fac)
                                                     Else
-                                                        Horasextragua = TimeSpan.FromMilliseconds(Horasext.TotalMilliseconds * Hsext2fac)
+                                                        Horasextragua += TimeSpan.FromMilliseconds(Horasext.TotalMilliseconds * Hsext2fac)
                                                     End If
                                                 End If
                                                 If EsSabadoDomingo Then
@@ -861,7 +860,7 @@ Partial Public Class GeneraXHTMLPicadasEF
                                                         tram1f = Math.Max(0, Double.Parse((Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP1f.Value.TotalMilliseconds)) - Horam(Numpichat).TotalMilliseconds) * HsextP1fa))
                                                         tram2f = Math.Max(0, Double.Parse((Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP2f.Value.TotalMilliseconds)) - HsextP2i.Value.TotalMilliseconds) * HsextP2fa))
 
-                                                        Horasextragua = TimeSpan.FromMilliseconds((Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP1f.Value.TotalMilliseconds)) - Horam(Numpichat).TotalMilliseconds) * HsextP1fa + Math.Max(0, Double.Parse((Math.Min(Double.Parse(Horam(Numpichatar).TotalMilliseconds), Double.Parse(HsextP2f.Value.TotalMilliseconds)) - HsextP2i.Value.TotalMilliseconds) * HsextP2fa)))
+                                                        Horasextragua = TimeSpan.FromMilliseconds(tram1f + tram2f)
                                                         ' With no band overlap and both last punches marked
                                                         ' overtime, the raw span counts at factor 1 and no
                                                         ' HORASEXTRAS record is written.

@@ -26,7 +26,7 @@ Public Class ListadosTests
     Private Const PlantillaPicadas As String =
         "<html><body><!--BLOQUE LISTHOR--><h1>$002</h1><!--FIN LISTHOR--><!--BLOQUE CABEDEPA--><h2>$001</h2><!--FIN CABEDEPA-->" &
         "<!--BLOQUE CABENOMB--><h3>$001</h3><!--FIN CABENOMB--><!--BLOQUE CABEFECH--><p>$001</p><!--FIN CABEFECH-->" &
-        "<!--BLOQUE DATOSHOR--><tr><td>$001</td><td>$002</td><td>$005</td><td>$006</td><td>$009</td><td>$004</td></tr><!--FIN DATOSHOR-->" &
+        "<!--BLOQUE DATOSHOR--><tr><td>$001</td><td>$002</td><td>$005</td><td>$006</td><td>$009</td><td>$004</td><td>$008</td></tr><!--FIN DATOSHOR-->" &
         "<!--BLOQUE DATOSTOT--><tr><td>TOTAL $001</td><td>$002</td><td>SALDO $005</td></tr><!--FIN DATOSTOT--></body></html>"
 
     ''' <summary>A listable person of a new department with a 07:00 morning schedule (all of 2031) and punches on Monday 3 and Tuesday 4 March 2031.</summary>
@@ -64,6 +64,8 @@ Public Class ListadosTests
         Using bd = Conexion()
             Dim p = PersonaConPicadas(bd)
             p.ENUMERACIONES6.DESCRIPCION = "ÁREA " & p.NOMBRE
+            ' The schedule ends on the last day listed, which still has it.
+            p.HORARIOSPERSONAS.Single().FECHAFIN = #3/4/2031#
             id = p.IDPERSONA
             Dim r = New GeneraXHTMLPicadasEF(PlantillaXhtml()).Generar(bd, #3/3/2031#, #3/4/2031#, True, New List(Of PERSONAS) From {p}, fichero)
             Assert.Equal(Hora("14:00").Ticks, r(0))
@@ -97,6 +99,84 @@ Public Class ListadosTests
         File.Delete(fichero)
         Assert.Contains("<td>AUSENTE</td>", html)
         Assert.Contains("<tr><td>TOTAL 14:00</td><td>6:00</td><td>SALDO -8:00</td></tr>", html)
+    End Sub
+
+    <Fact>
+    Public Sub UnTurnoDeTardeSinPicadasConAsistenciaEsperaLasHorasDeLaTarde()
+        Dim fichero = Path.GetTempFileName()
+        Using bd = Conexion()
+            Dim p = PersonaConPicadas(bd)
+            Dim turno As New ENUMERACIONES With {.CODIGO = "TUR." & p.NOMBRE, .DESCRIPCION = "TARDE"}
+            bd.ENUMERACIONES.AddObject(turno)
+            bd.SaveChanges()
+            p.HORARIOSPERSONAS.Single().IDTURNO = turno.IDENUMERACION
+            Dim idHorario = p.HORARIOSPERSONAS.Single().IDHORARIO
+            bd.EXCEPCIONESHORARIOS.Single(Function(x) x.IDHORARIO = idHorario).HORASTRABAJOTARDE = Hora("05:00")
+            Dim normal As New INCIDENCIASCONTROLHORARIO With {.CODIGO = "N" & p.NOMBRE, .DESCRIPCION = "NORMAL", .ENUMERACIONES = New ENUMERACIONES With {.CODIGO = "TIPINC." & p.NOMBRE, .DESCRIPCION = "NORMAL"}}
+            bd.INCIDENCIASCONTROLHORARIO.AddObject(normal)
+            bd.SaveChanges()
+            Asistencia(p, normal, #3/5/2031#)
+            bd.SaveChanges()
+            Call New GeneraXHTMLPicadasEF(PlantillaXhtml()).Generar(bd, #3/5/2031#, #3/5/2031#, False, New List(Of PERSONAS) From {p}, fichero)
+        End Using
+        Dim html = File.ReadAllText(fichero)
+        File.Delete(fichero)
+        Assert.Contains("<tr><td>05/03/2031</td><td></td><td>05:00</td>", html)
+    End Sub
+
+    <Fact>
+    Public Sub LasHorasExtrasDeTardeSumanLosDosTramosDelDia()
+        Dim fichero = Path.GetTempFileName()
+        Using bd = Conexion()
+            Dim p = PersonaConPicadas(bd)
+            Dim turno As New ENUMERACIONES With {.CODIGO = "TUR." & p.NOMBRE, .DESCRIPCION = "TARDE"}
+            bd.ENUMERACIONES.AddObject(turno)
+            bd.SaveChanges()
+            Dim hp = p.HORARIOSPERSONAS.Single()
+            hp.IDTURNO = turno.IDENUMERACION
+            hp.APLICAFACTPERSONHAB = True
+            hp.HORAINICIOEXTRA1 = TimeSpan.Zero
+            hp.HORAINICIOEXTRA2 = TimeSpan.Zero
+            Dim idHorario = hp.IDHORARIO
+            Dim h = bd.EXCEPCIONESHORARIOS.Single(Function(x) x.IDHORARIO = idHorario)
+            h.POSIBLEINICIOTARDE = Hora("15:30") : h.HABITUALINICIOTARDE = Hora("16:00") : h.OBLIGADOINICIOTARDE = Hora("16:00")
+            h.OBLIGADOFINTARDE = Hora("17:00") : h.HABITUALFINTARDE = Hora("18:00") : h.POSIBLEFINTARDE = Hora("18:00") : h.HORASTRABAJOTARDE = Hora("02:00")
+            h.TRAMO1INICIO = Hora("18:00") : h.TRAMO1FIN = Hora("19:00") : h.TRAMO1FACTOR = 1.5
+            h.TRAMO2INICIO = Hora("19:00") : h.TRAMO2FIN = Hora("21:00") : h.TRAMO2FACTOR = 2
+            For Each d In {#3/10/2031 4:00:00 PM#, #3/10/2031 8:30:00 PM#}
+                p.PICADAS.Add(New PICADAS With {.HORA = d})
+            Next
+            bd.SaveChanges()
+            Call New GeneraXHTMLPicadasEF(PlantillaXhtml()).Generar(bd, #3/10/2031#, #3/10/2031#, False, New List(Of PERSONAS) From {p}, fichero)
+        End Using
+        Dim html = File.ReadAllText(fichero)
+        File.Delete(fichero)
+        Assert.Contains("<td>04:30</td></tr>", html)
+    End Sub
+
+    <Fact>
+    Public Sub UnasPicadasDeHoraExtraTrasElPrimerTramoSoloCuentanElSegundo()
+        Dim fichero = Path.GetTempFileName()
+        Using bd = Conexion()
+            Dim p = PersonaConPicadas(bd)
+            p.HORARIOSPERSONAS.Single().FACTOREXTRA2 = 2
+            Dim idHorario = p.HORARIOSPERSONAS.Single().IDHORARIO
+            Dim h = bd.EXCEPCIONESHORARIOS.Single(Function(x) x.IDHORARIO = idHorario)
+            h.TRAMO1INICIO = Hora("18:00") : h.TRAMO1FIN = Hora("19:00") : h.TRAMO1FACTOR = 1.5
+            h.TRAMO2INICIO = Hora("19:00") : h.TRAMO2FIN = Hora("21:00") : h.TRAMO2FACTOR = 2
+            Dim extra As New INCIDENCIASCONTROLHORARIO With {.CODIGO = "E" & p.NOMBRE, .DESCRIPCION = "PICADA HORA EXTRA", .ENUMERACIONES = New ENUMERACIONES With {.CODIGO = "TIPINC.E" & p.NOMBRE, .DESCRIPCION = "EXTRA"}}
+            bd.INCIDENCIASCONTROLHORARIO.AddObject(extra)
+            bd.SaveChanges()
+            p.PICADAS.Add(New PICADAS With {.HORA = #3/11/2031 8:00:00 AM#})
+            p.PICADAS.Add(New PICADAS With {.HORA = #3/11/2031 3:00:00 PM#})
+            p.PICADAS.Add(New PICADAS With {.HORA = #3/11/2031 7:30:00 PM#, .IDINCIDENCIA = extra.IDINCIDENCIA})
+            p.PICADAS.Add(New PICADAS With {.HORA = #3/11/2031 8:30:00 PM#, .IDINCIDENCIA = extra.IDINCIDENCIA})
+            bd.SaveChanges()
+            Call New GeneraXHTMLPicadasEF(PlantillaXhtml()).Generar(bd, #3/11/2031#, #3/11/2031#, False, New List(Of PERSONAS) From {p}, fichero)
+        End Using
+        Dim html = File.ReadAllText(fichero)
+        File.Delete(fichero)
+        Assert.Contains("<td>03:00</td></tr>", html)
     End Sub
 
     ' Error mails to support (through the error path of the punches listing)
