@@ -130,9 +130,9 @@ Public Module CertificadosFormacion
                 nombreCurso = NombreNivelEstudio
 
                 ' A certificate counts as already recorded when the same person has a course
-                ' with the same name and issue date. Running the same PDF again therefore adds
-                ' nothing.
-                existeFormacion = empleadosb.FORMACION.Any(Function(x) x.FECHA_EXPEDICION = fechaExp And x.NOMBRE_CURSO = NombreNivelEstudio)
+                ' with the same name and issue date and its file (RUTA). Running the same PDF
+                ' again therefore adds nothing, and completes a record whose upload failed.
+                existeFormacion = empleadosb.FORMACION.Any(Function(x) x.FECHA_EXPEDICION = fechaExp And x.NOMBRE_CURSO = NombreNivelEstudio And x.RUTA IsNot Nothing)
 
                 If Not existeFormacion Then
 
@@ -173,9 +173,10 @@ Public Module CertificadosFormacion
                     Dim segundoStream As New MemoryStream(File.ReadAllBytes(certpdf))
 
                     ' The first SaveChanges assigns IDFORMACION, which the remote file name
-                    ' and RUTA need. The record must be saved before the upload.
-                    Dim registro As New FORMACION
-                    empleadosb.FORMACION.Add(registro)
+                    ' and RUTA need. The record must be saved before the upload; a record left
+                    ' without RUTA by a failed upload is taken again.
+                    Dim registro As FORMACION = empleadosb.FORMACION.FirstOrDefault(Function(x) x.FECHA_EXPEDICION = fechaExp And x.NOMBRE_CURSO = NombreNivelEstudio)
+                    If registro Is Nothing Then registro = New FORMACION : empleadosb.FORMACION.Add(registro)
 
                     registro.DURACION = CInt(sDurHor)
                     registro.APROVECHAMIENTO = False

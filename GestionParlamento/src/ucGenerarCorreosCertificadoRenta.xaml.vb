@@ -115,17 +115,16 @@ Partial Public Class ucGenerarCorreosCertificadoRenta
 
     Private Sub gcNominas_SeleccionCambiada(sender As zendaVex.tsGridControl, e As DevExpress.Xpf.Grid.GridSelectionChangedEventArgs) Handles gcNominas.SeleccionCambiada
         ' A row that is added to the selection is unselected again when its e-mail looks invalid
-        ' or its payroll record has no file.
+        ' or it has no certificate file.
         Select Case e.Action
             Case CollectionChangeAction.Add
                 Dim fila As Integer = tvNominas.FocusedRowHandle
-                Dim correo As String = gcNominas.GetCellValue(fila, "PERSONAS.CORREOELECTRONICO")
+                Dim correo As String = gcNominas.GetCellValue(fila, "CORREOELECTRONICO")
 
-                Dim Seleccionada As Integer = CInt(gcNominas.GetCellValue(fila, "IDNOMINATRABAJADOR"))
+                ' The rows are PERSONAS; LibreAlfabetico1 holds the path of the row's certificate.
+                Dim Seleccionada As String = gcNominas.GetCellValue(fila, "LibreAlfabetico1")
 
-
-                Dim n As NOMINATRABAJADORCABECERA = (From X In bd.NOMINATRABAJADORCABECERA Where X.IDNOMINATRABAJADOR = Seleccionada).First
-                If (String.IsNullOrEmpty(correo) OrElse Not (correo.Contains(".") And correo.Contains("@"))) Or Not n.ExisteFichero Then
+                If (String.IsNullOrEmpty(correo) OrElse Not (correo.Contains(".") And correo.Contains("@"))) Or String.IsNullOrEmpty(Seleccionada) Then
                     gcNominas.UnselectItem(fila)
                 End If
 
@@ -135,15 +134,12 @@ Partial Public Class ucGenerarCorreosCertificadoRenta
                 ' The loop runs backwards because unselecting rows changes the set of selected
                 ' handles.
                 For i As Integer = seleccionadas.Count - 1 To 0 Step -1
-                    Dim correo As String = gcNominas.GetCellValue(seleccionadas(i), "PERSONAS.CORREOELECTRONICO")
+                    Dim correo As String = gcNominas.GetCellValue(seleccionadas(i), "CORREOELECTRONICO")
 
 
-                    Dim Seleccionada As Integer = CInt(gcNominas.GetCellValue(seleccionadas(i), "IDNOMINATRABAJADOR"))
+                    Dim Seleccionada As String = gcNominas.GetCellValue(seleccionadas(i), "LibreAlfabetico1")
 
-
-                    Dim n As NOMINATRABAJADORCABECERA = (From X In bd.NOMINATRABAJADORCABECERA Where X.IDNOMINATRABAJADOR = Seleccionada).First
-
-                    If (String.IsNullOrEmpty(correo) OrElse Not (correo.Contains(".") And correo.Contains("@"))) Or Not n.ExisteFichero Then
+                    If (String.IsNullOrEmpty(correo) OrElse Not (correo.Contains(".") And correo.Contains("@"))) Or String.IsNullOrEmpty(Seleccionada) Then
                         gcNominas.UnselectItem(seleccionadas(i))
                     End If
                 Next
@@ -183,7 +179,7 @@ Partial Public Class ucGenerarCorreosCertificadoRenta
     Private Sub gcNominas_CustomUnboundColumnData(sender As Object, e As DevExpress.Xpf.Grid.GridColumnDataEventArgs)
         Select Case e.Column.FieldName.ToLower()
             Case "incidencias"
-                Dim NIF As String = e.GetListSourceFieldValue("PERSONAS.NIF")
+                Dim NIF As String = e.GetListSourceFieldValue("NIF")
                 If htIncidencias.Contains(NIF) Then
                     e.Value = htIncidencias.Item(NIF)
                 Else
@@ -195,13 +191,13 @@ Partial Public Class ucGenerarCorreosCertificadoRenta
 
     Private Sub tvNominas_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs) Handles tvNominas.CellValueChanged
         Select Case e.Column.FieldName.ToLower()
-            Case "personas.correoelectronico"
+            Case "correoelectronico"
                 Dim fila As Integer = tvNominas.FocusedRowHandle
-                Dim correo As String = gcNominas.GetCellValue(fila, "PERSONAS.CORREOELECTRONICO")
+                Dim correo As String = gcNominas.GetCellValue(fila, "CORREOELECTRONICO")
 
-                Dim IdFichero As Integer? = gcNominas.GetCellValue(fila, "IDFICHERONOMINA")
+                Dim IdFichero As String = gcNominas.GetCellValue(fila, "LibreAlfabetico1")
 
-                If (String.IsNullOrEmpty(correo) OrElse Not (correo.Contains(".") And correo.Contains("@"))) Or Not IdFichero.HasValue Then
+                If (String.IsNullOrEmpty(correo) OrElse Not (correo.Contains(".") And correo.Contains("@"))) Or String.IsNullOrEmpty(IdFichero) Then
                     gcNominas.UnselectItem(fila)
                 End If
         End Select
@@ -211,9 +207,9 @@ Partial Public Class ucGenerarCorreosCertificadoRenta
         Try
             Dim strNombreColumna As String = Celda.Column.FieldName
             Select Case strNombreColumna
-                Case "PERSONAS.APELLIDOSNOMBRE", "PERSONAS.NIF"
+                Case "APELLIDOSNOMBRE", "NIF"
                     ' Abrimos la ficha de nomina de una persona
-                    Dim IdPersona As Integer = CType(gcNominas.CurrentItem, NOMINATRABAJADORCABECERA).IDPERSONA
+                    Dim IdPersona As Integer = CType(gcNominas.CurrentItem, PERSONAS).IDPERSONA
                     Dim uc As New ucNominaPersona
                     Dim inicio As dxwInicio = Window.GetWindow(Me)
                     Comun.AbrirUcCL(uc, inicio.grupodoc, Nothing, apLineas.dcfg, apLineas.dcn, 0, apLineas.dsc, apLineas.OtrosParametros, IdPersona, True)

@@ -178,7 +178,7 @@ Partial Public Class ucPersona
         Dim o As PERSONAS = apCL.DataContext
         Dim w As New dxwMunicipios(bd, "")
         If w.ShowDialog Then
-            o.CODIGOMUNICIPIO = w.CodigoMunicipio
+            o.CODIGOMUNICIPIONOTIFICACION = w.CodigoMunicipio
             o.CODIGOPOSTALNOTIFICACIONES = w.CodigoPostal
             o.ActualizaPoblacionProvinciaNotificaciones()
         End If

@@ -246,8 +246,8 @@ Partial Public Class ucPersona
                 Dim p As PRESTAMOS = CType(e.Row, PRESTAMOS)
                 ' Rounds each instalment to cents, midpoint away from zero: an IMPORTE of 1000
                 ' over 3 MESES gives 333.33 a month. The rounded total can differ from IMPORTE by
-                ' a few cents. A MESES of zero makes the division throw, and this handler has no
-                ' Try.
+                ' a few cents. A MESES of zero leaves the loan as it was.
+                If p.MESES = 0 Then Exit Select
                 p.AMORTIZACION = Decimal.Round(p.IMPORTE / p.MESES, 2, MidpointRounding.AwayFromZero)
                 ' The start month counts as the first instalment, so 3 MESES from a FECHAINICIO in
                 ' January ends in March. AddMonths clamps to the month's last day, so the 31st

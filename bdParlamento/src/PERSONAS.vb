@@ -47,21 +47,21 @@ Partial Public Class PERSONAS
 
     ''' <summary>Town and province of the postal address, from the municipality CODIGOMUNICIPIO (blank without one).</summary>
     Public Sub ActualizaPoblacionProvincia()
-        Dim m = Municipio()
+        Dim m = Municipio(CODIGOMUNICIPIO)
         POBLACION = m?.NOMBRE
         PROVINCIA = m?.PROVINCIAS?.NOMBRE
     End Sub
 
-    ''' <summary>As ActualizaPoblacionProvincia, for the notification address.</summary>
+    ''' <summary>As ActualizaPoblacionProvincia, for the notification address and its municipality CODIGOMUNICIPIONOTIFICACION.</summary>
     Public Sub ActualizaPoblacionProvinciaNotificaciones()
-        Dim m = Municipio()
+        Dim m = Municipio(CODIGOMUNICIPIONOTIFICACION)
         POBLACIONNOTIFICACIONES = m?.NOMBRE
         PROVINCIANOTIFICACIONES = m?.PROVINCIAS?.NOMBRE
     End Sub
 
-    Private Function Municipio() As MUNICIPIOS
-        If String.IsNullOrEmpty(CODIGOMUNICIPIO) Then Return Nothing
-        If MUNICIPIOS Is Nothing OrElse MUNICIPIOS.CODIGOMUNICIPIO <> CODIGOMUNICIPIO Then Return Nothing
+    Private Function Municipio(codigo As String) As MUNICIPIOS
+        If String.IsNullOrEmpty(codigo) Then Return Nothing
+        If MUNICIPIOS Is Nothing OrElse MUNICIPIOS.CODIGOMUNICIPIO <> codigo Then Return Nothing
         Return MUNICIPIOS
     End Function
 

@@ -258,12 +258,18 @@ Namespace ControlHorario
                 File.WriteAllBytes(entrada, Pdf("PORTADA DEL CURSO",
                     "Don F" & u & ", con DNI T" & u & ", ha realizado el curso denominado PRUEBA DE FIRMA Actividad formativa de los d" & ChrW(237) & "as 1 y 2 de marzo, con una duraci" & ChrW(243) & "n de 20 horas y una calificaci" & ChrW(243) & "n del 85 sobre 100. Dado en Sevilla a 15 de marzo de 2031."))
                 Dim curso As String = ""
+                ' A first run whose upload fails (the folder is away) is completed by the next one, without a second record.
+                Dim carpeta = "preproduccion/registrodepersonal/formacion"
                 Using sftp = bdParlamento.Utilidades.ConectaServidorSftp(bd)
                     sftp.Connect()
-                    For Each d In {"preproduccion", "preproduccion/registrodepersonal", "preproduccion/registrodepersonal/formacion"}
+                    For Each d In {"preproduccion", "preproduccion/registrodepersonal", carpeta}
                         If Not sftp.Exists(d) Then sftp.CreateDirectory(d)
                     Next
+                    sftp.RenameFile(carpeta, carpeta & u)
+                    Assert.ThrowsAny(Of Exception)(Sub() CertificadosFormacion.SellaFirmaYRegistra(bd, entrada, "clave", curso))
+                    sftp.RenameFile(carpeta & u, carpeta)
                 End Using
+                inicio = Date.UtcNow
                 CertificadosFormacion.SellaFirmaYRegistra(bd, entrada, "clave", curso)
                 Dim f = Conexion().PERSONAS.Single(Function(x) x.IDPERSONA = p.IDPERSONA).FORMACION.Single
                 Assert.Equal("/formacion/" & f.IDFORMACION & ".pdf", f.RUTA)
