@@ -56,6 +56,33 @@ Public Class ListadosTests
         Return New PLANTILLAS With {.CODIGO = "PICADAS", .FICHEROS = New FICHEROS With {.FICHERO = Encoding.UTF8.GetBytes(PlantillaPicadas)}}
     End Function
 
+    ''' <summary>The punches listing of p from desde to hasta (the month not closed), as XHTML.</summary>
+    Private Shared Function Listado(bd As parlamentoEntities, p As PERSONAS, desde As Date, hasta As Date) As String
+        Dim fichero = Path.GetTempFileName()
+        Call New GeneraXHTMLPicadasEF(PlantillaXhtml()).Generar(bd, desde, hasta, False, New List(Of PERSONAS) From {p}, fichero)
+        Dim html = File.ReadAllText(fichero)
+        File.Delete(fichero)
+        Return html
+    End Function
+
+    ''' <summary>Puts p's schedule on a new afternoon shift (an enumeration described "TARDE") and returns it.</summary>
+    Private Shared Function TurnoDeTarde(bd As parlamentoEntities, p As PERSONAS) As HORARIOSPERSONAS
+        Dim turno As New ENUMERACIONES With {.CODIGO = "TUR." & p.NOMBRE, .DESCRIPCION = "TARDE"}
+        bd.ENUMERACIONES.AddObject(turno)
+        bd.SaveChanges()
+        Dim hp = p.HORARIOSPERSONAS.Single()
+        hp.IDTURNO = turno.IDENUMERACION
+        Return hp
+    End Function
+
+    ''' <summary>A new incidence described descripcion whose type (its enumeration) is described tipo.</summary>
+    Private Shared Function IncidenciaDeTipo(bd As parlamentoEntities, codigo As String, descripcion As String, tipo As String) As INCIDENCIASCONTROLHORARIO
+        Dim i As New INCIDENCIASCONTROLHORARIO With {.CODIGO = codigo, .DESCRIPCION = descripcion, .ENUMERACIONES = New ENUMERACIONES With {.CODIGO = "TIPINC." & codigo, .DESCRIPCION = tipo}}
+        bd.INCIDENCIASCONTROLHORARIO.AddObject(i)
+        bd.SaveChanges()
+        Return i
+    End Function
+
     ' The punches listing (ucPicadasEF)
     <Fact>
     Public Sub PicadasDeDosDiasDanLasHorasDelDiaYElSaldoYCierranElMes()
@@ -89,51 +116,36 @@ Public Class ListadosTests
 
     <Fact>
     Public Sub UnDiaLaborableSinPicadasNiAsistenciaSeCuentaAusente()
-        Dim fichero = Path.GetTempFileName()
+        Dim html As String
         Using bd = Conexion()
             Dim p = PersonaConPicadas(bd)
-            Call New GeneraXHTMLPicadasEF(PlantillaXhtml()).Generar(bd, #3/4/2031#, #3/5/2031#, False, New List(Of PERSONAS) From {p}, fichero)
+            html = Listado(bd, p, #3/4/2031#, #3/5/2031#)
             Assert.False(bd.HORASMES.Any(Function(x) x.IDPERSONA = p.IDPERSONA))
         End Using
-        Dim html = File.ReadAllText(fichero)
-        File.Delete(fichero)
         Assert.Contains("<td>AUSENTE</td>", html)
         Assert.Contains("<tr><td>TOTAL 14:00</td><td>6:00</td><td>SALDO -8:00</td></tr>", html)
     End Sub
 
     <Fact>
     Public Sub UnTurnoDeTardeSinPicadasConAsistenciaEsperaLasHorasDeLaTarde()
-        Dim fichero = Path.GetTempFileName()
+        Dim html As String
         Using bd = Conexion()
             Dim p = PersonaConPicadas(bd)
-            Dim turno As New ENUMERACIONES With {.CODIGO = "TUR." & p.NOMBRE, .DESCRIPCION = "TARDE"}
-            bd.ENUMERACIONES.AddObject(turno)
-            bd.SaveChanges()
-            p.HORARIOSPERSONAS.Single().IDTURNO = turno.IDENUMERACION
-            Dim idHorario = p.HORARIOSPERSONAS.Single().IDHORARIO
+            Dim idHorario = TurnoDeTarde(bd, p).IDHORARIO
             bd.EXCEPCIONESHORARIOS.Single(Function(x) x.IDHORARIO = idHorario).HORASTRABAJOTARDE = Hora("05:00")
-            Dim normal As New INCIDENCIASCONTROLHORARIO With {.CODIGO = "N" & p.NOMBRE, .DESCRIPCION = "NORMAL", .ENUMERACIONES = New ENUMERACIONES With {.CODIGO = "TIPINC." & p.NOMBRE, .DESCRIPCION = "NORMAL"}}
-            bd.INCIDENCIASCONTROLHORARIO.AddObject(normal)
+            Asistencia(p, IncidenciaDeTipo(bd, "N" & p.NOMBRE, "NORMAL", "NORMAL"), #3/5/2031#)
             bd.SaveChanges()
-            Asistencia(p, normal, #3/5/2031#)
-            bd.SaveChanges()
-            Call New GeneraXHTMLPicadasEF(PlantillaXhtml()).Generar(bd, #3/5/2031#, #3/5/2031#, False, New List(Of PERSONAS) From {p}, fichero)
+            html = Listado(bd, p, #3/5/2031#, #3/5/2031#)
         End Using
-        Dim html = File.ReadAllText(fichero)
-        File.Delete(fichero)
         Assert.Contains("<tr><td>05/03/2031</td><td></td><td>05:00</td>", html)
     End Sub
 
     <Fact>
     Public Sub LasHorasExtrasDeTardeSumanLosDosTramosDelDia()
-        Dim fichero = Path.GetTempFileName()
+        Dim html As String
         Using bd = Conexion()
             Dim p = PersonaConPicadas(bd)
-            Dim turno As New ENUMERACIONES With {.CODIGO = "TUR." & p.NOMBRE, .DESCRIPCION = "TARDE"}
-            bd.ENUMERACIONES.AddObject(turno)
-            bd.SaveChanges()
-            Dim hp = p.HORARIOSPERSONAS.Single()
-            hp.IDTURNO = turno.IDENUMERACION
+            Dim hp = TurnoDeTarde(bd, p)
             hp.APLICAFACTPERSONHAB = True
             hp.HORAINICIOEXTRA1 = TimeSpan.Zero
             hp.HORAINICIOEXTRA2 = TimeSpan.Zero
@@ -147,16 +159,14 @@ Public Class ListadosTests
                 p.PICADAS.Add(New PICADAS With {.HORA = d})
             Next
             bd.SaveChanges()
-            Call New GeneraXHTMLPicadasEF(PlantillaXhtml()).Generar(bd, #3/10/2031#, #3/10/2031#, False, New List(Of PERSONAS) From {p}, fichero)
+            html = Listado(bd, p, #3/10/2031#, #3/10/2031#)
         End Using
-        Dim html = File.ReadAllText(fichero)
-        File.Delete(fichero)
         Assert.Contains("<td>04:30</td></tr>", html)
     End Sub
 
     <Fact>
     Public Sub UnasPicadasDeHoraExtraTrasElPrimerTramoSoloCuentanElSegundo()
-        Dim fichero = Path.GetTempFileName()
+        Dim html As String
         Using bd = Conexion()
             Dim p = PersonaConPicadas(bd)
             p.HORARIOSPERSONAS.Single().FACTOREXTRA2 = 2
@@ -164,18 +174,14 @@ Public Class ListadosTests
             Dim h = bd.EXCEPCIONESHORARIOS.Single(Function(x) x.IDHORARIO = idHorario)
             h.TRAMO1INICIO = Hora("18:00") : h.TRAMO1FIN = Hora("19:00") : h.TRAMO1FACTOR = 1.5
             h.TRAMO2INICIO = Hora("19:00") : h.TRAMO2FIN = Hora("21:00") : h.TRAMO2FACTOR = 2
-            Dim extra As New INCIDENCIASCONTROLHORARIO With {.CODIGO = "E" & p.NOMBRE, .DESCRIPCION = "PICADA HORA EXTRA", .ENUMERACIONES = New ENUMERACIONES With {.CODIGO = "TIPINC.E" & p.NOMBRE, .DESCRIPCION = "EXTRA"}}
-            bd.INCIDENCIASCONTROLHORARIO.AddObject(extra)
-            bd.SaveChanges()
+            Dim extra = IncidenciaDeTipo(bd, "E" & p.NOMBRE, "PICADA HORA EXTRA", "EXTRA")
             p.PICADAS.Add(New PICADAS With {.HORA = #3/11/2031 8:00:00 AM#})
             p.PICADAS.Add(New PICADAS With {.HORA = #3/11/2031 3:00:00 PM#})
             p.PICADAS.Add(New PICADAS With {.HORA = #3/11/2031 7:30:00 PM#, .IDINCIDENCIA = extra.IDINCIDENCIA})
             p.PICADAS.Add(New PICADAS With {.HORA = #3/11/2031 8:30:00 PM#, .IDINCIDENCIA = extra.IDINCIDENCIA})
             bd.SaveChanges()
-            Call New GeneraXHTMLPicadasEF(PlantillaXhtml()).Generar(bd, #3/11/2031#, #3/11/2031#, False, New List(Of PERSONAS) From {p}, fichero)
+            html = Listado(bd, p, #3/11/2031#, #3/11/2031#)
         End Using
-        Dim html = File.ReadAllText(fichero)
-        File.Delete(fichero)
         Assert.Contains("<td>03:00</td></tr>", html)
     End Sub
 

@@ -59,8 +59,11 @@ Public Class CalculosTests
         Return c
     End Function
 
-    ''' <summary>The band types the engine names by id (as liquidaciones does).</summary>
-    Private Shared Sub TiposTramoBase(bd As parlamentoEntities)
+    ''' <summary>What the engine reads by code or id before it generates: the ACTI period type, the two IT
+    ''' concepts, and the band types it names by id (as liquidaciones does).</summary>
+    Private Shared Sub TiposTramoYConceptosDelMotor(bd As parlamentoEntities)
+        Enumeracion(bd, "TIPPERTRAM.ACTI")
+        Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
         For Each id In {1, 10, 11}
             If Not bd.TIPOSTRAMOS.Any(Function(x) x.IDTIPOTRAMOS = id) Then bd.ExecuteStoreCommand("INSERT INTO TIPOSTRAMOS (IDTIPOTRAMOS, CODIGO, COTIZACIONTRABAJADORDYFP, COTIZATRABAJADORCC, MODIFICABLE, RESTAENACUMULADO) VALUES ({0}, {1}, 0, 0, 0, 0)", id, id.ToString("00"))
         Next
@@ -96,8 +99,7 @@ Public Class CalculosTests
             For Each codigo In {"TIPPERTRAM.ACTI", "TIPPERTRAM.ENF", "TIPENF.EC", "TIPONOM.N"}
                 Enumeracion(bd, codigo)
             Next
-            Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
-            TiposTramoBase(bd)
+            TiposTramoYConceptosDelMotor(bd)
             Dim gratificacion = Concepto(bd, "GRATIFICACION " & Sufijo)
             Dim nomina As New bdParlamento.NOMINAS With {.AÑO = 2026, .MES = 6, .FECHAINICIO = #6/1/2026#, .FECHAFIN = #6/30/2026#, .DESCRIPCION = "JUNIO " & Sufijo,
                                             .IDTIPO = Enumeracion(bd, "TIPONOM.N").IDENUMERACION}
@@ -149,8 +151,7 @@ Public Class CalculosTests
             For Each codigo In {"TIPPERTRAM.ACTI", "TIPPERTRAM.ENF", "TIPPERTRAM.ACC", "TIPPERTRAM.MAT", "TIPPERTRAM.RJOR", "TIPENF.EC", "TIPENF.AT", "TIPONOM.N"}
                 Enumeracion(bd, codigo)
             Next
-            Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
-            TiposTramoBase(bd)
+            TiposTramoYConceptosDelMotor(bd)
             Dim nomina As New bdParlamento.NOMINAS With {.AÑO = 2026, .MES = 7, .FECHAINICIO = #7/1/2026#, .FECHAFIN = #7/31/2026#, .DESCRIPCION = "JULIO " & Sufijo,
                                             .IDTIPO = Enumeracion(bd, "TIPONOM.N").IDENUMERACION}
             bd.NOMINAS.AddObject(nomina)
@@ -189,9 +190,7 @@ Public Class CalculosTests
     Public Sub LaPagaExtraSoloCuentaReduccionesPermisosSalidasYHuelgasDelSemestre()
         Dim idPersona, idNomina As Integer
         Using bd = Conexion()
-            Enumeracion(bd, "TIPPERTRAM.ACTI")
-            TiposTramoBase(bd)
-            Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
+            TiposTramoYConceptosDelMotor(bd)
             Dim nominas = {2, 6, 7}.Select(Function(m) New bdParlamento.NOMINAS With {.AÑO = 2026, .MES = m, .FECHAINICIO = New Date(2026, m, 1), .FECHAFIN = New Date(2026, m + 1, 1).AddDays(-1),
                                                 .DESCRIPCION = "EXTRA " & m & " " & Sufijo, .IDTIPO = Enumeracion(bd, "TIPONOM.N").IDENUMERACION, .PAGAEXTRA = (m = 6)}).ToList
             nominas.ForEach(Sub(n) bd.NOMINAS.AddObject(n))
@@ -224,9 +223,7 @@ Public Class CalculosTests
     Public Sub UnConceptoEnDosAplicacionesSeSumaPorAplicacion()
         Dim idPersona, idNomina As Integer
         Using bd = Conexion()
-            Enumeracion(bd, "TIPPERTRAM.ACTI")
-            Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
-            TiposTramoBase(bd)
+            TiposTramoYConceptosDelMotor(bd)
             Dim nomina As New bdParlamento.NOMINAS With {.AÑO = 2026, .MES = 6, .FECHAINICIO = #6/1/2026#, .FECHAFIN = #6/30/2026#, .DESCRIPCION = "AGRUPA " & Sufijo,
                                             .IDTIPO = Enumeracion(bd, "TIPONOM.N").IDENUMERACION}
             bd.NOMINAS.AddObject(nomina)
@@ -252,9 +249,7 @@ Public Class CalculosTests
     Public Sub ElFicheroDeGestionEconomicaDeUnaNominaCalculadaLlevaSusDeducciones()
         Dim idPersona, idNomina As Integer
         Using bd = Conexion()
-            Enumeracion(bd, "TIPPERTRAM.ACTI")
-            TiposTramoBase(bd)
-            Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
+            TiposTramoYConceptosDelMotor(bd)
             For Each c In {Concepto(bd, "SUELDO " & Sufijo), Concepto(bd, "CSS"), Concepto(bd, "IRPF")}
                 c.CONCEPTOAPLICACIONPRESUPUESTARIA = "01.01" : c.APLICACIONPRESUPUESTARIAFUNCIONARIOA1 = If(c.NOMBRE = "CSS", "160.00", If(c.NOMBRE = "IRPF", "190.00", "121.00.12000"))
             Next
@@ -313,9 +308,8 @@ Public Class CalculosTests
         Dim tope As ENUMERACIONES
         Dim topeAnterior As Decimal?
         Using bd = Conexion()
-            Enumeracion(bd, "TIPPERTRAM.ACTI") : Enumeracion(bd, "TIPONOM.N")
-            TiposTramoBase(bd)
-            Concepto(bd, "PREECOITACOM") : Concepto(bd, "PREPORDIRREENIT")
+            Enumeracion(bd, "TIPONOM.N")
+            TiposTramoYConceptosDelMotor(bd)
             For Each codigo In {"497", "498", "499"}
                 If Not bd.TIPOSTRAMOS.Any(Function(x) x.CODIGO = codigo) Then bd.TIPOSTRAMOS.AddObject(New TIPOSTRAMOS With {.CODIGO = codigo, .DESCRIPCION = "SOLIDARIDAD " & codigo})
             Next
